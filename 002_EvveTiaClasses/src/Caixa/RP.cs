@@ -1,0 +1,8 @@
+using DalviZa;
+
+namespace EvveTia.Classes.Caixa
+{
+    class RP
+    {
+    }
+}

@@ -1,0 +1,11 @@
+using System.Xml.Serialization;
+
+namespace EvveTia.Classes.Notas.NFE {
+    /// <summary>
+    /// Serialized with Algorithm as an attribute.
+    /// </summary>
+    public class CanonicalizationMethod {
+        [XmlAttribute]
+        public string Algorithm { get; set; }
+    }
+}

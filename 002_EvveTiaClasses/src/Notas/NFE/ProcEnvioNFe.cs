@@ -1,0 +1,8 @@
+namespace EvveTia.Classes.Notas.NFE  
+{
+    public class ProcEnvioNFe
+    {
+        public ProcEnvioNFe()
+        { }
+    }
+}

@@ -1,0 +1,13 @@
+namespace EvveTia.Classes.SpedContrib.Registros.BlocoD {
+    public class RegD101 {
+        public string REG => "D101";
+        public string IND_NAT_FRT { get; set; }
+        public string VL_ITEM { get; set; }
+        public string CST_PIS { get; set; }
+        public string NAT_BC_CRED { get; set; }
+        public string VL_BC_PIS { get; set; }
+        public string ALIQ_PIS { get; set; }
+        public string VL_PIS { get; set; }
+        public string COD_CTA { get; set; }
+    }
+}

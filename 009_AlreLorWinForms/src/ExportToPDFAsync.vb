@@ -1,0 +1,22 @@
+Imports DevExpress.XtraPrinting
+Public Class ExportToPDFAsync
+
+    Public Shared Sub ExportToPDF(link As PrintableComponentLink, ByVal localOptions As PdfExportOptions)
+        Dim op As PdfExportOptions
+
+        ' This only attaches the handler; the export runs only when the link raises
+        ' CreatePageForEachLink.
+        AddHandler link.CreatePageForEachLink, Sub(sender, e)
+                                                   Dim link1 As PrintableComponentLink = CType(sender, PrintableComponentLink)
+                                                   op = New PdfExportOptions
+                                                   ' Only page 1 is exported.
+                                                   op.PageRange = "1"
+                                                   ' The path is the startup folder with a .pdf
+                                                   ' extension, e.g. C:\App gives C:\App.pdf.
+                                                   link1.PrintingSystemBase.Document.AsyncExportToPdf(System.IO.Path.ChangeExtension(Application.StartupPath, ".pdf"), op)
+                                               End Sub
+
+
+    End Sub
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' This control has no members of its own beyond its designer layout.
+''' </summary>
+Public Class ucSqlDataViewer
+
+End Class

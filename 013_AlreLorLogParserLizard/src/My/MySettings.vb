@@ -1,0 +1,4 @@
+Namespace My
+    Partial Class MySettings
+    End Class
+End Namespace

@@ -1,0 +1,8 @@
+namespace DevExpress.XtraSpreadsheet.API.Native.Implementation {
+	class PivotAddFilterValidationHelper {
+		public PivotAddFilterValidationHelper() {
+		}
+
+
+	}
+}

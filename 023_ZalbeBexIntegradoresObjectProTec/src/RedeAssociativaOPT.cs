@@ -1,0 +1,57 @@
+using System.Collections.Generic;
+using System.Linq;
+
+namespace ZalbeBex.Integradores.ObjectProTecnologia
+{
+	public class RedeAssociativaOPT
+	{
+        public string Nome { get; set; }
+        public string Url { get; set; }
+        public string TokenAutorizacao { get; set; } = "YOUR_AUTHORIZATION_TOKEN";
+        public RedeAssociativa Associativa { get; set; }
+
+
+        public static List<RedeAssociativaOPT> GetRedeAssociativaOpts()
+        {
+            return new List<RedeAssociativaOPT>()
+            {
+                new RedeAssociativaOPT
+                {
+                    Associativa = RedeAssociativa.RedeSomaDrogarias,
+                    Nome = "Rede Soma Drogarias",
+                    Url = "http://soma.clienteshow.com.br",
+                },
+                new RedeAssociativaOPT
+                {
+                    Associativa = RedeAssociativa.RedeOmega,
+                    Nome = "Rede Omega",
+                    Url = "http://omega.clienteshow.com.br",
+                },
+                new RedeAssociativaOPT
+                {
+                    Associativa = RedeAssociativa.GrupoMultifarma,
+                    Nome = "Grupo Multifarma",
+                    Url = "http://multifarma.clienteshow.com.br",
+                },
+                new RedeAssociativaOPT
+                {
+                    Associativa = RedeAssociativa.RedeSmallFarmaDrogaris,
+                    Nome = "Rede SmallFarma Drogaris",
+                    Url = "http://smallfarma.clienteshow.com.br",
+                },
+                new RedeAssociativaOPT
+                {
+                    Associativa = RedeAssociativa.RedeUsifarma,
+                    Nome = "Rede Usifarma",
+                    Url = "http://usifarma.clienteshow.com.br",
+                },
+            };
+        }
+
+        public static RedeAssociativaOPT GetRedeAssociada(RedeAssociativa redeAssociativa)
+        {
+            var redes = GetRedeAssociativaOpts().FirstOrDefault(o => o.Associativa == redeAssociativa);
+            return redes;
+        }
+    }
+}

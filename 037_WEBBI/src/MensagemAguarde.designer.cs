@@ -1,0 +1,7 @@
+namespace WEBBI
+{
+    public partial class MensagemAguarde
+    {
+        protected global::System.Web.UI.HtmlControls.HtmlForm form1;
+    }
+}

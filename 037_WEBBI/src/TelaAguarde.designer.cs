@@ -1,0 +1,7 @@
+namespace WEBBI
+{
+    public partial class TelaAguarde
+    {
+        protected global::System.Web.UI.HtmlControls.HtmlForm form1;
+    }
+}

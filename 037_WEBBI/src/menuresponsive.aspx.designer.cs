@@ -1,0 +1,7 @@
+namespace WEBBI
+{
+    public partial class menuresponsive
+    {
+        protected global::System.Web.UI.HtmlControls.HtmlForm form2;
+    }
+}
