@@ -4,6 +4,8 @@ using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
 using System.Web.Hosting;
+using DocumentFormat.OpenXml.Packaging;
+using DocumentFormat.OpenXml.Spreadsheet;
 
 namespace WsPBM.Gerenciadores
 {
@@ -61,6 +63,43 @@ namespace WsPBM.Gerenciadores
         {
             Regex er = new Regex("[^0-9]");
             return !er.IsMatch(Texto) && Texto != "";
+        }
+
+        /// <summary>
+        /// Loads the programme's authorisation spreadsheet (.xlsx, first sheet: column A the NSU, B the EAN,
+        /// C the authorised quantity) into TEMP (Chave1, Chave2, Chave3), replacing what TEMP held.
+        /// Rows whose NSU is not a number (headings) are skipped.
+        /// </summary>
+        public void ImportarAutorizacoes(string Arquivo)
+        {
+            _persistencia.ExeculteNoQuerySR("DELETE FROM TEMP");
+            using (SpreadsheetDocument doc = SpreadsheetDocument.Open(Arquivo, false))
+            {
+                WorkbookPart wb = doc.WorkbookPart;
+                Sheet sheet = wb.Workbook.Descendants<Sheet>().First();
+                Worksheet ws = ((WorksheetPart)wb.GetPartById(sheet.Id)).Worksheet;
+                foreach (Row row in ws.Descendants<Row>())
+                {
+                    string[] valores = new string[3];
+                    for (int i = 0; i < valores.Length; i++)
+                    {
+                        Cell cell = row.Elements<Cell>().FirstOrDefault(c => c.CellReference.Value == RetornaLetra(i) + row.RowIndex.Value);
+                        valores[i] = LimparCaracteres(ValorCelula(wb, cell), "");
+                    }
+                    if (IsNumeric(valores[0]))
+                        _persistencia.ExeculteNoQuerySR("INSERT INTO TEMP (Chave1, Chave2, Chave3) VALUES (?, ?, ?)", valores[0], valores[1], valores[2]);
+                }
+            }
+        }
+
+        private static string ValorCelula(WorkbookPart wb, Cell cell)
+        {
+            if (cell == null || cell.CellValue == null)
+                return cell?.InnerText ?? "";
+            string valor = cell.CellValue.Text;
+            if (cell.DataType != null && cell.DataType.Value == CellValues.SharedString)
+                return wb.SharedStringTablePart.SharedStringTable.ElementAt(int.Parse(valor)).InnerText;
+            return valor;
         }
 
         public DataTable RetornaCritica(DateTime DtDe, DateTime DtAte)

@@ -1,4 +1,5 @@
 using System.Data;
+using PBM;
 using System.Data.OleDb;
 namespace WsPBM.Gerenciadores
 {

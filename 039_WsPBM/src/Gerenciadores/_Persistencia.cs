@@ -1,7 +1,7 @@
 using System.Data;
 using System.Data.OleDb;
 using PBM;
-using PBM._Geral;
+using static PBM._Geral;
 using WsPBM;
 
 namespace WsPBM.Gerenciadores
@@ -55,10 +55,12 @@ namespace WsPBM.Gerenciadores
             R.GravaComando(Statica.CodEmpresa, PBM.Criptografia.EncryptPassword(SqlCom));
         }
 
-        public void ExeculteNoQuerySR(string SqlCom)
+        public void ExeculteNoQuerySR(string SqlCom, params object[] valores)
         {
             connectar();
             commando = new OleDbCommand(SqlCom, cnn);
+            foreach (object valor in valores)
+                commando.Parameters.AddWithValue("?", valor);
             commando.ExecuteNonQuery();
         }
 
