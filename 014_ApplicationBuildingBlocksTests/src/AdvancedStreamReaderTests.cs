@@ -9,7 +9,7 @@ namespace ApplicationBuildingBlocksTests
     [TestClass]
     public class AdvancedStreamReaderTests
     {
-        const string TestFilePath1 = @"C:\Visual Studio Projects\LLAppBB\Tests\Assets\AdvancedStreamReaderSample.log";
+        static readonly string TestFilePath1 = Path.Combine(Path.GetDirectoryName(typeof(AdvancedStreamReaderTests).Assembly.Location), "Assets", "AdvancedStreamReaderSample.log");
         int TestLinesCount => File.ReadAllLines(TestFilePath1).Length;
 
         #region Test Methods
@@ -81,7 +81,7 @@ namespace ApplicationBuildingBlocksTests
                     EndOfLineComment = @"/=",
                 };
 
-                ops.Filters.Add(new StringMatchingConfiguration() { MatchingType = StringMatchingConfiguration.MatchingCondition.Regex, MatchingString = @"^\#.*$" });
+                ops.Filters.Add(new StringMatchingConfiguration() { MatchingType = StringMatchingConfiguration.MatchingCondition.MatchRegularExpression, MatchingString = @"^\#.*$" });
 
                 using (var o = new AdvancedTextReader(fs))
                 {

@@ -165,7 +165,7 @@ namespace AlreLor.InputOutput.ValueExtractors
             {
                 // Trimming runs before the empty checks, so under the default mode a
                 // whitespace-only value counts as empty.
-                extractedString = TrimString(extractedString);
+                if (extractedString != null) extractedString = TrimString(extractedString);
 
                 if (this.Converter == null)
                 {

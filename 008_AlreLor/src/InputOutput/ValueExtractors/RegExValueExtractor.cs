@@ -2,7 +2,7 @@ using System;
 using System.Linq;
 using System.Text.RegularExpressions;
 
-using AlreLor.InputOutput.ValueExtractors.ConvertHelpers;
+using static AlreLor.InputOutput.ValueExtractors.ConvertHelpers;
 using AlreLor.TextUtils;
 
 namespace AlreLor.InputOutput.ValueExtractors

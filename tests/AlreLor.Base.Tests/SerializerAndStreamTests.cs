@@ -1,0 +1,42 @@
+using System;
+using System.IO;
+using System.IO.Compression;
+using System.Text;
+using AlreLor.InputOutput;
+using AlreLor.Utilities;
+using Xunit;
+
+namespace AlreLor.Base.Tests
+{
+    public class SerializerAndStreamTests
+    {
+        public class Inner { public int X { get; set; } }
+        public class Outer
+        {
+            public string Name { get; set; }
+            public int Zero { get; set; }
+            public DateTime When { get; set; }
+            public Inner Child { get; set; }
+        }
+
+        [Fact]
+        public void DumpObject_WritesNonDefaultPropertiesWithNestedKeys()
+        {
+            var o = new Outer { Name = "a;b", When = new DateTime(2024, 1, 2), Child = new Inner { X = 3 } };
+            Assert.Equal("Name=a_b; When=2024-01-02; Child.X=3", GenericObjectSerializer.DumpObjectToParsableString(o));
+        }
+
+        [Fact]
+        public void StreamFactory_ReadsGzipCompressedFile()
+        {
+            string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".log.gz");
+            using (var gz = new GZipStream(File.Create(path), CompressionMode.Compress))
+            {
+                byte[] b = Encoding.UTF8.GetBytes("line 1\nline 2\n");
+                gz.Write(b, 0, b.Length);
+            }
+            Assert.Equal("line 1\nline 2\n", StreamFactory.ReadAllText(path));
+            File.Delete(path);
+        }
+    }
+}
