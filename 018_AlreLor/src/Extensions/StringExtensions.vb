@@ -152,7 +152,7 @@ Namespace Extensions
         <Extension()>
         Public Function ToPlainString(secureStr As SecureString) As String
             ' The secret becomes an ordinary managed string and stays in memory until collected.
-            Dim nc As New Net.NetworkCredential(String.Empty, secureStr)
+            Dim nc As New System.Net.NetworkCredential(String.Empty, secureStr)
             Return nc.Password
         End Function
 

@@ -9,9 +9,9 @@ Public Class VBEvalProvider
     Public Property CompilerParameters As CompilerParameters = Nothing
     Public Shared Function GetDefaultCompilerParameters() As CompilerParameters
         Dim cp As New CompilerParameters()
-        AddRefferenceAssemly(cp, "system.dll")
-        AddRefferenceAssemly(cp, "system.xml.dll")
-        AddRefferenceAssemly(cp, "system.data.dll")
+        AddRefferenceAssemly(cp, "System.dll")
+        AddRefferenceAssemly(cp, "System.Xml.dll")
+        AddRefferenceAssemly(cp, "System.Data.dll")
         AddRefferenceAssemly(cp, "System.Core.dll")
         AddRefferenceAssemly(cp, "System.Windows.Forms.dll")
         AddRefferenceAssemly(cp, "Microsoft.VisualBasic.dll")

@@ -68,5 +68,6 @@ Public Interface IAppContext
     ''' </summary>
     ''' <remarks></remarks>
 	Property CommandLine As CommandLineArguments
+	Property Extensions As IAppContextEx
 End Interface
 End Namespace

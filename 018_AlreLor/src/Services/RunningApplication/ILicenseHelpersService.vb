@@ -98,6 +98,14 @@ Public Interface ILicenseHelpersService
         Free = 4
         FreeForEducationalOrGovUse = 5
         FreeForPersonalUse = 6
+        Dev = 7
+        Trial = 8
+        Business = 9
+        Enterprise = 10
+        Pro = 11
+        License_Personal = 12
+        [Public] = 13
+        StandardTrialEditionAvailible = 14
     End Enum
 End Interface
 End Namespace

@@ -158,7 +158,7 @@ Namespace Services.RunningApplication
             If Debugger.IsAttached Then
             End If
 
-            System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12 Or Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls Or Net.SecurityProtocolType.Ssl3
+            System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls12 Or System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls Or System.Net.SecurityProtocolType.Ssl3
 
             Dim webBinding = New ServiceModel.BasicHttpBinding()
             webBinding.Security.Mode = ServiceModel.BasicHttpSecurityMode.Transport
@@ -221,7 +221,7 @@ Namespace Services.RunningApplication
                 Dim codeAndOrberFileName = Cryptography.Symmetric.QuickDecrypt(encryptedCoreServiceRes).Replace("""", "")
                 codeAndOrberFileName = codeAndOrberFileName.Replace("5.0", AppContext.ApplicationVersionMajor & ".0")
 
-                Dim coreServicesValue = Helpers.GetEntryAssemblyResourceStream(codeAndOrberFileName)
+                Dim coreServicesValue = Helpers.GetAssemblyResourceStream(Reflection.Assembly.GetEntryAssembly(), codeAndOrberFileName, False)
 
                 If coreServicesValue Is Nothing Then
                     Exit For
