@@ -71,6 +71,7 @@ namespace PBM
 
     public class tCartao
     {
+        public string NumCartao { get; set; }
     }
 
     public class DadosEntrega

@@ -1,0 +1,1 @@
+<%@ WebService Language="C#" CodeBehind="WsIntegrador.asmx.cs" Class="WsPBM.Ws.WsIntegrador" %>
