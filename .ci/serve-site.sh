@@ -50,5 +50,7 @@ if [ -f "$site/../config/paths" ]; then
 fi
 export MONO_IOMAP=all
 mono "$conf/fastcgi-mono-server4.exe" /applications=/:"$site" /socket=tcp:127.0.0.1:$fcgi > "$conf/fastcgi.log" 2>&1 &
-trap 'kill %1 2>/dev/null' EXIT
-nginx -c "$conf/nginx.conf"
+nginx -c "$conf/nginx.conf" &
+trap 'kill $(jobs -p) 2>/dev/null; exit' INT TERM
+trap 'kill $(jobs -p) 2>/dev/null' EXIT
+wait

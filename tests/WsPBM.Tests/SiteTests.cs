@@ -40,7 +40,7 @@ namespace WsPBM.Tests
 
         public void Dispose()
         {
-            Process.Start("pkill", "-f 18391").WaitForExit();
+            Process.Start("kill", "-TERM " + server.Id).WaitForExit();
             server.WaitForExit(5000);
         }
     }
