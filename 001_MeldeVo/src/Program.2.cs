@@ -4,6 +4,30 @@ using DevExpress.XtraReports.UI;
 
 namespace MeldeVo
 {
+    static partial class Program
+    {
+        public static string parametro11 = "";
+        public static string parametro12 = "";
+        public static string parametro13 = "";
+        public static string parametro14 = "";
+        public static string parametro15 = "";
+        public static string parametro16 = "";
+        public static string parametro17 = "";
+        public static string parametro18 = "";
+        public static string parametro19 = "";
+        public static string parametro20 = "";
+        public static string parametro21 = "";
+        public static string parametro22 = "";
+        public static string parametro23 = "";
+        public static string parametro24 = "";
+        public static string parametro25 = "";
+        public static string parametro26 = "";
+        public static string parametro27 = "";
+        public static string parametro28 = "";
+        public static string parametro29 = "";
+        public static string parametro30 = "";
+    }
+
     public class Report
     {
         /// <summary>

@@ -8,7 +8,7 @@ namespace MeldeVo
     /// Entry point: args[0] selects the report window ("1", "2" or "3"), args[1] is passed to it,
     /// and args[2] through args[11] fill parametro1..parametro10.
     /// </summary>
-    static class Program
+    static partial class Program
     {
         /// <summary>
         /// Defaults stay "" when fewer arguments are given, so readers of these fields never see

@@ -134,7 +134,7 @@ Public Class CustomDotNetPlugin
 
         'add all assemblies in the Plugins folder
         Try
-            Dim appfolder = Services.RunningApplication.ServiceProviders.Instance.GetProviderOrNull(Of Services.RunningApplication.IAppContext)?.UserDocsFolder
+            Dim appfolder = ServiceProviders.Instance.GetProviderOrNull(Of Services.RunningApplication.IAppContext)?.UserDocsFolder
             If Not String.IsNullOrWhiteSpace(appfolder) Then
                 appfolder = System.IO.Path.Combine(appfolder, "Plugins")
                 Utilities.VBEvalProvider.AddExternalAssembliesFromTheFolder(cp, appfolder)

@@ -59,7 +59,7 @@ Public Class DelimiterInputFormat
             recordOptions = TextRecordConfiguration()
         Else
             recordOptions = New RecordTextReaderOptions
-            recordOptions.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum._Lines
+            recordOptions.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord
         End If
         ' A failing stream is skipped only while the counter stays above zero after
         ' decrementing. With ErrorsToIgonre = 3, the first two failures are skipped and the

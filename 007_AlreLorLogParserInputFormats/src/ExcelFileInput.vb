@@ -4,6 +4,9 @@ Imports AlreLor.LogParser.InputFormats.Helpers
 
 Public Class ExcelFileInput
   Inherits FileToDataTableReaderBaseClass
+  Public Overrides Function GetInputTypeCode() As String
+    Return "Excel"
+  End Function
 
   Sub New()
     MyBase.New()

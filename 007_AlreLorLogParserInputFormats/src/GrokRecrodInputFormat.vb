@@ -70,8 +70,8 @@ Public Class GrokRecrodInputFormat
             ' Default record splitting: a line that matches the line pattern starts a new
             ' record, and the following lines that do not match are appended to it.
             RecordsConf = New RecordTextReaderOptions()
-            RecordsConf.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.Multiline
-            RecordsConf.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.RegularExpressionConfiguration
+            RecordsConf.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.MultiLineRecord
+            RecordsConf.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.MatchRegularExpression
             RecordsConf.RecordHeader.RegExConfiguration = LineRegExConfiguration
         End If
 

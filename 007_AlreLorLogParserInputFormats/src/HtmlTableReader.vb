@@ -11,6 +11,9 @@ Imports AlreLor.ApplicationBuildingBlocks
 <ClassInterface(ClassInterfaceType.AutoDual)>
 Public Class HtmlTableReader
   Inherits FileToDataTableReaderBaseClass
+  Public Overrides Function GetInputTypeCode() As String
+    Return "HtmlTable"
+  End Function
 
   Sub New()
     MyBase.New()

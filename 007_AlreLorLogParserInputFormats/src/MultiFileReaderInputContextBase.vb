@@ -73,7 +73,7 @@ Public MustInherit Class MultiFileReaderInputContextBase
 			' A value is reported only when advanced configuration is on and the header rule is
 			' BeginsWith. Any other header rule reads back as Nothing.
 			If EnableAdvancedRecordConfiguration Then
-				If Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.BeginsWith Then
+				If Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.MatchIfBeginsWith Then
 					Return Me.TextRecordConfiguration.RecordHeader.MatchingString
 				End If
 			End If
@@ -83,21 +83,21 @@ Public MustInherit Class MultiFileReaderInputContextBase
 			' A non-blank value turns on advanced configuration and starts a new multi-line record
 			' at each line that begins with the value.
 			If Not String.IsNullOrWhiteSpace(value) Then
-				Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.BeginsWith
+				Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.MatchIfBeginsWith
 				Me.TextRecordConfiguration.RecordHeader.MatchingString = value
-				Me.TextRecordConfiguration.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.MultiLineRecordBeginsWithRegEx
+				Me.TextRecordConfiguration.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.MultiLineRecord
 				Me.EnableAdvancedRecordConfiguration = True
 			Else
 				' Clearing falls back to one record per line only when the current rule looks like
 				' this shortcut set it (BeginsWith with a non-empty string). Other advanced rules
 				' are left as they are.
 				If Me.EnableAdvancedRecordConfiguration Then
-					If Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.BeginsWith AndAlso
+					If Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.MatchIfBeginsWith AndAlso
 						Me.TextRecordConfiguration.RecordHeader.MatchingString <> "" Then
 
-						Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.Never
+						Me.TextRecordConfiguration.RecordHeader.MatchingType = StringMatchingConfiguration.MatchingCondition.None
 						Me.TextRecordConfiguration.RecordHeader.MatchingString = ""
-						Me.TextRecordConfiguration.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.EachLineIsRecord
+						Me.TextRecordConfiguration.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord
 						Me.EnableAdvancedRecordConfiguration = False
 					End If
 				End If

@@ -15,6 +15,9 @@ Imports System.Windows.Forms
 <System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.AutoDual)>
 Public Class RegexInputFormat
   Implements ILogParserInputContext
+  Public Function GetInputTypeCode() As String Implements ILogParserInputContext.GetInputTypeCode
+    Return "Regex"
+  End Function
 
 
   Private _fields As List(Of Field)
@@ -251,6 +254,9 @@ End Class
 <System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.AutoDual)>
 Public Class TextFileFullInput
   Implements ILogParserInputContext
+  Public Function GetInputTypeCode() As String Implements ILogParserInputContext.GetInputTypeCode
+    Return "TextFileFull"
+  End Function
 
 
   Private _fields As List(Of Field)

@@ -18,6 +18,9 @@ Imports AlreLor.TextUtils
 <ClassInterface(ClassInterfaceType.AutoDual)>
 Public Class RegularExpressionEnhanced
     Implements ILogParserInputContext
+    Public Function GetInputTypeCode() As String Implements ILogParserInputContext.GetInputTypeCode
+        Return "RegExEnhanced"
+    End Function
 
     Private _fields As List(Of Field)
     Private _lineRegex As Regex = Nothing

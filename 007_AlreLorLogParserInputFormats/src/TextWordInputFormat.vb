@@ -59,7 +59,7 @@ Public Class TextWordInputFormat
             options = MyBase.TextRecordConfiguration
         Else
             options = New RecordTextReaderOptions()
-            options.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLine
+            options.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord
         End If
 
         Dim ErrorsToIgnore As Integer = Me.ErrorsToIgonre
@@ -172,7 +172,7 @@ Public Class TextLineInputFormat
             options = MyBase.TextRecordConfiguration
         Else
             options = New RecordTextReaderOptions()
-            options.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLine
+            options.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord
         End If
         Dim ErrorsToIgnore As Integer = Me.ErrorsToIgonre
 
@@ -218,7 +218,7 @@ Public Class TextLineInputFormat
             options = MyBase.TextRecordConfiguration
         Else
             options = New RecordTextReaderOptions()
-            options.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLine
+            options.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord
         End If
         Dim ErrorsToIgnore As Integer = Me.ErrorsToIgonre
 

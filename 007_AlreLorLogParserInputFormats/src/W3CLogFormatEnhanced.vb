@@ -28,7 +28,7 @@ Partial Public Class W3CLogFormatEnhanced
         If EnableAdvancedRecordConfiguration Then
             cfg = TextRecordConfiguration
         Else
-            cfg = New RecordTextReaderOptions() With {.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.Stream}
+            cfg = New RecordTextReaderOptions() With {.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord}
         End If
 
         ' Budget of failing files for this pass. Each exception decrements it and rethrows at

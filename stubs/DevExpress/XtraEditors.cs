@@ -1,0 +1,362 @@
+// Stand-in for DevExpress.XtraEditors (forms, buttons, labels, panels, editors, XtraMessageBox):
+// each control derives from the nearest Windows Forms control; editors host a plain WinForms control.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+using DevExpress.LookAndFeel;
+using DevExpress.Utils;
+using DevExpress.XtraEditors.Controls;
+using DevExpress.XtraEditors.Repository;
+
+namespace DevExpress.XtraEditors
+{
+    public enum ImageLocation { Default, TopCenter, TopLeft, TopRight, MiddleCenter, MiddleLeft, MiddleRight, BottomCenter, BottomLeft, BottomRight }
+    public enum ImageAlignToText { None, LeftTop, LeftCenter, LeftBottom, RightTop, RightCenter, RightBottom, TopLeft, TopCenter, TopRight, BottomLeft, BottomCenter, BottomRight }
+    public enum LabelAutoSizeMode { Default, None, Horizontal, Vertical }
+    public enum SplitFixedPanel { None, Panel1, Panel2 }
+    public enum SplitPanelVisibility { Both, Panel1, Panel2 }
+    public enum ScrollUIMode { Default, Desktop, Touch, Fluent }
+    public enum ColumnFilterPopupMode { Default, Classic, Excel }
+    public enum FilterEditorViewMode { Visual, Text, VisualAndText, TextAndVisual }
+    public enum FindMode { Default, Always, FindClick }
+    public enum FindPanelBehavior { Default, Filter, Search }
+    public enum NavigatorButtonType { Custom, First, PrevPage, Prev, Next, NextPage, Last, Append, Remove, Edit, EndEdit, CancelEdit }
+    public enum NavigatorButtonsTextLocation { None, Begin, Center, End }
+
+    public partial class XtraForm : Form
+    {
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+        public FormIconOptions IconOptions { get; } = new FormIconOptions();
+        public DefaultBoolean AllowFormGlass { get; set; }
+        public DefaultBoolean AllowMdiBar { get; set; }
+        public bool AllowHtmlText { get; set; }
+        public FormShowMode ShowMode { get; set; }
+    }
+    public enum FormShowMode { Default, AfterInitialization }
+
+    public partial class FormIconOptions
+    {
+        public Icon Icon { get; set; }
+        public Image Image { get; set; }
+        public DevExpress.Utils.Svg.SvgImage SvgImage { get; set; }
+        public bool ShowIcon { get; set; } = true;
+    }
+
+    public partial class XtraBaseForm : XtraForm { }
+
+    public partial class XtraUserControl : UserControl
+    {
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+    }
+
+    public partial class BaseStyleControl : Control
+    {
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+    }
+
+    public partial class XtraScrollableControl : Panel
+    {
+        public XtraScrollableControl() { AutoScroll = true; }
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+    }
+
+    public partial class ImageOptions
+    {
+        public Image Image { get; set; }
+        public int ImageIndex { get; set; } = -1;
+        public object Images { get; set; }
+        public DevExpress.Utils.Svg.SvgImage SvgImage { get; set; }
+        public Size SvgImageSize { get; set; }
+        public SvgImageColorizationMode SvgImageColorizationMode { get; set; }
+        public DefaultBoolean AllowGlyphSkinning { get; set; }
+    }
+
+    public partial class SimpleButtonImageOptions : ImageOptions
+    {
+        public ImageLocation Location { get; set; }
+        public ImageAlignToText ImageToTextAlignment { get; set; }
+        public int ImageToTextIndent { get; set; }
+        public ImageList ImageList { get; set; }
+    }
+
+    public partial class SimpleButton : Button
+    {
+        public SimpleButtonImageOptions ImageOptions { get; } = new SimpleButtonImageOptions();
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public AppearanceObject AppearanceHovered { get; } = new AppearanceObject();
+        public AppearanceObject AppearancePressed { get; } = new AppearanceObject();
+        public AppearanceObject AppearanceDisabled { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+        public BorderStyles ButtonStyle { get; set; }
+        public DefaultBoolean ShowFocusRectangle { get; set; }
+        public DefaultBoolean AllowHtmlDraw { get; set; }
+        public ImageLocation ImageLocation { get; set; }
+        public string ToolTip { get; set; }
+        public ToolTipIconType ToolTipIconType { get; set; }
+        public string ToolTipTitle { get; set; }
+        public SuperToolTip SuperTip { get; set; }
+        public bool AllowFocus { get; set; } = true;
+        public bool AutoWidthInLayoutControl { get; set; }
+        public PaintStyles PaintStyle { get; set; }
+        public Size CalcBestSize() { return GetPreferredSize(Size.Empty); }
+        protected override void OnCreateControl()
+        {
+            base.OnCreateControl();
+            if (Image == null && ImageOptions.Image != null) { Image = ImageOptions.Image; TextImageRelation = TextImageRelation.ImageBeforeText; }
+        }
+    }
+    public enum PaintStyles { Default, Light }
+
+    public partial class DropDownButton : SimpleButton
+    {
+        public object DropDownControl { get; set; }
+        public bool ActAsDropDown { get; set; }
+        public DropDownArrowStyle DropDownArrowStyle { get; set; }
+        public event EventHandler ArrowButtonClick;
+    }
+    public enum DropDownArrowStyle { Default, Hide, Show, SplitButton }
+
+    public partial class LabelControl : Label
+    {
+        public LabelControl() { AutoSize = true; }
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public AppearanceObject AppearanceHovered { get; } = new AppearanceObject();
+        public LabelAutoSizeMode AutoSizeMode { get; set; }
+        public bool AllowHtmlString { get; set; }
+        public bool LineVisible { get; set; }
+        public LabelLineOrientation LineOrientation { get; set; }
+        public bool ShowLineShadow { get; set; }
+        public string ToolTip { get; set; }
+        public SuperToolTip SuperTip { get; set; }
+        public ImageOptions ImageOptions { get; } = new ImageOptions();
+        public ImageAlignToText ImageAlignToText { get; set; }
+        public event HyperlinkClickEventHandler HyperlinkClick;
+    }
+    public enum LabelLineOrientation { Default, Horizontal, Vertical }
+    public delegate void HyperlinkClickEventHandler(object sender, HyperlinkClickEventArgs e);
+
+    public partial class HyperlinkLabelControl : LabelControl
+    {
+        public HyperlinkLabelControl() { ForeColor = Color.Blue; Cursor = Cursors.Hand; }
+    }
+
+    public partial class GroupControl : GroupBox
+    {
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public AppearanceObject AppearanceCaption { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+        public bool ShowCaption { get; set; } = true;
+        public BorderStyles GroupStyle { get; set; }
+        public ImageOptions CaptionImageOptions { get; } = new ImageOptions();
+        public Locations CaptionLocation { get; set; }
+    }
+
+    public partial class PanelControl : Panel
+    {
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+        public new BorderStyles BorderStyle { get; set; }
+    }
+
+    public partial class SplitGroupPanel : Panel
+    {
+        public bool ShowCaption { get; set; }
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+    }
+
+    public partial class SplitContainerControl : SplitContainer
+    {
+        public new SplitFixedPanel FixedPanel { get { return (SplitFixedPanel)(int)base.FixedPanel; } set { base.FixedPanel = (System.Windows.Forms.FixedPanel)(int)value; } }
+        public bool Horizontal { get { return Orientation == Orientation.Vertical; } set { Orientation = value ? Orientation.Vertical : Orientation.Horizontal; } }
+        public int SplitterPosition { get { return SplitterDistance; } set { if (value > 0) try { SplitterDistance = value; } catch (Exception) { } } }
+        public SplitPanelVisibility PanelVisibility
+        {
+            get { return Panel1Collapsed ? SplitPanelVisibility.Panel2 : Panel2Collapsed ? SplitPanelVisibility.Panel1 : SplitPanelVisibility.Both; }
+            set { Panel1Collapsed = value == SplitPanelVisibility.Panel2; Panel2Collapsed = value == SplitPanelVisibility.Panel1; }
+        }
+        public bool Collapsed { get; set; }
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+    }
+
+    public partial class SplitterControl : Splitter
+    {
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+    }
+
+    public partial class BaseListBoxControl : ListBox
+    {
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+        public ToolTipIconType ToolTipIconType { get; set; }
+        public int ItemCount { get { return Items.Count; } }
+        public new BorderStyles BorderStyle { get; set; }
+        public bool HotTrackItems { get; set; }
+    }
+
+    public partial class ListBoxControl : BaseListBoxControl { }
+
+    public partial class CheckedListBoxControl : CheckedListBox
+    {
+        public AppearanceObject Appearance { get; } = new AppearanceObject();
+        public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
+        public int ItemCount { get { return Items.Count; } }
+        public new BorderStyles BorderStyle { get; set; }
+        public bool HotTrackItems { get; set; }
+        public ToolTipIconType ToolTipIconType { get; set; }
+        public object GetItemValue(int index) { var i = Items[index]; return i is CheckedListBoxItem c ? c.Value : i; }
+        public string GetItemText(int index) { return Items[index]?.ToString(); }
+        public new CheckState GetItemCheckState(int index) { return base.GetItemCheckState(index); }
+        public new void SetItemChecked(int index, bool value) { base.SetItemChecked(index, value); }
+        public void CheckAll() { for (int i = 0; i < Items.Count; i++) SetItemChecked(i, true); }
+        public void UnCheckAll() { for (int i = 0; i < Items.Count; i++) SetItemChecked(i, false); }
+    }
+
+    public partial class XtraMessageShowingArgs : EventArgs
+    {
+        public XtraMessageShowingArgs(Form form) { Form = form; }
+        public Form Form { get; }
+        public XtraMessageBoxForm MessageBoxForm { get { return Form as XtraMessageBoxForm; } }
+    }
+    public delegate void XtraMessageShowingEventHandler(object sender, XtraMessageShowingArgs e);
+
+    public partial class XtraMessageBoxPossibilities
+    {
+        public bool IgnoreAutoTextWrap { get; set; }
+    }
+
+    public partial class XtraMessageBoxArgs
+    {
+        public XtraMessageBoxArgs() { }
+        public XtraMessageBoxArgs(IWin32Window owner, string text, string caption) { Owner = owner; Text = text; Caption = caption; }
+        public IWin32Window Owner { get; set; }
+        public string Text { get; set; }
+        public string Caption { get; set; }
+        public Icon Icon { get; set; }
+        public DialogResult[] Buttons { get; set; } = new[] { DialogResult.OK };
+        public int DefaultButtonIndex { get; set; }
+        public DefaultBoolean AllowHtmlText { get; set; }
+        public XtraMessageBoxPossibilities Possibilities { get; } = new XtraMessageBoxPossibilities();
+        public event XtraMessageShowingEventHandler Showing;
+        internal void RaiseShowing(Form f) { Showing?.Invoke(this, new XtraMessageShowingArgs(f)); }
+    }
+
+    /// <summary>Plain message form: the text and one SimpleButton per dialog result.</summary>
+    public partial class XtraMessageBoxForm : XtraBaseForm
+    {
+        public XtraMessageBoxForm() { }
+        public XtraMessageBoxForm(XtraMessageBoxArgs args)
+        {
+            Text = args.Caption; FormBorderStyle = FormBorderStyle.FixedDialog; MinimizeBox = MaximizeBox = false;
+            StartPosition = FormStartPosition.CenterParent; ClientSize = new Size(420, 150);
+            if (args.Icon != null) Icon = args.Icon;
+            var label = new Label { Text = args.Text, Location = new Point(12, 12), Size = new Size(396, 90), Anchor = AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right | AnchorStyles.Bottom };
+            Controls.Add(label);
+            int x = ClientSize.Width - 12;
+            for (int i = args.Buttons.Length - 1; i >= 0; i--)
+            {
+                var b = new SimpleButton { Text = args.Buttons[i].ToString(), DialogResult = args.Buttons[i], Size = new Size(80, 26) };
+                x -= b.Width + 6;
+                b.Location = new Point(x, ClientSize.Height - 38);
+                Controls.Add(b);
+                if (i == args.DefaultButtonIndex) AcceptButton = b;
+            }
+        }
+    }
+
+    public static partial class XtraMessageBox
+    {
+        public static bool SmartTextWrap { get; set; }
+        public static DefaultBoolean AllowHtmlText { get; set; }
+        public static DialogResult Show(string text) { return MessageBox.Show(text); }
+        public static DialogResult Show(string text, string caption) { return MessageBox.Show(text, caption); }
+        public static DialogResult Show(IWin32Window owner, string text) { return MessageBox.Show(owner, text); }
+        public static DialogResult Show(IWin32Window owner, string text, string caption) { return MessageBox.Show(owner, text, caption); }
+        public static DialogResult Show(string text, string caption, MessageBoxButtons buttons) { return MessageBox.Show(text, caption, buttons); }
+        public static DialogResult Show(IWin32Window owner, string text, string caption, MessageBoxButtons buttons) { return MessageBox.Show(owner, text, caption, buttons); }
+        public static DialogResult Show(string text, string caption, MessageBoxButtons buttons, MessageBoxIcon icon) { return MessageBox.Show(text, caption, buttons, icon); }
+        public static DialogResult Show(IWin32Window owner, string text, string caption, MessageBoxButtons buttons, MessageBoxIcon icon) { return MessageBox.Show(owner, text, caption, buttons, icon); }
+        public static DialogResult Show(string text, string caption, MessageBoxButtons buttons, MessageBoxIcon icon, MessageBoxDefaultButton defaultButton) { return MessageBox.Show(text, caption, buttons, icon, defaultButton); }
+        public static DialogResult Show(IWin32Window owner, string text, string caption, MessageBoxButtons buttons, MessageBoxIcon icon, MessageBoxDefaultButton defaultButton) { return MessageBox.Show(owner, text, caption, buttons, icon, defaultButton); }
+        public static DialogResult Show(UserLookAndFeel lookAndFeel, string text, string caption, MessageBoxButtons buttons, MessageBoxIcon icon) { return MessageBox.Show(text, caption, buttons, icon); }
+        public static DialogResult Show(UserLookAndFeel lookAndFeel, IWin32Window owner, string text, string caption, MessageBoxButtons buttons, MessageBoxIcon icon) { return MessageBox.Show(owner, text, caption, buttons, icon); }
+        public static DialogResult Show(XtraMessageBoxArgs args)
+        {
+            using (var f = new XtraMessageBoxForm(args))
+            {
+                args.RaiseShowing(f);
+                return f.ShowDialog(args.Owner);
+            }
+        }
+    }
+
+    public static partial class WindowsFormsSettings
+    {
+        public static DefaultBoolean AllowAutoScale { get; set; }
+        public static DefaultBoolean AllowDefaultSvgImages { get; set; }
+        public static DefaultBoolean AllowDpiScale { get; set; }
+        public static ColumnFilterPopupMode ColumnFilterPopupMode { get; set; }
+        public static DefaultBoolean DefaultAllowHtmlDraw { get; set; }
+        public static Font DefaultFont { get; set; } = Control.DefaultFont;
+        public static Font DefaultMenuFont { get; set; } = Control.DefaultFont;
+        public static bool ForceDirectXPaint() { return false; }
+        public static DevExpress.XtraEditors.Controls.PopupMenuStyle PopupMenuStyle { get; set; }
+        public static ScrollUIMode ScrollUIMode { get; set; }
+        public static TouchUIMode TouchUIMode { get; set; }
+        public static DefaultBoolean UseAdvancedFilterEditorControl { get; set; }
+        public static void SetDPIAware() { }
+        public static void LoadApplicationSettings() { }
+        public static void EnableFormSkins() { }
+    }
+
+    public partial class NavigatorCustomButton
+    {
+        public NavigatorCustomButton() { }
+        public NavigatorCustomButton(int imageIndex, string hint) { ImageIndex = imageIndex; Hint = hint; }
+        public int ImageIndex { get; set; } = -1;
+        public string Hint { get; set; }
+        public object Tag { get; set; }
+        public bool Enabled { get; set; } = true;
+        public bool Visible { get; set; } = true;
+    }
+
+    public partial class NavigatorButtonClickEventArgs : EventArgs
+    {
+        public NavigatorButtonClickEventArgs(NavigatorButtonBase button) { Button = button; }
+        public NavigatorButtonBase Button { get; }
+        public bool Handled { get; set; }
+    }
+    public delegate void NavigatorButtonClickEventHandler(object sender, NavigatorButtonClickEventArgs e);
+
+    public partial class NavigatorButtonBase
+    {
+        public NavigatorButtonType ButtonType { get; set; }
+        public object Tag { get; set; }
+        public bool Enabled { get; set; } = true;
+        public bool Visible { get; set; } = true;
+    }
+
+    public partial class NavigatorButtonsBase
+    {
+        public ImageList ImageList { get; set; }
+        public List<NavigatorCustomButton> CustomButtons { get; } = new List<NavigatorCustomButton>();
+        public NavigatorButtonBase Remove { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Remove };
+        public NavigatorButtonBase Append { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Append };
+        public NavigatorButtonBase Edit { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Edit };
+        public NavigatorButtonBase EndEdit { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.EndEdit };
+        public NavigatorButtonBase CancelEdit { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.CancelEdit };
+    }
+
+    public partial class ControlNavigator : Control
+    {
+        public NavigatorButtonsBase Buttons { get; } = new NavigatorButtonsBase();
+        public NavigatorButtonsTextLocation TextLocation { get; set; }
+        public event NavigatorButtonClickEventHandler ButtonClick;
+    }
+}

@@ -1,0 +1,124 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Threading.Tasks;
+using System.Windows.Forms;
+using FormModeler_Dotnet;
+using FormModeler_Dotnet.Control.Common;
+using Xunit;
+
+public class DotNetFormTests
+{
+    // Waits on another thread for the dialog to show, then clicks one of its buttons on the dialog's own thread.
+    static Task<Form> ClickWhenShown(Func<Form> find, string button)
+    {
+        return Task.Run(() =>
+        {
+            Form f = null;
+            for (int i = 0; i < 200 && !((f = find()) != null && f.IsHandleCreated && f.Visible); i++) Thread.Sleep(50);
+            Thread.Sleep(200);
+            f.Invoke((Action)(() => ((Button)f.Controls.Find(button, true)[0]).PerformClick()));
+            return f;
+        });
+    }
+
+    static Form Open(string name) => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Name == name);
+
+    [Fact]
+    public void SettingForm_Ok_ReturnsAndSavesSettings()
+    {
+        ClickWhenShown(() => SettingForm.form, "Ok_btn");
+        string result = DotNetForm.ShowSettingForm(0);
+        Assert.Matches(@"^\d+!br!\d+!br!\d+$", result);
+        Assert.StartsWith(result + "!br!", DotNetForm.GetSettings());
+    }
+
+    [Fact]
+    public void SettingForm_Trial_LocksDefaults()
+    {
+        var shown = ClickWhenShown(() => SettingForm.form, "Ok_btn");
+        Assert.EndsWith("!br!8!br!2", DotNetForm.ShowSettingForm(1));
+        Assert.False(shown.Result.Controls.Find("cb_eurosize_width", true)[0].Enabled);
+    }
+
+    [Fact]
+    public void EuroSelect_Ok_ReturnsSize()
+    {
+        ClickWhenShown(() => EUROSelectForm.form, "OK_btn");
+        Assert.Equal("W600*H1200", DotNetForm.ShowEUROSelectForm());
+    }
+
+    [Fact]
+    public void PatternSetting_Cancel_ReturnsNull()
+    {
+        ClickWhenShown(() => PatternSettingForm.form, "Cancel_btn");
+        Assert.Equal("null", DotNetForm.ShowPatternSettingForm());
+    }
+
+    [Fact]
+    public void EditCorner_Next_ReturnsSize()
+    {
+        ClickWhenShown(() => EditCorner.form, "Ignore_btn");
+        Assert.Equal("cornernext,100", DotNetForm.ShowEditCorner(0, "100"));
+    }
+
+    [Fact]
+    public void EditCorner_PointSelect_ReturnsNoSize()
+    {
+        ClickWhenShown(() => EditCorner.form, "Abort_btn");
+        Assert.Equal("pointselect", DotNetForm.ShowEditCorner(1, "100"));
+    }
+
+    [Fact]
+    public void EditFormwork_Ok_ReturnsSize()
+    {
+        ClickWhenShown(() => EditFormwork.form, "OK_btn");
+        Assert.Equal("formworkedit,600", DotNetForm.ShowEditFormwork(0, "600"));
+    }
+
+    [Fact]
+    public void ExcelForm_ShowsJsonAndExportsCsv()
+    {
+        string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "fmexport" + Guid.NewGuid().ToString("N"))).FullName;
+        DotNetForm.SetPluginPath(dir);
+        DotNetForm.ShowExcelForm("{\"EURO\":{\"1200\":{\"W600*H1200\":4}}}");
+        ClickWhenShown(() => Open("ExportDataForm"), "Export_btn");
+        string csv = Path.Combine(dir, "ExportData.csv");
+        for (int i = 0; i < 200 && !File.Exists(csv); i++) Thread.Sleep(50);
+        Open("ExportDataForm").Invoke((Action)(() => Open("ExportDataForm").Close()));
+        Assert.Equal("\"EURO.1200.W600*H1200\",4", File.ReadAllText(csv).Trim());
+    }
+
+    [Fact]
+    public void Loading_ShowsProgressAndContext()
+    {
+        DotNetForm.ShowLoading();
+        DotNetForm.SetMaximum(10);
+        DotNetForm.StateLoading(3, "step");
+        var splash = Application.OpenForms.OfType<SplashScreen1>().First();
+        Assert.Equal(3, splash.Controls.OfType<ProgressBar>().First().Value);
+        Assert.Equal("step", splash.Controls.OfType<Label>().First().Text);
+        DotNetForm.HideLoading();
+    }
+
+    [Fact]
+    public void UserInfo_SavedEncryptedAndReadBack()
+    {
+        string dir = Path.Combine(Path.GetTempPath(), "fmuser" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(Path.Combine(dir, "dll"));
+        DotNetForm.SetPluginPath(dir);
+        Assert.Null(DotNetForm.GetUserInfo());
+        DotNetForm.SaveUserInfo("user!br!serial");
+        Assert.DoesNotContain("user", File.ReadAllText(Path.Combine(dir, "dll", "dllinfo.txt")));
+        Assert.Equal("user!br!serial", DotNetForm.GetUserInfo());
+    }
+
+    [Fact]
+    public void DeviceKey_IsStableHex()
+    {
+        string key = DotNetForm.GetDeviceKey();
+        Assert.Matches("^[0-9A-F]{32}$", key);
+        Assert.Equal(key, DotNetForm.GetDeviceKey());
+    }
+}
