@@ -20,10 +20,8 @@ namespace WsPBM.Gerenciadores
 
     public class ConexaoLoja
     {
-        [XmlAttribute]
         public int Loja { get; set; }
 
-        [XmlAttribute]
-        public string Servidor { get; set; }
+        public string UrlConexao { get; set; }
     }
 }
