@@ -413,3 +413,82 @@ namespace DevExpress.DashboardWin.Bars
     public partial class RangeStackedBarSeriesGalleryItem : DevExpress.XtraBars.Ribbon.GalleryItem { }
     public partial class RangeStackedLineSeriesGalleryItem : DevExpress.XtraBars.Ribbon.GalleryItem { }
 }
+
+// Ribbon pages, groups, categories and controllers that frmDashboardEdit's designer files set but whose
+// field declarations are not in the tree (type named after the field, without its number).
+namespace DevExpress.DashboardWin.Bars
+{
+    public partial class BoundImageToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class BubbleMapToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class CardsToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class ChartLayoutPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ChartLegendPositionPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ChartStylePageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ChartToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class ChoroplethMapToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class ColoringOptionsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class CommonRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ContentArrangementRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class DashboardDesignRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class DataSourceFilteringRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class DataSourceRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class DataSourceRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class DateFilterInteractivityRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class DateFilterLayoutRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class DateFilterToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class ExtractSourceRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class FederationDataSourceQueryRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class FilterElementItemOptionsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class FilterElementToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class FilterElementTypeRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class GaugeStyleRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class GaugesLabelsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class GaugesToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class GeoPointMapClusterizationRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class GeoPointMapToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class GridColumnWidthModeRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class GroupOperationRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class GroupToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class ImageAlignmentRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ImageOpenRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ImageSizeModeRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ImageToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class ItemOperationRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class MapLegendPositionPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class MapNavigationPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class MapShapeLabelsAttributePageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class MapShapefileRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class PieLabelsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class PieMapOptionsPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class PieMapToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class PieStyleRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class PiesToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class RangeFilterInteractivityRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class RangeFilterSeriesTypeRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class RangeFilterToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class ScatterChartLayoutPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ScatterChartLegendPositionPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ScatterChartPointLabelPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ScatterChartToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class SkinPaletteGalleryRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class SkinsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class SqlDataSourceQueryRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TabContainerOperationRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TabContainerReorderTabsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TabContainerToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class TabPageLayoutRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TabPageOperationRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TabPageToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class TargetDimensionsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TextBoxEditingRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TextBoxEditorBarController : DashboardBarController { public object Designer { get; set; } }
+    public partial class TextBoxEditorRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class TextBoxToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class TreeViewLayoutRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TreeViewOptionsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TreemapGroupLabelsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TreemapLayoutRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TreemapTileLabelsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TreemapToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
+    public partial class WeightedLegendPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+}

@@ -14,8 +14,6 @@ namespace DevExpress.DashboardCommon
     {
         public string Text { get; set; }
         public bool Visible { get; set; } = true;
-        public bool ShowMasterFilterState { get; set; }
-        public bool IncludeMasterFilter { get; set; }
     }
 
     public interface IDashboardDataSource
@@ -25,6 +23,12 @@ namespace DevExpress.DashboardCommon
     }
 
     public partial class DataSourceCollection : List<IDashboardDataSource> { }
+
+    /// <summary>Rows behind a dashboard item: the stand-in has none.</summary>
+    public partial class DashboardUnderlyingDataSet : List<object>
+    {
+        public int RowCount { get { return Count; } }
+    }
 
     public partial class DashboardItem
     {
@@ -42,10 +46,8 @@ namespace DevExpress.DashboardCommon
         public object Layout { get; set; }
         public void LoadFromXml(string fileName) { xml = File.ReadAllText(fileName); }
         public void LoadFromXml(Stream stream) { xml = new StreamReader(stream).ReadToEnd(); }
-        public void LoadFromXDocument(System.Xml.Linq.XDocument document) { xml = document.ToString(); }
         public void SaveToXml(string fileName) { File.WriteAllText(fileName, xml ?? "<Dashboard />"); }
         public void SaveToXml(Stream stream) { var w = new StreamWriter(stream); w.Write(xml ?? "<Dashboard />"); w.Flush(); }
-        public System.Xml.Linq.XDocument SaveToXDocument() { return System.Xml.Linq.XDocument.Parse(xml ?? "<Dashboard />"); }
         public void BeginUpdate() { }
         public void EndUpdate() { }
     }
@@ -67,9 +69,21 @@ namespace DevExpress.DashboardCommon
     public delegate void DashboardConnectionErrorEventHandler(object sender, DashboardConnectionErrorEventArgs e);
 }
 
+namespace DevExpress.DataAccess
+{
+    public enum DocumentLoadingBehavior { Prompt, LoadAsIs, LoadSafely }
+}
+
 namespace DevExpress.DashboardWin
 {
     using DevExpress.DashboardCommon;
+
+    public enum DashboardArea { DashboardItem, DashboardItemCaption, DashboardItemData, DashboardTitle }
+
+    public partial class DataSourceOptionsContainer
+    {
+        public DevExpress.DataAccess.DocumentLoadingBehavior ObjectDataSourceLoadingBehavior { get; set; }
+    }
 
     public partial class DashboardItemControlEventArgs : EventArgs
     {
@@ -79,12 +93,20 @@ namespace DevExpress.DashboardWin
     }
     public delegate void DashboardItemControlCreatedEventHandler(object sender, DashboardItemControlEventArgs e);
 
+    public partial class DataLoadingEventArgs : EventArgs
+    {
+        public string DataSourceName { get; set; }
+        public object Data { get; set; }
+    }
+    public delegate void DataLoadingEventHandler(object sender, DataLoadingEventArgs e);
+
     public partial class DashboardPopupMenuShowingEventArgs : EventArgs
     {
+        public DashboardUnderlyingDataSet GetUnderlyingData() { return new DashboardUnderlyingDataSet(); }
         public string DashboardItemName { get; set; }
         public DevExpress.XtraBars.PopupMenu Menu { get; set; }
         public bool Allow { get; set; } = true;
-        public object DashboardArea { get; set; }
+        public DashboardArea DashboardArea { get; set; }
     }
     public delegate void DashboardPopupMenuShowingEventHandler(object sender, DashboardPopupMenuShowingEventArgs e);
 
@@ -97,15 +119,13 @@ namespace DevExpress.DashboardWin
         public void BeginInit() { }
         public void EndInit() { }
         public Dashboard Dashboard { get { return dashboard; } set { dashboard = value; Text = value?.Title.Text; Invalidate(); DashboardChanged?.Invoke(this, EventArgs.Empty); } }
-        public string DashboardSource { get; set; }
+        public DataSourceOptionsContainer DataSourceOptions { get; } = new DataSourceOptionsContainer();
         public bool AllowPrintDashboardItems { get; set; }
-        public bool UseNeutralFilterMode { get; set; }
-        public bool AsyncMode { get; set; }
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
         public Dashboard CreateCopy(Dashboard source) { var d = new Dashboard(); if (source != null) { d.Title.Text = source.Title.Text; d.DataSources.AddRange(source.DataSources); } return d; }
+        public DashboardUnderlyingDataSet GetUnderlyingData(string dashboardItemName) { return new DashboardUnderlyingDataSet(); }
         public void ReloadData() { }
         public void ReloadData(bool suppressWaitForm) { }
-        public void LoadDashboard(string fileName) { var d = new Dashboard(); d.LoadFromXml(fileName); Dashboard = d; }
         public void ExportToImage(string fileName) { using (var bmp = DrawPlain()) bmp.Save(fileName); }
         public void ExportToImage(Stream stream) { using (var bmp = DrawPlain()) bmp.Save(stream, System.Drawing.Imaging.ImageFormat.Png); }
         public void ExportToImage(Stream stream, object options) { ExportToImage(stream); }
@@ -121,26 +141,19 @@ namespace DevExpress.DashboardWin
             if (dashboard?.Title.Text != null) TextRenderer.DrawText(e.Graphics, dashboard.Title.Text, Font, new Point(4, 4), ForeColor);
         }
         public event DashboardItemControlCreatedEventHandler DashboardItemControlCreated;
-        public event DashboardItemControlCreatedEventHandler DashboardItemControlUpdated;
         public event DashboardPopupMenuShowingEventHandler PopupMenuShowing;
         public event DashboardConfigureDataConnectionEventHandler ConfigureDataConnection;
         public event DashboardConnectionErrorEventHandler ConnectionError;
         public event EventHandler DashboardChanged;
-        public event EventHandler DashboardLoaded;
+        public event DataLoadingEventHandler DataLoading;
     }
 
     public partial class DashboardDesigner : DashboardViewer
     {
         public DashboardDesigner() { }
-        public bool IsDashboardModified { get; set; }
         public object MenuManager { get; set; }
         public void CreateRibbon() { }
-        public void CreateBars() { }
-        public void NewDashboard() { Dashboard = new Dashboard(); }
         public void SaveDashboard(string fileName) { Dashboard?.SaveToXml(fileName); }
-        public void ShowDataSourceWizard() { }
-        public event EventHandler DashboardSaved;
-        public event CancelEventHandler DashboardClosing;
     }
 }
 

@@ -210,3 +210,14 @@ namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         public event NavigationBarsCancelEventHandler NavigationBarsShowing;
     }
 }
+
+namespace DevExpress.Utils
+{
+    public enum EditorShowMode { Default, MouseDown, MouseUp, Click, MouseDownFocused }
+    public partial class DXMouseEventArgs : MouseEventArgs
+    {
+        public DXMouseEventArgs(MouseButtons button, int clicks, int x, int y, int delta) : base(button, clicks, x, y, delta) { }
+        public bool Handled { get; set; }
+        public static DXMouseEventArgs GetMouseArgs(MouseEventArgs e) { return e as DXMouseEventArgs ?? new DXMouseEventArgs(e.Button, e.Clicks, e.X, e.Y, e.Delta); }
+    }
+}

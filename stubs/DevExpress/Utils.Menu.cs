@@ -14,13 +14,11 @@ namespace DevExpress.Utils.Menu
         public string Caption { get; set; }
         public object Tag { get; set; }
         public Image Image { get; set; }
-        public Image ImageDisabled { get; set; }
         public Svg.SvgImage SvgImage { get; set; }
         public bool BeginGroup { get; set; }
         public bool Enabled { get; set; } = true;
         public bool Visible { get; set; } = true;
         public event EventHandler Click;
-        public void GenerateClickEvent() { Click?.Invoke(this, EventArgs.Empty); }
     }
 
     public partial class DXMenuCheckItem : DXMenuItem

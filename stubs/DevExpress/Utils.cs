@@ -57,8 +57,10 @@ namespace DevExpress.Utils
 
     public partial class SerializableAppearanceObject : AppearanceObject { }
 
-    public partial class ImageCollection : Component
+    public partial class ImageCollection : Component, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public ImageCollection() { }
         public ImageCollection(IContainer container) { container?.Add(this); }
         public ImageList.ImageCollection Images { get { return list.Images; } }
@@ -74,8 +76,10 @@ namespace DevExpress.Utils
         public ImageCollectionStreamer(ImageCollection owner) { }
     }
 
-    public partial class SvgImageCollection : Component
+    public partial class SvgImageCollection : Component, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         readonly Dictionary<string, Svg.SvgImage> images = new Dictionary<string, Svg.SvgImage>();
         public SvgImageCollection() { }
         public SvgImageCollection(IContainer container) { container?.Add(this); }
@@ -98,7 +102,6 @@ namespace DevExpress.Utils
     public partial class ToolTipControllerGetActiveObjectInfoEventArgs : EventArgs
     {
         public Control SelectedControl { get; set; }
-        public Point ControlMousePosition { get; set; }
         public object Info { get; set; }
     }
     public delegate void ToolTipControllerGetActiveObjectInfoEventHandler(object sender, ToolTipControllerGetActiveObjectInfoEventArgs e);
@@ -107,7 +110,6 @@ namespace DevExpress.Utils
     {
         public ToolTipController() { }
         public ToolTipController(IContainer container) { container?.Add(this); }
-        public static ToolTipController DefaultController { get; } = new ToolTipController();
         public event ToolTipControllerGetActiveObjectInfoEventHandler GetActiveObjectInfo;
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public ToolTipType ToolTipType { get; set; }
@@ -127,7 +129,6 @@ namespace DevExpress.Utils
     {
         public string Text { get; set; }
         public string Link { get; set; }
-        public MouseEventArgs MouseArgs { get; set; }
     }
 
     public partial class CheckContextButton
@@ -151,7 +152,6 @@ namespace DevExpress.Utils.Svg
     {
         public static SvgImage FromStream(System.IO.Stream stream) { return new SvgImage(); }
         public static SvgImage FromFile(string path) { return new SvgImage(); }
-        public static SvgImage FromResources(string name, System.Reflection.Assembly asm) { return new SvgImage(); }
         public double Width { get; set; }
         public double Height { get; set; }
     }
@@ -184,4 +184,19 @@ namespace DevExpress.Utils.Design
     public enum ImageSize { Size16x16, Size32x32 }
     public enum ImageType { Colored, GrayScaled, Svg }
     public interface ISvgPaletteProvider { }
+}
+
+namespace DevExpress.Utils.Frames
+{
+    /// <summary>Plain note panel: a label that shows its text, limited by MaxRows only in name.</summary>
+    public partial class NotePanel : Label
+    {
+        public int MaxRows { get; set; }
+    }
+    public partial class NotePanel8_1 : NotePanel { }
+}
+
+namespace DevExpress.Utils.Animation
+{
+    public partial class PushTransition { }
 }

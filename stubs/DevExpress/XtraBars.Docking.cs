@@ -16,15 +16,12 @@ namespace DevExpress.XtraBars.Docking
     {
         public bool ShowCaptionImage { get; set; }
         public bool ShowCloseButton { get; set; } = true;
-        public bool HideImmediatelyOnAutoHide { get; set; }
     }
 
     public partial class DockPanelOptions
     {
         public bool AllowDockAsTabbedDocument { get; set; }
         public bool ShowCloseButton { get; set; } = true;
-        public bool AllowFloating { get; set; } = true;
-        public bool ShowAutoHideButton { get; set; } = true;
     }
 
     public partial class ControlContainer : Panel { }
@@ -65,7 +62,6 @@ namespace DevExpress.XtraBars.Docking
         public new void Hide() { Visibility = DockVisibility.Hidden; }
         public event DockPanelCancelEventHandler ClosingPanel;
         public event DockPanelEventHandler ClosedPanel;
-        public event EventHandler VisibilityChanged;
     }
 
     public partial class DockPanelCollection : List<DockPanel>
@@ -88,7 +84,6 @@ namespace DevExpress.XtraBars.Docking
         public DockPanelCollection Panels { get; } = new DockPanelCollection();
         public DockPanelCollection RootPanels { get; } = new DockPanelCollection();
         public List<string> TopZIndexControls { get; } = new List<string>();
-        public DockPanel ActivePanel { get; set; }
         public DockPanel AddPanel(DockingStyle dock)
         {
             var p = new DockPanel { DockManager = this, Dock = dock };
@@ -122,13 +117,11 @@ namespace DevExpress.XtraBars.Docking2010
         public Views.ViewCollection ViewCollection { get; } = new Views.ViewCollection();
         public Form MdiParent { get; set; }
         public ContainerControl ContainerControl { get; set; }
-        public Control ClientControl { get; set; }
         public DefaultBoolean ShowThumbnailsInTaskBar { get; set; }
         public BarAndDockingController BarAndDockingController { get; set; }
         public object MenuManager { get; set; }
         public event Views.DocumentEventHandler DocumentActivate;
         public event ViewEventHandler ViewChanging;
-        public event ViewEventHandler ViewChanged;
         internal void RaiseDocumentActivate(Views.BaseDocument d) { DocumentActivate?.Invoke(this, new Views.DocumentEventArgs(d)); }
     }
 }
@@ -188,10 +181,10 @@ namespace DevExpress.XtraBars.Docking2010.Views
         public BaseDocument AddDocument(Control control, string caption) { var d = AddDocument(control); d.Caption = caption; return d; }
         protected virtual BaseDocument CreateDocument(Control control) { return new Tabbed.Document { Control = control }; }
         public void ActivateDocument(Control control) { var d = Documents.Find(x => x.Control == control); if (d != null) Activate(d); }
+        public void ActivateDocument(BaseDocument document) { if (document != null) Activate(document); }
         public void Activate(BaseDocument d) { active = d; DocumentActivated?.Invoke(this, new DocumentEventArgs(d)); Manager?.RaiseDocumentActivate(d); }
         public bool Controller_Close(BaseDocument d) { Documents.Remove(d); DocumentClosed?.Invoke(this, new DocumentEventArgs(d)); return true; }
         public event DocumentEventHandler DocumentActivated;
-        public event DocumentEventHandler DocumentAdded;
         public event DocumentEventHandler DocumentClosed;
         public event DocumentCancelEventHandler DocumentClosing;
     }
@@ -237,6 +230,8 @@ namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
 
     public partial class ContentContainer : Component, IContentContainer, ISupportInitialize
     {
+        public ContentContainer() { }
+        public ContentContainer(IContainer container) { container?.Add(this); }
         public void BeginInit() { }
         public void EndInit() { }
         public string Name { get; set; }
@@ -251,12 +246,16 @@ namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
     }
     public partial class PageGroup : ContentContainer
     {
+        public PageGroup() { }
+        public PageGroup(IContainer container) : base(container) { }
         public PageGroupProperties Properties { get; } = new PageGroupProperties();
     }
 
     public partial class FlyoutButtons { }
     public partial class Flyout : ContentContainer
     {
+        public Flyout() { }
+        public Flyout(IContainer container) : base(container) { }
         public MessageBoxButtons FlyoutButtons { get; set; }
         public BaseDocument Document { get; set; }
     }
@@ -267,7 +266,6 @@ namespace DevExpress.XtraBars.Docking2010.Views.WindowsUI
         public WindowsUIView(IContainer container) { container?.Add(this); }
         public DefaultBoolean AddTileWhenCreatingDocument { get; set; }
         public List<IContentContainer> ContentContainers { get; } = new List<IContentContainer>();
-        public IContentContainer ActiveContentContainer { get; set; }
         public new DefaultBoolean UseSplashScreen { get; set; }
         public DialogResult ShowFlyoutDialog(Flyout flyout) { return DialogResult.OK; }
     }
@@ -290,6 +288,7 @@ namespace DevExpress.XtraBars.Navigation
         public ElementStyle Style { get; set; }
         public DevExpress.XtraEditors.ImageOptions ImageOptions { get; } = new DevExpress.XtraEditors.ImageOptions();
         public AccordionControlElementCollection Elements { get; } = new AccordionControlElementCollection();
+        public AccordionControlElement OwnerElement { get; internal set; }
         public event EventHandler Click;
     }
 
@@ -297,6 +296,24 @@ namespace DevExpress.XtraBars.Navigation
     {
         public void AddRange(params AccordionControlElement[] e) { base.AddRange(e); }
     }
+
+    public partial class AccordionElementDragOverEventArgs : EventArgs
+    {
+        public AccordionControlElement Element { get; set; }
+        public object TargetOwner { get; set; }
+        public int TargetIndex { get; set; }
+        public bool CanDrop { get; set; } = true;
+    }
+    public delegate void AccordionElementDragOverEventHandler(object sender, AccordionElementDragOverEventArgs e);
+
+    public partial class EndAccordionElementDraggingEventArgs : EventArgs
+    {
+        public AccordionControlElement Element { get; set; }
+        public object TargetOwner { get; set; }
+        public int TargetIndex { get; set; }
+        public bool Cancel { get; set; }
+    }
+    public delegate void EndAccordionElementDraggingEventHandler(object sender, EndAccordionElementDraggingEventArgs e);
 
     public partial class AccordionOptionsMinimizing
     {
@@ -312,6 +329,8 @@ namespace DevExpress.XtraBars.Navigation
         public AccordionControlElementCollection Elements { get; } = new AccordionControlElementCollection();
         public AccordionControlElement SelectedElement { get; set; }
         public event ElementClickEventHandler ElementClick;
+        public event AccordionElementDragOverEventHandler ElementDragOver;
+        public event EndAccordionElementDraggingEventHandler EndElementDragging;
         protected override void OnCreateControl()
         {
             base.OnCreateControl();

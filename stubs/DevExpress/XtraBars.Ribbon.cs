@@ -30,13 +30,10 @@ namespace DevExpress.XtraBars.Ribbon
         public object Tag { get; set; }
         public int MergeOrder { get; set; }
         public bool AllowTextClipping { get; set; } = true;
-        public bool ShowCaptionButton { get; set; } = true;
-        public bool AllowMinimize { get; set; } = true;
         public RibbonPageImageOptions ImageOptions { get; } = new RibbonPageImageOptions();
         public BarItemLinkCollection ItemLinks { get; } = new BarItemLinkCollection();
         public RibbonPage Page { get; internal set; }
         public RibbonControl Ribbon { get { return Page?.Ribbon; } }
-        public event RibbonPageGroupEventHandler CaptionButtonClick;
     }
     public partial class RibbonPageGroupEventArgs : EventArgs
     {
@@ -119,7 +116,6 @@ namespace DevExpress.XtraBars.Ribbon
 
     public partial class RibbonCustomizationMenuEventArgs : EventArgs
     {
-        public PopupMenu CustomizationMenu { get; set; }
         public BarItemLink Link { get; set; }
         public bool ShowCustomizationMenu { get; set; } = true;
     }
@@ -171,7 +167,6 @@ namespace DevExpress.XtraBars.Ribbon
         public object ApplicationButtonDropDownControl { get; set; }
         public RibbonStatusBar StatusBar { get; set; }
         public string ApplicationCaption { get; set; }
-        public string ApplicationDocumentCaption { get; set; }
         public string ApplicationButtonText { get; set; }
         public bool Minimized { get; set; }
         public bool AllowMinimizeRibbon { get; set; } = true;
@@ -195,12 +190,8 @@ namespace DevExpress.XtraBars.Ribbon
         public event ItemClickEventHandler ItemClick { add { Manager.ItemClick += value; } remove { Manager.ItemClick -= value; } }
         public event RibbonCustomizationMenuEventHandler ShowCustomizationMenu;
         public event EventHandler SelectedPageChanged;
-        public event EventHandler MinimizedChanged;
-        public void MergeRibbon(RibbonControl ribbon) { MergedRibbon = ribbon; MergedPages.Clear(); if (ribbon != null) MergedPages.AddRange(ribbon.Pages.ToArray()); BuildMenus(); }
-        public void UnMergeRibbon() { MergedRibbon = null; MergedPages.Clear(); BuildMenus(); }
         public RibbonPage GetPageByName(string name) { return Pages.GetPageByName(name); }
         public void SelectPage(RibbonPage page) { SelectedPage = page; SelectedPageChanged?.Invoke(this, EventArgs.Empty); }
-        public void HideApplicationButtonContentControl() { }
         public void ForceInitialize() { }
         public void SetUniversalRibbon() { }
 
@@ -259,8 +250,6 @@ namespace DevExpress.XtraBars.Ribbon
     {
         public RibbonControl Ribbon { get; set; }
         public RibbonStatusBar StatusBar { get; set; }
-        public bool AllowDisplayRibbon { get; set; } = true;
-        public bool RibbonVisibility { get; set; } = true;
     }
 
     public partial class ApplicationMenu : PopupMenuBase
@@ -270,7 +259,6 @@ namespace DevExpress.XtraBars.Ribbon
         public Control RightPaneControlContainer { get; set; }
         public bool ShowRightPane { get; set; }
         public int RightPaneWidth { get; set; }
-        public Control BottomPaneControlContainer { get; set; }
     }
 
     public partial class BackstageViewItemBase : Component
@@ -299,7 +287,6 @@ namespace DevExpress.XtraBars.Ribbon
     public partial class BackstageViewItemSeparator : BackstageViewItemBase { }
     public partial class BackstageViewTabItem : BackstageViewItemBase
     {
-        public BackstageViewClientControl ContentControl { get; set; }
         public bool Selected { get; set; }
     }
     public partial class BackstageViewClientControl : Panel { }
@@ -308,7 +295,6 @@ namespace DevExpress.XtraBars.Ribbon
         public void BeginInit() { }
         public void EndInit() { }
         public List<BackstageViewItemBase> Items { get; } = new List<BackstageViewItemBase>();
-        public RibbonControl OwnerControl { get; set; }
         public BackstageViewTabItem SelectedTab { get; set; }
     }
 
@@ -338,7 +324,6 @@ namespace DevExpress.XtraBars.Ribbon
         public object Tag { get; set; }
         public object Value { get; set; }
         public Image Image { get; set; }
-        public Image HoverImage { get; set; }
         public int ImageIndex { get; set; } = -1;
         public bool Checked { get; set; }
         public bool Visible { get; set; } = true;
@@ -385,6 +370,7 @@ namespace DevExpress.XtraBars.Ribbon
         public InDropDownGallery Gallery { get; } = new InDropDownGallery();
         public OptionsMultiColumn OptionsMultiColumn { get; } = new OptionsMultiColumn();
         public event GalleryItemClickEventHandler GalleryItemClick { add { Gallery.ItemClick += value; } remove { Gallery.ItemClick -= value; } }
+        public event GalleryItemEventHandler GalleryItemCheckedChanged { add { Gallery.ItemCheckedChanged += value; } remove { Gallery.ItemCheckedChanged -= value; } }
     }
 }
 
@@ -399,7 +385,6 @@ namespace DevExpress.XtraBars.Ribbon.Gallery
         public int ColumnCount { get; set; }
         public int RowCount { get; set; }
         public bool ShowItemText { get; set; }
-        public bool ShowGroupCaption { get; set; }
         public bool AllowFilter { get; set; }
         public bool AllowHoverImages { get; set; }
         public bool FixedHoverImageSize { get; set; }
@@ -423,16 +408,13 @@ namespace DevExpress.XtraBars.Ribbon.Gallery
             foreach (var g in Groups) l.AddRange(g.Items);
             return l;
         }
-        public List<GalleryItem> GetCheckedItems() { return GetAllItems().FindAll(i => i.Checked); }
         public GalleryItem GetItemByValue(object value) { return GetAllItems().Find(i => Equals(i.Value, value)); }
-        public GalleryItem GetItemByCaption(string caption) { return GetAllItems().Find(i => i.Caption == caption); }
         public void SetItemCheck(GalleryItem item, bool check)
         {
             if (check && (ItemCheckMode == ItemCheckMode.SingleCheck || ItemCheckMode == ItemCheckMode.SingleRadio))
                 foreach (var i in GetAllItems()) i.Checked = false;
             if (item != null) { item.Checked = check; ItemCheckedChanged?.Invoke(this, new GalleryItemEventArgs(item)); }
         }
-        public void PerformItemClick(GalleryItem item) { ItemClick?.Invoke(this, new GalleryItemClickEventArgs(this, item)); }
     }
 
     public partial class InDropDownGallery : BaseGallery { }

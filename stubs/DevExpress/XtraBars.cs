@@ -22,9 +22,6 @@ namespace DevExpress.XtraBars
     public partial class BarItemImageOptions : DevExpress.XtraEditors.ImageOptions
     {
         public Image LargeImage { get; set; }
-        public int LargeImageIndex { get; set; } = -1;
-        public Image DisabledImage { get; set; }
-        public Image DisabledLargeImage { get; set; }
     }
 
     public partial class StateAppearances
@@ -79,17 +76,14 @@ namespace DevExpress.XtraBars
         public BarShortcut ItemShortcut { get; set; } = BarShortcut.Empty;
         public DefaultBoolean ShowItemShortcut { get; set; }
         public StateAppearances ItemAppearance { get; } = new StateAppearances();
-        public StateAppearances ItemInMenuAppearance { get; } = new StateAppearances();
         public SuperToolTip SuperTip { get; set; }
         public BarItemLinkAlignment Alignment { get; set; }
         public BarItemPaintStyle PaintStyle { get; set; }
         public bool AllowHtmlText { get; set; }
-        public DefaultBoolean AllowRightClickInMenu { get; set; }
         public BarManager Manager { get; set; }
         public List<BarItemLink> Links { get; } = new List<BarItemLink>();
         public event ItemClickEventHandler ItemClick;
-        public event ItemClickEventHandler ItemPress;
-        public event ItemClickEventHandler ItemDoubleClick;
+        public event DevExpress.XtraEditors.HyperlinkClickEventHandler HyperlinkClick;
         public void PerformClick() { PerformClick(null); }
         public virtual void PerformClick(BarItemLink link)
         {
@@ -101,7 +95,6 @@ namespace DevExpress.XtraBars
         }
         protected virtual void OnClick(BarItemLink link) { }
         public void Refresh() { }
-        public void ResetSuperTip() { }
 
         /// <summary>Makes a plain ToolStrip item that shows this bar item and raises its ItemClick.</summary>
         internal virtual ToolStripItem CreateToolStripItem(BarItemLink link)
@@ -122,8 +115,6 @@ namespace DevExpress.XtraBars
         public BarButtonStyle ButtonStyle { get; set; }
         public PopupControl DropDownControl { get; set; }
         public bool ActAsDropDown { get; set; }
-        public bool DropDownEnabled { get; set; } = true;
-        public bool AllowAllUp { get; set; }
         public int GroupIndex { get; set; }
         public bool Down { get { return down; } set { if (down == value) return; down = value; DownChanged?.Invoke(this, new ItemClickEventArgs(this, null)); } }
         public event ItemClickEventHandler DownChanged;
@@ -158,8 +149,6 @@ namespace DevExpress.XtraBars
     {
         public BarStaticItemSize AutoSize { get; set; }
         public int Width { get; set; }
-        public int LeftIndent { get; set; }
-        public int RightIndent { get; set; }
         public StringAlignment TextAlignment { get; set; }
         public BarItemBorderStyle Border { get; set; }
     }
@@ -173,7 +162,6 @@ namespace DevExpress.XtraBars
         public BarEditItem(BarManager manager, DevExpress.XtraEditors.Repository.RepositoryItem edit) { Manager = manager; Edit = edit; }
         public DevExpress.XtraEditors.Repository.RepositoryItem Edit { get; set; }
         public int EditWidth { get; set; }
-        public int EditHeight { get; set; }
         public object EditValue { get { return editValue; } set { if (Equals(editValue, value)) return; editValue = value; EditValueChanged?.Invoke(this, EventArgs.Empty); } }
         public event EventHandler EditValueChanged;
         public event EventHandler ShownEditor;
@@ -184,7 +172,6 @@ namespace DevExpress.XtraBars
     {
         public List<string> Strings { get; } = new List<string>();
         public int ItemIndex { get; set; } = -1;
-        public bool ShowChecks { get; set; }
         public event ListItemClickEventHandler ListItemClick;
     }
     public partial class ListItemClickEventArgs : EventArgs
@@ -198,7 +185,8 @@ namespace DevExpress.XtraBars
     public partial class BarLinkContainerItem : BarItem
     {
         public BarItemLinkCollection ItemLinks { get; } = new BarItemLinkCollection();
-        public LinkPersistInfoCollection LinksPersistInfo { get; } = new LinkPersistInfoCollection();
+        public LinkPersistInfoCollection LinksPersistInfo { get { return linksPersistInfo ?? (linksPersistInfo = new LinkPersistInfoCollection(ItemLinks)); } }
+        LinkPersistInfoCollection linksPersistInfo;
         public event EventHandler Popup;
         public event EventHandler CloseUp;
         internal override ToolStripItem CreateToolStripItem(BarItemLink link)
@@ -271,9 +259,17 @@ namespace DevExpress.XtraBars
     }
     [Flags] public enum BarLinkUserDefines { None = 0, PaintStyle = 1, Caption = 2, Width = 4 }
 
+    /// <summary>Designer-saved links; each one added also becomes a link of the owner's ItemLinks.</summary>
     public partial class LinkPersistInfoCollection : List<LinkPersistInfo>
     {
-        public void AddRange(params LinkPersistInfo[] infos) { base.AddRange(infos); }
+        readonly BarItemLinkCollection links;
+        public LinkPersistInfoCollection() { }
+        public LinkPersistInfoCollection(BarItemLinkCollection links) { this.links = links; }
+        public void AddRange(params LinkPersistInfo[] infos)
+        {
+            base.AddRange(infos);
+            if (links != null) foreach (var i in infos) if (i.Item != null) links.Add(i.Item, i.BeginGroup);
+        }
     }
 
     public partial class BarItems : List<BarItem>
@@ -285,11 +281,7 @@ namespace DevExpress.XtraBars
 
     public partial class BarOptions
     {
-        public bool DrawDragBorder { get; set; } = true;
-        public bool UseWholeRow { get; set; }
-        public bool MultiLine { get; set; }
         public bool AllowQuickCustomization { get; set; } = true;
-        public bool DrawSizeGrip { get; set; }
     }
 
     public partial class Bar
@@ -299,14 +291,11 @@ namespace DevExpress.XtraBars
         public string BarName { get; set; }
         public string Text { get; set; }
         public BarManager Manager { get; set; }
-        public int DockCol { get; set; }
-        public int DockRow { get; set; }
         public BarDockStyle DockStyle { get; set; }
-        public Point FloatLocation { get; set; }
         public bool Visible { get; set; } = true;
-        public BarOptions OptionsBar { get; } = new BarOptions();
         public BarItemLinkCollection ItemLinks { get; } = new BarItemLinkCollection();
-        public LinkPersistInfoCollection LinksPersistInfo { get; } = new LinkPersistInfoCollection();
+        public LinkPersistInfoCollection LinksPersistInfo { get { return linksPersistInfo ?? (linksPersistInfo = new LinkPersistInfoCollection(ItemLinks)); } }
+        LinkPersistInfoCollection linksPersistInfo;
         public StandaloneBarDockControl StandaloneBarDockControl { get; set; }
         public void AddItem(BarItem item) { ItemLinks.Add(item); }
         public void AddItems(BarItem[] items) { foreach (var i in items) ItemLinks.Add(i); }
@@ -346,26 +335,38 @@ namespace DevExpress.XtraBars
         public object Images { get; set; }
         public object LargeImages { get; set; }
         public DevExpress.XtraBars.Docking.DockManager DockManager { get; set; }
-        public Bar MainMenu { get; set; }
         public Bar StatusBar { get; set; }
         public bool AllowCustomization { get; set; } = true;
         public bool AllowQuickCustomization { get; set; } = true;
-        public bool AllowShowToolbarsPopup { get; set; } = true;
-        public bool ShowFullMenus { get; set; }
-        public bool UseAltKeyForMenu { get; set; } = true;
         public event ItemClickEventHandler ItemClick;
         internal void RaiseItemClick(ItemClickEventArgs e) { ItemClick?.Invoke(this, e); }
         public void BeginUpdate() { }
         public void EndUpdate() { }
-        public static BarManager FindManager(Control control) { return null; }
-        public void SetPopupContextMenu(Control control, PopupMenu menu) { if (control != null) control.MouseUp += (s, e) => { if (e.Button == MouseButtons.Right) menu.ShowPopup(control.PointToScreen(e.Location)); }; }
-        public PopupMenu GetPopupContextMenu(Control control) { return null; }
     }
 
     public partial class BarDockControl : Control
     {
         public BarDockControl() { TabStop = false; }
         public BarManager Manager { get; set; }
+
+        /// <summary>Shows each bar of the manager docked on this control's side as a plain ToolStrip.</summary>
+        protected override void OnCreateControl()
+        {
+            base.OnCreateControl();
+            if (Manager == null) return;
+            var side = base.Dock == System.Windows.Forms.DockStyle.Top ? BarDockStyle.Top : base.Dock == System.Windows.Forms.DockStyle.Bottom ? BarDockStyle.Bottom : BarDockStyle.None;
+            int height = 0;
+            foreach (var bar in Manager.Bars)
+            {
+                if (side == BarDockStyle.None || bar.DockStyle != side || !bar.Visible) continue;
+                ToolStrip strip = bar == Manager.StatusBar ? new StatusStrip() : new ToolStrip();
+                strip.Dock = System.Windows.Forms.DockStyle.Top;
+                bar.ItemLinks.FillToolStrip(strip.Items);
+                Controls.Add(strip);
+                height += strip.PreferredSize.Height;
+            }
+            if (height > 0) Height = height;
+        }
         public BarDockStyle DockStyle { get; set; }
     }
 
@@ -388,7 +389,8 @@ namespace DevExpress.XtraBars
         public void EndInit() { }
         public string Name { get; set; }
         public BarItemLinkCollection ItemLinks { get; } = new BarItemLinkCollection();
-        public LinkPersistInfoCollection LinksPersistInfo { get; } = new LinkPersistInfoCollection();
+        public LinkPersistInfoCollection LinksPersistInfo { get { return linksPersistInfo ?? (linksPersistInfo = new LinkPersistInfoCollection(ItemLinks)); } }
+        LinkPersistInfoCollection linksPersistInfo;
         public MenuDrawMode MenuDrawMode { get; set; }
         public bool Visible { get; private set; }
         public event CancelEventHandler BeforePopup;
@@ -396,7 +398,6 @@ namespace DevExpress.XtraBars
         public event EventHandler CloseUp;
         public void AddItem(BarItem item) { ItemLinks.Add(item); }
         public void AddItems(BarItem[] items) { foreach (var i in items) ItemLinks.Add(i); }
-        public void ClearLinks() { ItemLinks.Clear(); }
         public void HidePopup() { Visible = false; }
         /// <summary>Shows the links as a plain context menu at a screen point.</summary>
         public virtual void ShowPopup(Point screenPoint)
@@ -429,7 +430,6 @@ namespace DevExpress.XtraBars
         public BarManager Manager { get; set; }
         public new DevExpress.XtraEditors.Controls.BorderStyles BorderStyle { get; set; }
         public bool ShowCloseButton { get; set; }
-        public bool ShowSizeGrip { get; set; }
         public void ShowPopup(Point p) { Show(); }
         public void HidePopup() { Hide(); }
     }
@@ -451,7 +451,6 @@ namespace DevExpress.XtraBars
     {
         public AppearanceObject FormCaption { get; } = new AppearanceObject();
         public AppearanceObject PageHeader { get; } = new AppearanceObject();
-        public AppearanceObject PageGroupCaption { get; } = new AppearanceObject();
         public AppearanceObject Item { get; } = new AppearanceObject();
     }
 

@@ -18,7 +18,6 @@ namespace DevExpress.XtraCharts
         public string Text { get; set; }
         public bool Visible { get; set; } = true;
         public Font Font { get; set; }
-        public Color TextColor { get; set; }
     }
     public partial class ChartTitleCollection : List<ChartTitle>
     {
@@ -34,7 +33,6 @@ namespace DevExpress.XtraCharts
         public string ToolTipHintDataMember { get; set; }
         public DataFilterCollection DataFilters { get; } = new DataFilterCollection();
         public object View { get; set; }
-        public DefaultBoolean LabelsVisibility { get; set; }
     }
 
     public partial class Series : SeriesBase

@@ -70,7 +70,6 @@ namespace DevExpress.XtraEditors.Controls
     public partial class CloseUpEventArgs : EventArgs
     {
         public object Value { get; set; }
-        public bool AcceptValue { get; set; }
     }
     public delegate void CloseUpEventHandler(object sender, CloseUpEventArgs e);
 
@@ -134,7 +133,6 @@ namespace DevExpress.XtraEditors.Controls
     public partial class RadioGroupItemCollection : List<RadioGroupItem>
     {
         public void AddRange(params RadioGroupItem[] items) { base.AddRange(items); }
-        public int GetItemIndexByValue(object value) { return FindIndex(i => Equals(i.Value, value)); }
     }
 
     public partial class ImageComboBoxItem

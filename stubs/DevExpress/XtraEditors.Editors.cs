@@ -33,24 +33,18 @@ namespace DevExpress.XtraEditors
             get { return editValue; }
             set { if (Equals(editValue, value)) return; editValue = value; OnEditValueChanged(); }
         }
-        public virtual object OldEditValue { get; set; }
         public bool IsModified { get; set; }
         public bool ReadOnly { get { return Properties.ReadOnly; } set { Properties.ReadOnly = value; } }
         public string ErrorText { get; set; }
-        public Image ErrorIcon { get; set; }
         public BorderStyles BorderStyle { get; set; }
         public event EventHandler EditValueChanged;
-        public event ChangingEventHandler EditValueChanging;
         public event CustomDisplayTextEventHandler CustomDisplayText;
         public event ButtonPressedEventHandler ButtonClick;
-        public event ButtonPressedEventHandler ButtonPressed;
         public event EventHandler Closed;
-        public event CancelEventHandler QueryPopUp;
         protected virtual void OnEditValueChanged() { EditValueChanged?.Invoke(this, EventArgs.Empty); }
         protected void RaiseButtonClick(EditorButton button) { ButtonClick?.Invoke(this, new ButtonPressedEventArgs(button)); }
         public virtual void SelectAll() { }
         public virtual void Reset() { EditValue = null; }
-        public bool DoValidate() { return true; }
         public virtual string EditorTypeName { get { return GetType().Name; } }
 
         /// <summary>Adds the hosted WinForms control, filling the editor.</summary>
@@ -130,10 +124,7 @@ namespace DevExpress.XtraEditors
 
     public partial class PopupBaseEdit : ButtonEdit
     {
-        public bool IsPopupOpen { get; protected set; }
         public virtual void ShowPopup() { }
-        public virtual void ClosePopup() { }
-        public void CancelPopup() { }
         public event EventHandler Popup;
         public event CloseUpEventHandler CloseUp;
     }
@@ -251,7 +242,6 @@ namespace DevExpress.XtraEditors
         public new RepositoryItemToggleSwitch Properties { get { return (RepositoryItemToggleSwitch)PropertiesCore; } }
         protected override RepositoryItem PropertiesCore { get; } = new RepositoryItemToggleSwitch();
         public bool IsOn { get { return Checked; } set { Checked = value; } }
-        public event EventHandler Toggled;
     }
 
     public partial class RadioGroup : BaseEdit

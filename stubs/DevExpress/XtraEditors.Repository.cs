@@ -18,15 +18,11 @@ namespace DevExpress.XtraEditors.Repository
         public DefaultBoolean AllowHtmlDraw { get; set; }
         public string NullText { get; set; }
         public string NullValuePrompt { get; set; }
-        public bool NullValuePromptShowForEmptyValue { get; set; }
         public object Tag { get; set; }
         public BorderStyles BorderStyle { get; set; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceReadOnly { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceFocused { get; } = new AppearanceObject();
         public AppearanceObject AppearanceDisabled { get; } = new AppearanceObject();
         public FormatInfo DisplayFormat { get; } = new FormatInfo();
-        public FormatInfo EditFormat { get; } = new FormatInfo();
         public LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new LookAndFeel.UserLookAndFeel();
         public event EventHandler EditValueChanged;
         public event ButtonPressedEventHandler ButtonClick;
@@ -47,9 +43,6 @@ namespace DevExpress.XtraEditors.Repository
         public string EditMask { get; set; }
         public Mask.MaskType MaskType { get; set; }
         public bool UseMaskAsDisplayFormat { get; set; }
-        public bool ShowPlaceHolders { get; set; } = true;
-        public char PlaceHolder { get; set; } = '_';
-        public bool BeepOnError { get; set; }
     }
 
     public partial class RepositoryItemTextEdit : RepositoryItem
@@ -57,10 +50,8 @@ namespace DevExpress.XtraEditors.Repository
         public MaskProperties Mask { get; } = new MaskProperties();
         public int MaxLength { get; set; }
         public bool AllowNullInput { get; set; }
-        public char PasswordChar { get; set; }
         public bool UseSystemPasswordChar { get; set; }
         public System.Windows.Forms.CharacterCasing CharacterCasing { get; set; }
-        public bool ValidateOnEnterKey { get; set; }
         public bool AutoComplete { get; set; }
         public object ContextMenuStrip { get; set; }
         public override BaseEdit CreateEditor() { return new TextEdit(); }
@@ -70,8 +61,6 @@ namespace DevExpress.XtraEditors.Repository
     {
         public bool WordWrap { get; set; } = true;
         public System.Windows.Forms.ScrollBars ScrollBars { get; set; }
-        public bool AcceptsTab { get; set; }
-        public bool AcceptsReturn { get; set; } = true;
         public int LinesCount { get; set; }
         public override BaseEdit CreateEditor() { return new MemoEdit(); }
     }
@@ -87,16 +76,11 @@ namespace DevExpress.XtraEditors.Repository
     {
         public bool PopupSizeable { get; set; }
         public ShowDropDown ShowDropDown { get; set; }
-        public Size PopupFormSize { get; set; }
-        public Size PopupFormMinSize { get; set; }
-        public bool ShowPopupShadow { get; set; }
     }
 
     public partial class RepositoryItemComboBox : RepositoryItemPopupBase
     {
         public ComboBoxItemCollection Items { get; } = new ComboBoxItemCollection();
-        public int DropDownRows { get; set; } = 7;
-        public bool CycleOnDblClick { get; set; }
         public bool Sorted { get; set; }
         public event EventHandler SelectedIndexChanged;
         public override BaseEdit CreateEditor() { return new ComboBoxEdit(); }
@@ -104,15 +88,12 @@ namespace DevExpress.XtraEditors.Repository
 
     public partial class RepositoryItemImageComboBox : RepositoryItemComboBox
     {
-        public object SmallImages { get; set; }
         public object LargeImages { get; set; }
     }
 
     public partial class RepositoryItemCheckedComboBoxEdit : RepositoryItemPopupBase
     {
         public CheckedListBoxItemCollection Items { get; } = new CheckedListBoxItemCollection();
-        public char SeparatorChar { get; set; } = ',';
-        public bool SelectAllItemVisible { get; set; } = true;
         public object DataSource { get; set; }
         public string DisplayMember { get; set; }
         public string ValueMember { get; set; }
@@ -159,11 +140,7 @@ namespace DevExpress.XtraEditors.Repository
         public string Caption { get; set; }
         public CheckStyles CheckStyle { get; set; }
         public int RadioGroupIndex { get; set; } = -1;
-        public object ValueChecked { get; set; } = true;
-        public object ValueUnchecked { get; set; } = false;
-        public object ValueGrayed { get; set; }
         public bool AllowGrayed { get; set; }
-        public DevExpress.Utils.HorzAlignment GlyphAlignment { get; set; }
         public event EventHandler CheckedChanged;
         public override BaseEdit CreateEditor() { return new CheckEdit(); }
     }
@@ -172,7 +149,6 @@ namespace DevExpress.XtraEditors.Repository
     {
         public string OnText { get; set; } = "On";
         public string OffText { get; set; } = "Off";
-        public bool ShowText { get; set; } = true;
         public override BaseEdit CreateEditor() { return new ToggleSwitch(); }
     }
 
@@ -190,7 +166,6 @@ namespace DevExpress.XtraEditors.Repository
         public CameraMenuItemVisibility ShowCameraMenuItem { get; set; }
         public DefaultBoolean AllowZoomOnMouseWheel { get; set; }
         public DefaultBoolean AllowScrollOnMouseWheel { get; set; }
-        public bool ShowZoomSubMenu { get; set; }
         public System.Drawing.Drawing2D.InterpolationMode PictureInterpolationMode { get; set; }
         public DevExpress.XtraEditors.Controls.PictureAlignmentHolder PictureAlignmentHolder { get; set; }
         public override BaseEdit CreateEditor() { return new PictureEdit(); }
@@ -198,7 +173,6 @@ namespace DevExpress.XtraEditors.Repository
 
     public partial class RepositoryItemBaseProgressBar : RepositoryItem
     {
-        public bool ShowTitle { get; set; }
         public int Minimum { get; set; }
         public int Maximum { get; set; } = 100;
     }
@@ -219,9 +193,7 @@ namespace DevExpress.XtraEditors.Repository
     public partial class RepositoryItemSearchControl : RepositoryItemButtonEdit
     {
         public object Client { get; set; }
-        public bool ShowSearchButton { get; set; }
         public bool ShowClearButton { get; set; }
-        public bool ShowMRUButton { get; set; }
         public int FindDelay { get; set; }
     }
 

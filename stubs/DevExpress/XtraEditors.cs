@@ -29,11 +29,8 @@ namespace DevExpress.XtraEditors
     {
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
-        public FormIconOptions IconOptions { get; } = new FormIconOptions();
         public DefaultBoolean AllowFormGlass { get; set; }
-        public DefaultBoolean AllowMdiBar { get; set; }
         public bool AllowHtmlText { get; set; }
-        public FormShowMode ShowMode { get; set; }
     }
     public enum FormShowMode { Default, AfterInitialization }
 
@@ -102,7 +99,6 @@ namespace DevExpress.XtraEditors
         public string ToolTipTitle { get; set; }
         public SuperToolTip SuperTip { get; set; }
         public bool AllowFocus { get; set; } = true;
-        public bool AutoWidthInLayoutControl { get; set; }
         public PaintStyles PaintStyle { get; set; }
         public Size CalcBestSize() { return GetPreferredSize(Size.Empty); }
         protected override void OnCreateControl()
@@ -118,7 +114,6 @@ namespace DevExpress.XtraEditors
         public object DropDownControl { get; set; }
         public bool ActAsDropDown { get; set; }
         public DropDownArrowStyle DropDownArrowStyle { get; set; }
-        public event EventHandler ArrowButtonClick;
     }
     public enum DropDownArrowStyle { Default, Hide, Show, SplitButton }
 
@@ -130,7 +125,6 @@ namespace DevExpress.XtraEditors
         public LabelAutoSizeMode AutoSizeMode { get; set; }
         public bool AllowHtmlString { get; set; }
         public bool LineVisible { get; set; }
-        public LabelLineOrientation LineOrientation { get; set; }
         public bool ShowLineShadow { get; set; }
         public string ToolTip { get; set; }
         public SuperToolTip SuperTip { get; set; }
@@ -149,12 +143,9 @@ namespace DevExpress.XtraEditors
     public partial class GroupControl : GroupBox
     {
         public AppearanceObject Appearance { get; } = new AppearanceObject();
-        public AppearanceObject AppearanceCaption { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
         public bool ShowCaption { get; set; } = true;
-        public BorderStyles GroupStyle { get; set; }
         public ImageOptions CaptionImageOptions { get; } = new ImageOptions();
-        public Locations CaptionLocation { get; set; }
     }
 
     public partial class PanelControl : Panel
@@ -180,7 +171,6 @@ namespace DevExpress.XtraEditors
             get { return Panel1Collapsed ? SplitPanelVisibility.Panel2 : Panel2Collapsed ? SplitPanelVisibility.Panel1 : SplitPanelVisibility.Both; }
             set { Panel1Collapsed = value == SplitPanelVisibility.Panel2; Panel2Collapsed = value == SplitPanelVisibility.Panel1; }
         }
-        public bool Collapsed { get; set; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
     }
@@ -190,8 +180,10 @@ namespace DevExpress.XtraEditors
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
     }
 
-    public partial class BaseListBoxControl : ListBox
+    public partial class BaseListBoxControl : ListBox, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
         public ToolTipIconType ToolTipIconType { get; set; }
@@ -210,12 +202,8 @@ namespace DevExpress.XtraEditors
         public new BorderStyles BorderStyle { get; set; }
         public bool HotTrackItems { get; set; }
         public ToolTipIconType ToolTipIconType { get; set; }
-        public object GetItemValue(int index) { var i = Items[index]; return i is CheckedListBoxItem c ? c.Value : i; }
-        public string GetItemText(int index) { return Items[index]?.ToString(); }
         public new CheckState GetItemCheckState(int index) { return base.GetItemCheckState(index); }
         public new void SetItemChecked(int index, bool value) { base.SetItemChecked(index, value); }
-        public void CheckAll() { for (int i = 0; i < Items.Count; i++) SetItemChecked(i, true); }
-        public void UnCheckAll() { for (int i = 0; i < Items.Count; i++) SetItemChecked(i, false); }
     }
 
     public partial class XtraMessageShowingArgs : EventArgs
@@ -344,7 +332,7 @@ namespace DevExpress.XtraEditors
 
     public partial class NavigatorButtonsBase
     {
-        public ImageList ImageList { get; set; }
+        public object ImageList { get; set; }
         public List<NavigatorCustomButton> CustomButtons { get; } = new List<NavigatorCustomButton>();
         public NavigatorButtonBase Remove { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Remove };
         public NavigatorButtonBase Append { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Append };

@@ -40,6 +40,18 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public delegate void ViewFocusEventHandler(object sender, ViewFocusEventArgs e);
 
+    public enum ShowButtonModeEnum { Default, ShowAlways, ShowForFocusedRow, ShowForFocusedCell, ShowOnlyInEditor }
+    public partial class GridCell
+    {
+        public GridCell(int rowHandle, GridColumn column) { RowHandle = rowHandle; Column = column; }
+        public int RowHandle { get; }
+        public GridColumn Column { get; }
+    }
+    public partial class BaseView
+    {
+        public object GetRowCellValue(int rowHandle, GridColumn column) { return (this as ColumnView)?.GetRowCellValue(rowHandle, column); }
+        public string GetRowCellDisplayText(int rowHandle, GridColumn column) { return (this as ColumnView)?.GetRowCellDisplayText(rowHandle, column); }
+    }
     public partial class ColumnView
     {
         protected virtual DevExpress.XtraGrid.Controls.FindControl CreateFindPanel(object findPanelProperties) { return new DevExpress.XtraGrid.Controls.FindControl(this, findPanelProperties); }
@@ -49,8 +61,11 @@ namespace DevExpress.XtraGrid.Views.Base
 
 namespace DevExpress.XtraGrid.Views.Grid
 {
+    [Flags] public enum ScrollAnnotationKind { None = 0, FocusedRow = 1, SelectedRows = 2, Errors = 4, CustomScrollAnnotation = 8, All = 15 }
     public partial class RowIndicatorCustomDrawEventArgs : EventArgs
     {
+        public DevExpress.Utils.Drawing.GraphicsCache Cache { get; set; }
+        public void DefaultDraw() { }
         public int RowHandle { get; set; }
         public DevExpress.XtraGrid.Views.Grid.ViewInfo.IndicatorObjectInfoArgs Info { get; set; } = new DevExpress.XtraGrid.Views.Grid.ViewInfo.IndicatorObjectInfoArgs();
         public bool Handled { get; set; }
@@ -59,9 +74,61 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public delegate void RowIndicatorCustomDrawEventHandler(object sender, RowIndicatorCustomDrawEventArgs e);
 
+    public enum GridEditingMode { Default, Inplace, EditForm, EditFormInplace, EditFormInplaceHideCurrentRow }
+    public enum GridBestFitMode { Default, Fast, Full }
+    public enum DetailMode { Default, Classic, Embedded }
+    public enum WaitAnimationOptions { Default, Indicator, Panel }
+    public enum GridHitTest { None, Column, ColumnButton, RowIndicator, RowCell, Row, GroupPanel, ColumnPanel, Footer, EmptyRow }
+    public partial class GridOptionsBehavior { public DevExpress.Utils.DefaultBoolean AllowFixedGroups { get; set; } public GridEditingMode EditingMode { get; set; } public DevExpress.Utils.EditorShowMode EditorShowMode { get; set; } }
+    public partial class GridOptionsDetail
+    {
+        public bool AutoZoomDetail { get; set; } public DetailMode DetailMode { get; set; } public bool EnableDetailToolTip { get; set; }
+        public DevExpress.Utils.DefaultBoolean ShowEmbeddedDetailIndent { get; set; } public bool SmartDetailHeight { get; set; }
+    }
+    public partial class GridOptionsFilter { public bool AllowMultiSelectInCheckedFilterPopup { get; set; } public bool ShowAllTableValuesInCheckedFilterPopup { get; set; } }
+    public partial class GridOptionsFind { public bool ClearFindOnClose { get; set; } public bool SearchInPreview { get; set; } }
+    public partial class GridOptionsMenu { public bool ShowFooterItem { get; set; } public bool ShowGroupSummaryEditorItem { get; set; } }
+    public partial class GridOptionsPrint { public bool AllowCancelPrintExport { get; set; } public bool ExpandAllGroups { get; set; } public bool PrintFilterInfo { get; set; } public bool PrintFixedColumnsOnEveryPage { get; set; } }
+    public partial class GridOptionsSelection { public DevExpress.Utils.DefaultBoolean ShowCheckBoxSelectorInPrintExport { get; set; } public bool UseIndicatorForSelection { get; set; } }
+    public partial class GridOptionsView
+    {
+        public GridBestFitMode BestFitMode { get; set; }
+        public WaitAnimationOptions WaitAnimationOptions { get; set; }
+        public DevExpress.XtraEditors.Controls.FilterButtonShowMode HeaderFilterButtonShowMode { get; set; }
+    }
+
     public partial class GridView
     {
         public new virtual string GetRowCellDisplayText(int rowHandle, GridColumn column) { return base.GetRowCellDisplayText(rowHandle, column); }
+        public System.Collections.Generic.List<object> FormatRules { get; } = new System.Collections.Generic.List<object>();
+        public bool IsDisposing { get; private set; }
+        protected override void Dispose(bool disposing) { IsDisposing = true; base.Dispose(disposing); }
+        public GridColumnCollection VisibleColumns { get { return Columns; } }
+        /// <summary>Adds an unbound column to the view.</summary>
+        public GridColumn AddUnboundColumn(string fieldName, string caption) { var c = Columns.AddVisible(fieldName, caption); c.UnboundType = DevExpress.Data.UnboundColumnType.Object; return c; }
+        public void BeginSelection() { }
+        public void EndSelection() { }
+        public void BeginSort() { }
+        public void EndSort() { }
+        public void ClearColumnErrors() { }
+        public void ClearDocument() { }
+        public void ClearGrouping() { }
+        /// <summary>The selected cells, one per shown column of each selected row.</summary>
+        public GridCell[] GetSelectedCells()
+        {
+            var cells = new System.Collections.Generic.List<GridCell>();
+            foreach (var r in GetSelectedRows()) foreach (var c in Columns) if (c.Visible) cells.Add(new GridCell(r, c));
+            return cells.ToArray();
+        }
+        public void SelectCells(int startRowHandle, GridColumn startColumn, int endRowHandle, GridColumn endColumn) { for (int i = startRowHandle; i <= endRowHandle; i++) SelectRow(i); }
+        public void MoveToNextScrollAnnotation(ScrollAnnotationKind kind) { }
+        public void MoveToPrevScrollAnnotation(ScrollAnnotationKind kind) { }
+        public void RefreshScrollAnnotations(ScrollAnnotationKind kind) { }
+        public void PrintDialog() { }
+        public void ResetAutoFilterConditions() { }
+        public void ShowFilterEditor(GridColumn column) { }
+        public void ShowPopupEditForm() { }
+        public void ShowUnboundExpressionEditor(GridColumn column) { }
         public event EventHandler ColumnPositionChanged;
         public event EventHandler EndGrouping;
         public event RowIndicatorCustomDrawEventHandler CustomDrawRowIndicator;
@@ -70,12 +137,32 @@ namespace DevExpress.XtraGrid.Views.Grid
 
 namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
 {
+    public partial class GridHitInfo { public DevExpress.XtraGrid.Views.Grid.GridHitTest HitTest { get; set; } public BaseView View { get; set; } }
     public partial class IndicatorObjectInfoArgs
     {
         public bool IsRowIndicator { get; set; } = true;
         public string DisplayText { get; set; }
         public int ImageIndex { get; set; }
     }
+}
+
+namespace DevExpress.XtraGrid.Columns
+{
+    public partial class GridColumn
+    {
+        public string ColumnEditName { get; set; }
+        public string GetTextCaption() { return string.IsNullOrEmpty(Caption) ? FieldName : Caption; }
+    }
+}
+
+namespace DevExpress.XtraGrid
+{
+    public partial class GridEmbeddedNavigator { public string TextStringFormat { get; set; } }
+}
+
+namespace DevExpress.XtraGrid.Localization
+{
+    public enum GridStringId { MenuColumnGroupBy, MenuColumnColumnGrouping, MenuColumnSortAscending, MenuColumnSortDescending }
 }
 
 namespace DevExpress.XtraGrid.Controls

@@ -34,7 +34,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool RowAutoHeight { get; set; }
         public bool EnableAppearanceEvenRow { get; set; }
         public bool EnableAppearanceOddRow { get; set; }
-        public bool ShowViewCaption { get; set; }
         public NewItemRowPosition NewItemRowPosition { get; set; }
         public GroupFooterShowMode GroupFooterShowMode { get; set; }
         public DefaultBoolean ShowButtonMode { get; set; }
@@ -75,7 +74,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool AllowSort { get; set; } = true;
         public bool AllowQuickHideColumns { get; set; } = true;
         public bool AllowRowSizing { get; set; }
-        public bool AllowChangeColumnParent { get; set; }
     }
     public partial class OptionsLayoutColumns
     {
@@ -102,7 +100,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public DevExpress.XtraEditors.FindMode FindMode { get; set; }
         public DevExpress.XtraEditors.FindPanelBehavior Behavior { get; set; }
         public string FindFilterColumns { get; set; } = "*";
-        public string FindNullPrompt { get; set; }
         public bool ShowCloseButton { get; set; } = true;
         public bool ShowFindButton { get; set; } = true;
         public bool ShowClearButton { get; set; } = true;
@@ -126,20 +123,12 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool EnableAppearanceOddRow { get; set; }
         public bool PrintPreview { get; set; }
         public bool PrintSelectedRowsOnly { get; set; }
-        public bool AllowMultilineHeaders { get; set; }
         public bool ShowPrintExportProgress { get; set; } = true;
     }
     public partial class GridOptionsClipboard
     {
         public DefaultBoolean CopyColumnHeaders { get; set; }
-        public DefaultBoolean AllowCopy { get; set; }
         public DevExpress.Export.ClipboardMode ClipboardMode { get; set; }
-        public DefaultBoolean AllowHtmlFormat { get; set; }
-        public DefaultBoolean AllowExcelFormat { get; set; }
-        public DefaultBoolean AllowRtfFormat { get; set; }
-        public DefaultBoolean AllowTxtFormat { get; set; }
-        public DefaultBoolean AllowCsvFormat { get; set; }
-        public DefaultBoolean PasteMode { get; set; }
         public DefaultBoolean ShowProgress { get; set; }
     }
     public partial class GridOptionsFilter
@@ -147,29 +136,23 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool AllowFilterEditor { get; set; } = true;
         public bool AllowColumnMRUFilterList { get; set; } = true;
         public bool AllowMRUFilterList { get; set; } = true;
-        public DefaultBoolean AllowFilterIncrementalSearch { get; set; }
         public DevExpress.XtraEditors.FilterEditorViewMode DefaultFilterEditorView { get; set; }
         public DevExpress.XtraEditors.ColumnFilterPopupMode ColumnFilterPopupMode { get; set; }
         public bool ShowAllTableValuesInFilterPopup { get; set; }
         public bool UseNewCustomFilterDialog { get; set; }
         public DevExpress.XtraEditors.Controls.FilterButtonShowMode HeaderFilterButtonShowMode { get; set; }
-        public DefaultBoolean ShowCustomFunctions { get; set; }
-        public int MaxCheckedListItemCount { get; set; }
     }
     public partial class GridOptionsDetail
     {
         public bool EnableMasterViewMode { get; set; } = true;
         public bool ShowDetailTabs { get; set; } = true;
-        public bool AllowExpandEmptyDetails { get; set; }
         public bool SmartDetailExpand { get; set; } = true;
-        public DefaultBoolean SmartDetailExpandButtonMode { get; set; }
         public bool AllowZoomDetail { get; set; } = true;
     }
     public partial class GridOptionsMenu
     {
         public bool EnableColumnMenu { get; set; } = true;
         public bool EnableFooterMenu { get; set; } = true;
-        public bool EnableGroupPanelMenu { get; set; } = true;
         public bool ShowAutoFilterRowItem { get; set; } = true;
         public bool ShowGroupSortSummaryItems { get; set; } = true;
         public bool ShowAddNewSummaryItem { get; set; }
@@ -256,7 +239,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     public partial class MasterRowGetChildListEventArgs : CustomMasterRowEventArgs
     {
         public MasterRowGetChildListEventArgs(int rowHandle, int relationIndex) : base(rowHandle, relationIndex) { }
-        public System.Collections.IList ChildList { get; set; }
     }
     public delegate void MasterRowGetChildListEventHandler(object sender, MasterRowGetChildListEventArgs e);
     public partial class MasterRowGetRelationNameEventArgs : CustomMasterRowEventArgs
@@ -268,9 +250,9 @@ namespace DevExpress.XtraGrid.Views.Grid
     public partial class MasterRowGetRelationCountEventArgs : CustomMasterRowEventArgs
     {
         public MasterRowGetRelationCountEventArgs(int rowHandle) : base(rowHandle, 0) { }
-        public int RelationCount { get; set; }
     }
     public delegate void MasterRowGetRelationCountEventHandler(object sender, MasterRowGetRelationCountEventArgs e);
+    public delegate void CustomMasterRowEventHandler(object sender, CustomMasterRowEventArgs e);
 
     public partial class GridScrollAnnotationInfo
     {
@@ -308,7 +290,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public int ColumnPanelRowHeight { get; set; } = -1;
         public int IndicatorWidth { get; set; } = -1;
         public int TopRowIndex { get { return GridControl?.FirstDisplayedScrollingRowIndex ?? 0; } set { if (GridControl != null && value >= 0 && value < RowCount) GridControl.FirstDisplayedScrollingRowIndex = value; } }
-        public bool IsFindPanelVisible { get; private set; }
         public ViewInfo.GridHitInfo CalcHitInfo(Point pt)
         {
             var h = new ViewInfo.GridHitInfo();
@@ -320,30 +301,12 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void ExpandAllGroups() { }
         public void CollapseAllGroups() { }
         public void ExpandMasterRow(int rowHandle) { }
-        public void CollapseMasterRow(int rowHandle) { }
-        public bool GetMasterRowExpanded(int rowHandle) { return false; }
         public void CopyToClipboard() { var o = GridControl?.GetClipboardContent(); if (o != null) Clipboard.SetDataObject(o); }
         public void ShowCustomization() { }
-        public void HideCustomization() { }
-        public void MakeRowVisible(int rowHandle) { if (IsValidRowHandle(rowHandle)) TopRowIndex = rowHandle; }
-        public void SelectCell(int rowHandle, GridColumn column) { SelectRow(rowHandle); }
         public void SetAutoFilterValue(GridColumn column, object value, DevExpress.XtraGrid.Columns.AutoFilterCondition condition) { }
         public void InvalidateRow(int rowHandle) { GridControl?.InvalidateRow(rowHandle); }
-        public void RefreshRow(int rowHandle) { InvalidateRow(rowHandle); }
-        public bool IsDataRow(int rowHandle) { return IsValidRowHandle(rowHandle); }
-        public bool IsGroupRow(int rowHandle) { return false; }
-        public bool IsRowSelected(int rowHandle) { return IsValidRowHandle(rowHandle) && GridControl.Rows[rowHandle].Selected; }
-        public int GetVisibleIndex(int rowHandle) { return rowHandle; }
-        public int GetVisibleRowHandle(int index) { return index; }
         public event PopupMenuShowingEventHandler PopupMenuShowing;
-        public event RowCellStyleEventHandler RowCellStyle;
         public event RowStyleEventHandler RowStyle;
-        public event RowClickEventHandler RowClick;
-        public event RowCellCustomDrawEventHandler CustomDrawCell;
-        public event MasterRowEmptyEventHandler MasterRowEmpty;
-        public event MasterRowGetChildListEventHandler MasterRowGetChildList;
-        public event MasterRowGetRelationNameEventHandler MasterRowGetRelationName;
-        public event MasterRowGetRelationCountEventHandler MasterRowGetRelationCount;
         public event GridCustomScrollAnnotationsEventHandler CustomScrollAnnotation;
     }
 }
@@ -363,8 +326,6 @@ namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         public bool InRowCell { get; set; }
         public bool InColumnPanel { get; set; }
         public bool InColumn { get { return InColumnPanel; } }
-        public bool InGroupPanel { get; set; }
-        public bool InFilterPanel { get; set; }
         public bool IsValid { get { return true; } }
     }
 }
@@ -399,5 +360,42 @@ namespace DevExpress.Export
     public static partial class ExportSettings
     {
         public static ExportType DefaultExportType { get; set; }
+    }
+}
+
+namespace DevExpress.XtraGrid.Views.Grid
+{
+    public partial class FilterItem
+    {
+        public FilterItem(string text, object value) { Text = text; Value = value; }
+        public string Text { get; set; }
+        public object Value { get; set; }
+        public override string ToString() { return Text; }
+    }
+
+    public partial class FilterPopupComboBox
+    {
+        public List<object> Items { get; } = new List<object>();
+    }
+
+    public partial class FilterPopupListBoxEventArgs : EventArgs
+    {
+        public GridColumn Column { get; set; }
+        public FilterPopupComboBox ComboBox { get; } = new FilterPopupComboBox();
+    }
+    public delegate void FilterPopupListBoxEventHandler(object sender, FilterPopupListBoxEventArgs e);
+
+    public partial class MasterRowCanExpandEventArgs : CustomMasterRowEventArgs
+    {
+        public MasterRowCanExpandEventArgs(int rowHandle, int relationIndex) : base(rowHandle, relationIndex) { }
+        public bool Allow { get; set; } = true;
+    }
+    public delegate void MasterRowCanExpandEventHandler(object sender, MasterRowCanExpandEventArgs e);
+
+    public partial class GridView
+    {
+        public event FilterPopupListBoxEventHandler ShowFilterPopupListBox;
+        public event MasterRowCanExpandEventHandler MasterRowExpanding;
+        public event CustomMasterRowEventHandler MasterRowExpanded;
     }
 }

@@ -18,7 +18,6 @@ namespace DevExpress.XtraGrid
     public partial class GridLevelNode
     {
         public string RelationName { get; set; }
-        public BaseView LevelTemplate { get; set; }
         public List<GridLevelNode> Nodes { get; } = new List<GridLevelNode>();
     }
 
@@ -46,11 +45,9 @@ namespace DevExpress.XtraGrid
         public DevExpress.XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new DevExpress.XtraEditors.Repository.RepositoryItemCollection();
         public GridEmbeddedNavigator EmbeddedNavigator { get; } = new GridEmbeddedNavigator();
         public bool UseEmbeddedNavigator { get; set; }
-        public GridLevelNode LevelTree { get; } = new GridLevelNode();
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
         public object MenuManager { get; set; }
         public ToolTipController ToolTipController { get; set; }
-        public bool ShowOnlyPredefinedDetails { get; set; }
         public void RefreshDataSource() { var ds = DataSource; DataSource = null; DataSource = ds; }
         public void ForceInitialize() { }
         public void BeginUpdate() { }
@@ -123,13 +120,9 @@ namespace DevExpress.XtraGrid.Columns
         public bool ReadOnly { get; set; }
         public bool AllowFocus { get; set; } = true;
         public bool AllowSort { get; set; } = true;
-        public DefaultBoolean AllowSortDefault { get; set; }
         public DefaultBoolean AllowGroup { get; set; }
-        public bool AllowMove { get; set; } = true;
-        public bool AllowSize { get; set; } = true;
         public bool ShowCaption { get; set; } = true;
         public bool ShowInCustomizationForm { get; set; } = true;
-        public bool FixedWidth { get; set; }
         public bool Printable { get; set; } = true;
     }
 
@@ -142,7 +135,6 @@ namespace DevExpress.XtraGrid.Columns
         public int VisibleIndex { get; set; } = -1;
         public int Width { get; set; } = 75;
         public int MinWidth { get; set; }
-        public int MaxWidth { get; set; }
         public int AbsoluteIndex { get; set; }
         public int GroupIndex { get; set; } = -1;
         public object Tag { get; set; }
@@ -156,7 +148,6 @@ namespace DevExpress.XtraGrid.Columns
         public string UnboundExpression { get; set; }
         public bool ShowUnboundExpressionMenu { get; set; }
         public DevExpress.Data.ColumnSortOrder SortOrder { get; set; }
-        public int SortIndex { get; set; } = -1;
         public DevExpress.XtraGrid.ColumnSortMode SortMode { get; set; }
         public FixedStyle Fixed { get; set; }
         public Type ColumnType { get; set; } = typeof(object);
@@ -219,7 +210,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public GridColumn Column { get; set; }
         public object Value { get; set; }
         public string DisplayText { get; set; }
-        public int ListSourceRowIndex { get; set; }
     }
     public delegate void CustomColumnDisplayTextEventHandler(object sender, CustomColumnDisplayTextEventArgs e);
 
@@ -239,7 +229,6 @@ namespace DevExpress.XtraGrid.Views.Base
     public partial class SelectionChangedEventArgs : EventArgs
     {
         public CollectionChangeAction Action { get; set; }
-        public int ControllerRow { get; set; }
     }
     public delegate void SelectionChangedEventHandler(object sender, SelectionChangedEventArgs e);
 
@@ -289,7 +278,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public GridColumnCollection Columns { get; }
         public GridColumn FocusedColumn { get; set; }
         public string ActiveFilterString { get; set; }
-        public bool ActiveFilterEnabled { get; set; } = true;
         public DevExpress.XtraGrid.StyleFormatConditionCollection FormatConditions { get; } = new DevExpress.XtraGrid.StyleFormatConditionCollection();
         public int FocusedRowHandle
         {
@@ -307,9 +295,7 @@ namespace DevExpress.XtraGrid.Views.Base
         public int GetDataSourceRowIndex(int rowHandle) { return rowHandle; }
         public int GetRowHandle(int dataSourceIndex) { return dataSourceIndex; }
         public object GetRow(int rowHandle) { return IsValidRowHandle(rowHandle) ? GridControl.Rows[rowHandle].DataBoundItem : null; }
-        public object GetFocusedRow() { return GetRow(FocusedRowHandle); }
         public DataRow GetDataRow(int rowHandle) { return (GetRow(rowHandle) as DataRowView)?.Row; }
-        public DataRow GetFocusedDataRow() { return GetDataRow(FocusedRowHandle); }
         public object GetRowCellValue(int rowHandle, GridColumn column) { return GetRowCellValue(rowHandle, column?.FieldName); }
         public object GetRowCellValue(int rowHandle, string fieldName)
         {
@@ -323,8 +309,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public string GetRowCellDisplayText(int rowHandle, string fieldName) { return Convert.ToString(GetRowCellValue(rowHandle, fieldName)); }
         public object GetFocusedRowCellValue(GridColumn column) { return GetRowCellValue(FocusedRowHandle, column); }
         public object GetFocusedRowCellValue(string fieldName) { return GetRowCellValue(FocusedRowHandle, fieldName); }
-        public string GetFocusedDisplayText() { return Convert.ToString(GridControl?.CurrentCell?.FormattedValue); }
-        public object GetFocusedValue() { return GridControl?.CurrentCell?.Value; }
         public void SetRowCellValue(int rowHandle, GridColumn column, object value) { SetRowCellValue(rowHandle, column?.FieldName, value); }
         public void SetRowCellValue(int rowHandle, string fieldName, object value)
         {
@@ -344,36 +328,23 @@ namespace DevExpress.XtraGrid.Views.Base
         }
         public int SelectedRowsCount { get { return GetSelectedRows().Length; } }
         public void SelectRow(int rowHandle) { if (IsValidRowHandle(rowHandle)) GridControl.Rows[rowHandle].Selected = true; }
-        public void UnselectRow(int rowHandle) { if (IsValidRowHandle(rowHandle)) GridControl.Rows[rowHandle].Selected = false; }
         public void SelectAll() { GridControl?.SelectAll(); }
         public void ClearSelection() { GridControl?.ClearSelection(); }
         public void MoveFirst() { FocusedRowHandle = 0; }
-        public void MoveLast() { FocusedRowHandle = RowCount - 1; }
         public void MoveNext() { FocusedRowHandle = FocusedRowHandle + 1; }
-        public void MovePrev() { FocusedRowHandle = FocusedRowHandle - 1; }
         public void DeleteRow(int rowHandle) { var r = GetRow(rowHandle); if (r is DataRowView drv) drv.Delete(); }
-        public void DeleteSelectedRows() { var rows = GetSelectedRows(); for (int i = rows.Length - 1; i >= 0; i--) DeleteRow(rows[i]); }
-        public void AddNewRow() { }
-        public bool PostEditor() { return true; }
-        public bool UpdateCurrentRow() { return true; }
-        public void CloseEditor() { }
-        public void ShowEditor() { }
         public void HideEditor() { }
         public void ClearColumnsFilter() { ActiveFilterString = null; }
         public void ClearSorting() { }
         public void ShowFindPanel() { }
-        public void HideFindPanel() { }
         public void ApplyFindFilter(string text) { }
         public void PopulateColumns() { }
         public void PopulateColumns(object dataSource) { }
         public virtual void BestFitColumns() { GridControl?.AutoResizeColumns(); }
         public void BestFitColumns(bool useRowsLimit) { BestFitColumns(); }
         public event FocusedRowChangedEventHandler FocusedRowChanged;
-        public event FocusedColumnChangedEventHandler FocusedColumnChanged;
         public event SelectionChangedEventHandler SelectionChanged;
         public event CellValueChangedEventHandler CellValueChanged;
-        public event CellValueChangedEventHandler CellValueChanging;
-        public event CustomColumnDisplayTextEventHandler CustomColumnDisplayText;
         public event EventHandler ColumnFilterChanged;
         public event EventHandler ShownEditor;
         public event EventHandler HiddenEditor;

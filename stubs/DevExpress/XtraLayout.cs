@@ -36,7 +36,6 @@ namespace DevExpress.XtraLayout
     public partial class OptionsItemText
     {
         public int TextToControlDistance { get; set; }
-        public TextAlignModeItem TextAlignMode { get; set; }
     }
     public partial class OptionsItemCustomization
     {
@@ -90,7 +89,6 @@ namespace DevExpress.XtraLayout
         protected virtual void OnVisibilityChanged(bool visible) { }
         public void RestoreFromCustomization() { Visibility = LayoutVisibility.Always; }
         public void RestoreFromCustomization(BaseLayoutItem baseItem, InsertType type) { Visibility = LayoutVisibility.Always; }
-        public void HideToCustomization() { Visibility = LayoutVisibility.OnlyInCustomization; }
     }
 
     public partial class LayoutControlItem : BaseLayoutItem
@@ -113,7 +111,6 @@ namespace DevExpress.XtraLayout
         public LayoutGroupItemCollection(LayoutControlGroup owner) { this.owner = owner; }
         public new void Add(BaseLayoutItem item) { item.Parent = owner; base.Add(item); }
         public void AddRange(params BaseLayoutItem[] items) { foreach (var i in items) Add(i); }
-        public BaseLayoutItem FindByName(string name) { return Find(i => i.Name == name); }
     }
 
     public partial class LayoutControlGroup : BaseLayoutItem
@@ -133,7 +130,6 @@ namespace DevExpress.XtraLayout
         public LayoutControlItem AddItem(string text) { var i = new LayoutControlItem { Text = text }; Items.Add(i); return i; }
         public BaseLayoutItem AddItem(BaseLayoutItem item) { Items.Add(item); return item; }
         public LayoutControlGroup AddGroup(string text) { var g = new LayoutControlGroup { Text = text }; Items.Add(g); return g; }
-        public TabbedControlGroup AddTabbedGroup() { var g = new TabbedControlGroup(); Items.Add(g); return g; }
         public void Remove(BaseLayoutItem item) { Items.Remove(item); }
         public void BeginUpdate() { }
         public void EndUpdate() { }
@@ -152,20 +148,15 @@ namespace DevExpress.XtraLayout
     {
         public Rectangle? DesignTimeCustomizationFormPositionAndSize { get; set; }
         public bool ShowPropertyGrid { get; set; }
-        public bool ShowLoadButton { get; set; } = true;
-        public bool ShowSaveButton { get; set; } = true;
     }
     public partial class OptionsFocus
     {
         public bool AllowFocusControlOnLabelClick { get; set; }
         public bool MoveFocusRightToLeft { get; set; }
-        public bool EnableAutoTabOrder { get; set; } = true;
     }
     public partial class OptionsView
     {
-        public bool UseDefaultDragAndDropRendering { get; set; } = true;
         public bool AllowHotTrack { get; set; }
-        public bool DrawItemBorders { get; set; }
     }
 
     public partial class PopupMenuShowingEventArgs : EventArgs
@@ -193,8 +184,6 @@ namespace DevExpress.XtraLayout
         public bool AllowCustomization { get; set; } = true;
         public void BeginUpdate() { SuspendLayout(); }
         public void EndUpdate() { ResumeLayout(); }
-        public void ShowCustomizationForm() { }
-        public void HideCustomizationForm() { }
         public void SaveLayoutToXml(string path) { }
         public void RestoreLayoutFromXml(string path) { }
         public void SaveLayoutToStream(System.IO.Stream s) { }

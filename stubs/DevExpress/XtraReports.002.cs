@@ -111,6 +111,16 @@ namespace DevExpress.XtraReports.UI
         public DevExpress.XtraPrinting.Drawing.Watermark Watermark { get; } = new DevExpress.XtraPrinting.Drawing.Watermark();
         public event EventHandler BeforePrint;
         public event EventHandler AfterPrint;
-        public void LoadLayoutFromXml(Stream stream) { }
+        private byte[] layoutXml = new byte[0];
+
+        /// <summary>Keeps the layout XML as given (no report engine reads it).</summary>
+        public void LoadLayoutFromXml(Stream stream)
+        {
+            var copia = new MemoryStream();
+            stream.CopyTo(copia);
+            layoutXml = copia.ToArray();
+        }
+
+        public void SaveLayoutToXml(Stream stream) { stream.Write(layoutXml, 0, layoutXml.Length); }
     }
 }

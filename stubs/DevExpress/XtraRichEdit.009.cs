@@ -84,9 +84,11 @@ namespace DevExpress.XtraRichEdit
     }
 }
 
+namespace DevExpress.XtraRichEdit.Export.Html { public enum CssPropertiesExportType { Style, Link, Inline } }
+
 namespace DevExpress.XtraRichEdit.Export
 {
-    public enum CssPropertiesExportType { Style, Link, Inline }
+    using DevExpress.XtraRichEdit.Export.Html;
     public partial class HtmlDocumentExporterOptions
     {
         public bool EmbedImages { get; set; }
@@ -95,7 +97,6 @@ namespace DevExpress.XtraRichEdit.Export
     }
 }
 
-namespace DevExpress.XtraRichEdit.Export.Html { public partial class HtmlExportHelper { } }
 
 namespace DevExpress.XtraRichEdit.Commands
 {

@@ -35,8 +35,9 @@ namespace DevExpress.XtraRichEdit
         public void LoadDocument(string path)
         {
             fileName = path;
-            if (string.Equals(Path.GetExtension(path), ".rtf", StringComparison.OrdinalIgnoreCase)) LoadFile(path, RichTextBoxStreamType.RichText);
-            else Text = File.ReadAllText(path);
+            string ext = Path.GetExtension(path).ToLowerInvariant();
+            if (ext == ".rtf") LoadFile(path, RichTextBoxStreamType.RichText);
+            else Text = ext == ".txt" || ext == ".diz" ? File.ReadAllText(path) : "";
             Modified = false;
         }
 

@@ -123,3 +123,46 @@ namespace DevExpress.XtraRichEdit.UI
     public partial class ToggleBandedColumnsItem { public DevExpress.XtraBars.CheckBoxVisibility CheckBoxVisibility { get; set; } }
     public partial class ToggleTableAutoFitItem { public DevExpress.XtraBars.LinkPersistInfoCollection LinksPersistInfo { get; } = new DevExpress.XtraBars.LinkPersistInfoCollection(); }
 }
+
+// Rich-edit ribbon pages and groups that frmDashboardEdit's designer files set but whose field
+// declarations are not in the tree (type named after the field, without its number).
+namespace DevExpress.XtraRichEdit.UI
+{
+    public partial class ClipboardRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class EditingRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class FileRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class FileRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class FloatingPictureToolsArrangePageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class FloatingPictureToolsFormatPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class FloatingPictureToolsShapeStylesPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class FontRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class HistoryRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class HomeRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class IllustrationsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class InsertRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class InsertRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class LinksRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class PageBackgroundRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class PageLayoutRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class ParagraphRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class QuickAccessHistoryRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class StylesRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class SymbolsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableAlignmentRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableCellSizeRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableDesignRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class TableDrawBordersRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableLayoutRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+    public partial class TableMergeRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableRowsAndColumnsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableStyleOptionsRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableStylesRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TableTableRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class TablesRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
+    public partial class ViewRibbonPage : DevExpress.XtraBars.Ribbon.RibbonPage { }
+}
+
+namespace DevExpress.XtraRichEdit.Design
+{
+    public partial class RepositoryItemRichEditFontSizeEdit : DevExpress.XtraEditors.Repository.RepositoryItemComboBox { public object Control { get; set; } }
+}

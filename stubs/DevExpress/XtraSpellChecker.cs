@@ -21,8 +21,6 @@ namespace DevExpress.XtraSpellChecker.Native
         protected SpellCheckTextControllersManagerBase() { RegisterDefaults(); }
         protected abstract void RegisterDefaults();
         public void RegisterClass(Type editControlType, Type controllerType) { controllers[editControlType] = controllerType; }
-        public void UnregisterClass(Type editControlType) { controllers.Remove(editControlType); }
-        public bool IsClassRegistered(Type editControlType) { return FindControllerType(editControlType) != null; }
 
         /// <summary>The adapter for the control, from the registration of its type or nearest base type; null if none.</summary>
         public ISpellCheckTextController GetSpellCheckTextController(T editControl)

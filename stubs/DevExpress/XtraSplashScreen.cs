@@ -45,8 +45,6 @@ namespace DevExpress.XtraSplashScreen
         public static void CloseForm(bool throwExceptionIfAlreadyClosed, int closingDelay, Form parentForm) { CloseForm(false); }
         public void ShowWaitForm() { Show(); }
         public void CloseWaitForm() { Close(); }
-        public void SetWaitFormCaption(string caption) { Run(() => (form as WaitForm)?.SetCaption(caption)); }
-        public void SetWaitFormDescription(string description) { Run(() => (form as WaitForm)?.SetDescription(description)); }
         public void SendCommand(Enum cmd, object arg)
         {
             Run(() => { if (form is SplashScreen s) s.ProcessCommand(cmd, arg); else if (form is WaitForm w) w.ProcessCommand(cmd, arg); });

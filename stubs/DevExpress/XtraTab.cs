@@ -17,7 +17,6 @@ namespace DevExpress.XtraTab
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public DevExpress.XtraEditors.ImageOptions ImageOptions { get; } = new DevExpress.XtraEditors.ImageOptions();
         public bool PageVisible { get; set; } = true;
-        public bool PageEnabled { get; set; } = true;
         public DefaultBoolean ShowCloseButton { get; set; }
         public string Tooltip { get; set; }
     }
@@ -75,7 +74,6 @@ namespace DevExpress.XtraTab
         public object Images { get; set; }
         public event TabPageChangedEventHandler SelectedPageChanged;
         public event TabPageChangingEventHandler SelectedPageChanging;
-        public event EventHandler CloseButtonClick;
         protected override void OnSelectedIndexChanged(EventArgs e)
         {
             base.OnSelectedIndexChanged(e);
