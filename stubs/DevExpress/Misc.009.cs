@@ -217,3 +217,12 @@ namespace DevExpress.Utils
 {
     public partial class ImageCollection { public ImageCollection(bool useDisposing) { } }
 }
+
+namespace DevExpress.XtraEditors.Repository
+{
+    public partial class RepositoryItemCollection
+    {
+        /// <summary>The repository item with this name, or null.</summary>
+        public RepositoryItem this[string name] { get { return Find(i => i.Name == name); } }
+    }
+}

@@ -175,6 +175,7 @@ namespace DevExpress.XtraBars.Docking2010.Views
             d.Caption = control.Text;
             Documents.Add(d);
             if (Manager?.MdiParent != null && control is Form f && !f.TopLevel == false) { f.MdiParent = Manager.MdiParent; }
+            else if (Manager?.MdiParent != null && !(control is Form)) { control.Dock = DockStyle.Fill; Manager.MdiParent.Controls.Add(control); control.BringToFront(); }
             Activate(d);
             return d;
         }

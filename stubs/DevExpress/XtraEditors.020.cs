@@ -1,8 +1,4 @@
 // Stand-in for DevExpress.XtraEditors (separator and label look-and-feel fvp3 uses).
-// NOTE for the owner of this stand-in (not changed here, it is in your files):
-// - SplashScreenManager.Close (XtraSplashScreen.cs) must use BeginInvoke, not Invoke: fvp3 closes the splash from a
-//   worker thread while the UI thread waits on that worker, so Invoke deadlocks at start-up;
-// - TabbedView.AddDocument shows forms only: a plain control such as fvp3's home tab is kept in Documents but never shown.
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;

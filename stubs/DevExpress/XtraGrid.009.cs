@@ -49,6 +49,7 @@ namespace DevExpress.XtraGrid.Views.Base
     }
     public partial class BaseView
     {
+        public GridColumnCollection Columns { get { return (this as ColumnView)?.Columns; } }
         public object GetRowCellValue(int rowHandle, GridColumn column) { return (this as ColumnView)?.GetRowCellValue(rowHandle, column); }
         public string GetRowCellDisplayText(int rowHandle, GridColumn column) { return (this as ColumnView)?.GetRowCellDisplayText(rowHandle, column); }
     }

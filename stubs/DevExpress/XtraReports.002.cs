@@ -61,7 +61,7 @@ namespace DevExpress.XtraReports.UI
         public PointFloat LocationFloat { get; set; }
         public XRControlCollection Controls { get; } = new XRControlCollection();
         public object Tag { get; set; }
-        public event EventHandler BeforePrint;
+        public event System.Drawing.Printing.PrintEventHandler BeforePrint;
         public event EventHandler AfterPrint;
     }
 
@@ -86,6 +86,10 @@ namespace DevExpress.XtraReports.UI
     }
 
     public partial class Band : XRControl { }
+    public partial class BandCollection : List<Band>
+    {
+        public void AddRange(Band[] bands) { base.AddRange(bands); }
+    }
     public partial class DetailBand : Band { }
     public partial class PageHeaderBand : Band { }
     public partial class PageFooterBand : Band { }
@@ -102,14 +106,14 @@ namespace DevExpress.XtraReports.UI
 
     public partial class XtraReport
     {
-        public List<Band> Bands { get; } = new List<Band>();
+        public BandCollection Bands { get; } = new BandCollection();
         public object DataSource { get; set; }
         public bool Landscape { get; set; }
         public System.Drawing.Printing.Margins Margins { get; set; } = new System.Drawing.Printing.Margins(100, 100, 100, 100);
         public int PageWidth => Landscape ? 1100 : 850;
         public PrintingSystem PrintingSystem { get; } = new PrintingSystem();
         public DevExpress.XtraPrinting.Drawing.Watermark Watermark { get; } = new DevExpress.XtraPrinting.Drawing.Watermark();
-        public event EventHandler BeforePrint;
+        public event System.Drawing.Printing.PrintEventHandler BeforePrint;
         public event EventHandler AfterPrint;
         private byte[] layoutXml = new byte[0];
 

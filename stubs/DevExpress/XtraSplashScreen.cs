@@ -66,7 +66,7 @@ namespace DevExpress.XtraSplashScreen
         {
             var f = form; form = null;
             if (f == null || f.IsDisposed) return;
-            if (f.InvokeRequired) f.Invoke((Action)f.Close); else f.Close();
+            if (f.InvokeRequired) f.BeginInvoke((Action)f.Close); else f.Close();
         }
     }
 }

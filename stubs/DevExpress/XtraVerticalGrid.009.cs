@@ -29,11 +29,13 @@ namespace DevExpress.XtraVerticalGrid
     }
     public partial class PropertyGridOptionsBehavior { public bool AllowDynamicRowLoading { get; set; } public bool UseDefaultEditorsCollection { get; set; } }
     public partial class PropertyGridOptionsFind { public string FindFilterColumns { get; set; } }
-    public partial class PropertyGridOptionsView { public bool MinRowAutoHeight { get; set; } }
+    public partial class PropertyGridOptionsView { public int MinRowAutoHeight { get; set; } }
 
-    public partial class PropertyGridControl : PropertyGrid
+    public partial class PropertyGridControl : PropertyGrid, ISupportInitialize
     {
         public PropertyGridControl() { SelectedObjectsChanged += (s, e) => DataSourceChanged?.Invoke(this, EventArgs.Empty); }
+        public void BeginInit() { }
+        public void EndInit() { }
         public VGridRowsIterator RowsIterator { get; } = new VGridRowsIterator();
         public PropertyGridOptionsBehavior OptionsBehavior { get; } = new PropertyGridOptionsBehavior();
         public PropertyGridOptionsFind OptionsFind { get; } = new PropertyGridOptionsFind();

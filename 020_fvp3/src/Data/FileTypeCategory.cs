@@ -20,6 +20,7 @@ namespace fvp3.Data
         MsProject,
         Presentation,
         Visio,
-        Custom
+        Custom,
+        NoneSelected = -1
     }
 }

@@ -8,7 +8,8 @@ namespace fvp3.Forms
     {
         True,
         False,
-        Cancel
+        Cancel,
+        OK = True
     }
 
     public interface IFileTypeOpener

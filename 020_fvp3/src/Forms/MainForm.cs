@@ -951,7 +951,7 @@ namespace fvp3.Forms
 
         private static void MinimizeFootprint()
         {
-            EmptyWorkingSet(System.Diagnostics.Process.GetCurrentProcess().Handle);
+            try { EmptyWorkingSet(System.Diagnostics.Process.GetCurrentProcess().Handle); } catch (DllNotFoundException) { }
         }
 
         /// <summary>

@@ -130,7 +130,7 @@ namespace fvp3.Lic
         {
 
             var passphraseType = PassphraseType.NoLicense;
-            var regLic = await doAsyncPostRequest("https://licensing.example/rd/fvp3/reg/nl.php", passphraseType, null, 30000);
+            var regLic = await doAsyncPostRequest(Properties.Settings.Default.LicenseServerUrl + "nl.php", passphraseType, null, 30000);
             if (regLic.Item1)
             {
                 return Tuple.Create(regLic.Item2, (string)null);
@@ -175,7 +175,7 @@ namespace fvp3.Lic
         public static async Task<int> CheckTrialLicense()
         {
             var passphraseType = PassphraseType.CheckTrial;
-            var regLic = await doAsyncPostRequest("https://licensing.example/rd/fvp3/reg/ct.php", passphraseType, null, 3000);
+            var regLic = await doAsyncPostRequest(Properties.Settings.Default.LicenseServerUrl + "ct.php", passphraseType, null, 3000);
 
             return regLic.Item2;
         }
@@ -183,7 +183,7 @@ namespace fvp3.Lic
         public static async Task<int> ActivateRegLicense(string key)
         {
             var passphraseType = PassphraseType.ActivateLicense;
-            var regLic = await doAsyncPostRequest("https://licensing.example/rd/fvp3/reg/al.php", passphraseType, key, 30000);
+            var regLic = await doAsyncPostRequest(Properties.Settings.Default.LicenseServerUrl + "al.php", passphraseType, key, 30000);
 
             return regLic.Item2;
         }
@@ -194,7 +194,7 @@ namespace fvp3.Lic
 
             string key = LicUtils.GetRegKeyWithDashes(licData);
 
-            var regLic = await doAsyncPostRequest("https://licensing.example/rd/fvp3/reg/ca.php", passphraseType, key, 3000);
+            var regLic = await doAsyncPostRequest(Properties.Settings.Default.LicenseServerUrl + "ca.php", passphraseType, key, 3000);
 
             return regLic.Item2;
         }
@@ -205,7 +205,7 @@ namespace fvp3.Lic
 
             string key = LicUtils.GetRegKeyWithDashes(licData);
 
-            var regLic = await doAsyncPostRequest("https://licensing.example/rd/fvp3/reg/da.php", passphraseType, key, 30000);
+            var regLic = await doAsyncPostRequest(Properties.Settings.Default.LicenseServerUrl + "da.php", passphraseType, key, 30000);
 
             return regLic.Item2;
         }

@@ -17,7 +17,9 @@ namespace BranoMex.Hydra.Unmanaged
 		Clr64 = 4,
 		Fmx = 5,
 		Xap = 6,
-		Jar = 7
+		Jar = 7,
+		HY_EXECUTABLE_TYPE_NATIVE_DLL = Win32, HY_EXECUTABLE_TYPE_NATIVE_EXE = Win64, HY_EXECUTABLE_TYPE_MANAGED_DLL = Clr32, HY_EXECUTABLE_TYPE_MANAGED_EXE = Clr64,
+		HY_EXECUTABLE_TYPE_FIREMONKEY = Fmx, HY_EXECUTABLE_TYPE_SILVERLIGHT = Xap, HY_EXECUTABLE_TYPE_JAVA = Jar
     }
 
 	internal delegate int Win32WndProc(IntPtr hWnd, int Msg, int wParam, int lParam);

@@ -8,7 +8,7 @@ namespace BranoMex.Hydra.Host.Java
     /// Pushes a local frame with room for 16 references on creation and pops it on Dispose; use in
     /// a using block so frames stay balanced.
     /// </summary>
-    internal sealed class JavaLocalFrame : IDisposable
+    internal sealed class JavaLocalFrame : IJavaFrame
     {
         #region Implementation
         private const int FRAME_SIZE = 16;

@@ -1,0 +1,21 @@
+// Stands in for NFeLib: namespaces that callers import.
+namespace NFeLib.NFE { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.Destinatario { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.Emitente { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.Identificacao { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.Observacoes { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.PagCobranca { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.TranspVolumes { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Informacoes.Totais { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Servicos.Autorizacao { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Servicos.ConsSitNFe { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Servicos.DistribuicaoDFe { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Servicos.Inutilizacao { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.BaseNF.Servicos.RecepcaoEvento { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.Processos { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.Utils { internal static class NamespaceMarker { } }
+namespace NFeLib.NFE.WebServices { internal static class NamespaceMarker { } }
