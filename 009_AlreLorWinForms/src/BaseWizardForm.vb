@@ -37,9 +37,9 @@ Public Class BaseWizardForm
 
   End Sub
 
-  Public ReadOnly Property PersistentStateSvc As Services.RunningApplication.IApplicationState
+  Public ReadOnly Property PersistentStateSvc As Global.AlreLor.Services.RunningApplication.IApplicationState
     Get
-      Return ServiceProviders.Instance.GetProvider(Of Services.RunningApplication.IApplicationState)()
+      Return ServiceProviders.Instance.GetProvider(Of Global.AlreLor.Services.RunningApplication.IApplicationState)()
     End Get
   End Property
 

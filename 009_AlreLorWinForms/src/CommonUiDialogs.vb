@@ -39,22 +39,22 @@ Public Class CommonUiDialogs
         Dim email As New AlreLor.WinForms.Mail.Email With {.Subject = subject, .Body = If(String.IsNullOrEmpty(body), " ", body)}
 
         If toEmails IsNot Nothing AndAlso toEmails.Length > 0 Then
-            For Each str In toEmails
+            For Each str As String In toEmails
                 email.To.Add(str)
             Next
         End If
         If ccEmails IsNot Nothing AndAlso ccEmails.Length > 0 Then
-            For Each str In ccEmails
+            For Each str As String In ccEmails
                 email.CC.Add(str)
             Next
         End If
         If bccEmails IsNot Nothing AndAlso bccEmails.Length > 0 Then
-            For Each str In bccEmails
+            For Each str As String In bccEmails
                 email.BCC.Add(str)
             Next
         End If
         If files IsNot Nothing AndAlso files.Length > 0 Then
-            For Each str In files
+            For Each str As String In files
                 email.AddAttachmet(str)
             Next
         End If

@@ -218,7 +218,7 @@ Partial Public Class CreateExcelFile
                     End If
 
                     If decimalVals(colInx) Then
-                        AppendDecimalCell(colStringName(colInx) & rowIndex.ToString(), DirectCast(If(cellValue Is Nothing, 0.0, CDbl(cellValue)), Double), writer)
+                        AppendDecimalCell(colStringName(colInx) & rowIndex.ToString(), CType(If(cellValue Is Nothing, 0.0, CDbl(cellValue)), Double), writer)
                         Continue For
                     End If
                     ' Unflagged values go out through ToString, so their text follows the current

@@ -999,7 +999,7 @@ Public Class DataGridControl
         Dim frm As frmPivotGrid
         ' Holding Ctrl, or having no pivot window yet, creates a new window. Otherwise the most
         ' recently created one is reused.
-        If m_PivotGrids.Count = 0 OrElse Control.ModifierKeys = Keys.Control Then
+        If m_PivotGrids.Count = 0 OrElse System.Windows.Forms.Control.ModifierKeys = Keys.Control Then
             frm = New frmPivotGrid()
             frm.MdiParent = FindForm()?.MdiParent
             ' Closing only hides the window, so it stays in the list for reuse. Hidden windows are

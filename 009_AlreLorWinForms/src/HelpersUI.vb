@@ -69,7 +69,7 @@ Public Class HelpersUI
             fileToEdit = fileToEdit.Substring(0, fileToEdit.LastIndexOf(":"))
         End If
 
-        Dim cdiag As Services.UI.ICommonDialogsService = ServiceProviders.Instance.GetProvider(Of Services.UI.ICommonDialogsService)
+        Dim cdiag As Global.AlreLor.Services.UI.ICommonDialogsService = ServiceProviders.Instance.GetProvider(Of Global.AlreLor.Services.UI.ICommonDialogsService)
         cdiag.OpenFileEditor(fileToEdit, lineToEdit)
     End Sub
 
@@ -178,7 +178,7 @@ Public Class HelpersUI
 
     Public Shared Sub ReportFileSaved(fname As String)
         Try
-            Dim reporting As Services.Logging.IReportFileSaved = AlreLor.ServiceProviders.Instance.GetProvider(Of Services.Logging.IReportFileSaved)
+            Dim reporting As Global.AlreLor.Services.Logging.IReportFileSaved = AlreLor.ServiceProviders.Instance.GetProvider(Of Global.AlreLor.Services.Logging.IReportFileSaved)
             If reporting IsNot Nothing Then reporting.ReportFileSaved(fname)
         Catch ex As Exception
             If Debugger.IsAttached Then Throw

@@ -142,7 +142,7 @@ Public Class RibbonMenuHelpers
     Public Shared Sub CreateRibbonButtons(RibbonControl1 As RibbonControl, enumType As Type, Optional insertPosition As Integer = -1)
         Dim ribbonpage As RibbonPage = Nothing
         Dim ribbongroup As RibbonPageGroup = Nothing
-        For Each val In [Enum].GetValues(enumType)
+        For Each val As Object In [Enum].GetValues(enumType)
             Dim EnumValue As FieldInfo = enumType.GetField([Enum].GetName(enumType, val))
             Dim MenuPg As MenuPageAttribute = Attribute.GetCustomAttribute(EnumValue, GetType(MenuPageAttribute), True)
             Dim MenuGroup As MenuGroupAttribute = Attribute.GetCustomAttribute(EnumValue, GetType(MenuGroupAttribute), True)

@@ -10,7 +10,7 @@ Public Class frmActivationWizard
 
     Private ReadOnly Property BuyNowUrl As String
         Get
-            Return ServiceProviders.Instance.GetProvider(Of IMarketingHelperService).GetUrl(IMarketingHelperService.MarketingHelperType.BuyNowLink)
+            Return ServiceProviders.Instance.GetProvider(Of IMarketingHelperService).GetUrl(IMarketingHelperService.MarketingHelperType.BuyUrl)
         End Get
     End Property
 

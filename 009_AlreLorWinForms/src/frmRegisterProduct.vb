@@ -7,7 +7,7 @@ Public Class frmRegisterProduct
             lblVersion.Text = GlobalProperties.AppContext.ApplicationName + " v" + GlobalProperties.AppContext.ApplicationVersion
             ' If building the URL fails, the exception is handled as a warning and the designer's
             ' link text stays.
-            LabelControl1.Text = "<href=" + GlobalProperties.MarketingHelpers.GetUrl(IMarketingHelperService.MarketingHelperType.LplBuyProduct) +
+            LabelControl1.Text = "<href=" + GlobalProperties.MarketingHelpers.GetUrl(IMarketingHelperService.MarketingHelperType.BuyUrl) +
              ">Purchase License</href>"
         Catch ex As Exception
             ExceptionHandler.HandleWarningException(ex)
@@ -102,7 +102,7 @@ Public Class frmRegisterProduct
     Private Sub LabelControl1_HyperlinkClick(sender As Object, e As DevExpress.Utils.HyperlinkClickEventArgs) Handles LabelControl1.HyperlinkClick
         Try
             ' Opens the URL from the marketing service, not the href in the label text.
-            Process.Start(GlobalProperties.MarketingHelpers.GetUrl(IMarketingHelperService.MarketingHelperType.LplBuyProduct))
+            Process.Start(GlobalProperties.MarketingHelpers.GetUrl(IMarketingHelperService.MarketingHelperType.BuyUrl))
         Catch ex As Exception
             ExceptionHandler.HandleAppException(ex)
         End Try

@@ -310,6 +310,7 @@ Partial Public Class ucOutputWindow
         ExtensionsUI.CallOnUIThread(Me.RibbonControl1, Sub()
 
                                                            Me.BeginUpdate()
+                                                           If s.Item2 = "html" Then RichEditCtl.Document.AppendHtmlText(s.Item1) Else RichEditCtl.Document.AppendText(s.Item1)
 
                                                            Me.EndUpdate()
 
@@ -388,7 +389,7 @@ Partial Public Class ucOutputWindow
             .Options.Hyperlinks.ModifierKeys = Windows.Forms.Keys.None
             ' This runs only at runtime, so the designer never evaluates the application context.
             If Not Me.DesignMode Then
-                .Document.DocumentProperties.Creator = $"{AlreLor.GlobalProperties.AppContext?.ApplicationName} - AlreLor Software (www.alrelor.com)"
+                .Document.DocumentProperties.Creator = $"{AlreLor.WinForms.GlobalProperties.AppContext?.ApplicationName} - AlreLor Software (www.alrelor.com)"
             End If
         End With
         ' The styles are rebuilt on every skin change, so light and dark theme colours follow the
@@ -398,7 +399,7 @@ Partial Public Class ucOutputWindow
                 SetSkinStyles(RichEditCtl)
                 TestDebugStyles()
             Catch ex As Exception
-                AlreLor.GlobalProperties.ExceptionHandler.HandleDebugException(ex)
+                AlreLor.WinForms.GlobalProperties.ExceptionHandler.HandleDebugException(ex)
             End Try
 
         End Sub)

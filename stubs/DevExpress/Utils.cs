@@ -182,8 +182,8 @@ namespace DevExpress.Utils.Drawing
 namespace DevExpress.Utils.Design
 {
     public enum ImageSize { Size16x16, Size32x32 }
-    public enum ImageType { Colored, GrayScaled, Svg }
-    public interface ISvgPaletteProvider { }
+    public enum ImageType { Colored, GrayScaled, Svg, Static, PNG, Grayscale }
+    public interface ISvgPaletteProvider { System.Drawing.Color GetColor(System.Drawing.Color c); }
 }
 
 namespace DevExpress.Utils.Frames

@@ -263,7 +263,6 @@ namespace DevExpress.XtraGrid.Views.Grid
     {
         public List<GridScrollAnnotationInfo> Annotations { get; set; } = new List<GridScrollAnnotationInfo>();
     }
-    public delegate void GridCustomScrollAnnotationsEventHandler(object sender, GridCustomScrollAnnotationsEventArgs e);
 
     public partial class GridView : ColumnView
     {
@@ -307,7 +306,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public void InvalidateRow(int rowHandle) { GridControl?.InvalidateRow(rowHandle); }
         public event PopupMenuShowingEventHandler PopupMenuShowing;
         public event RowStyleEventHandler RowStyle;
-        public event GridCustomScrollAnnotationsEventHandler CustomScrollAnnotation;
+        public event EventHandler<GridCustomScrollAnnotationsEventArgs> CustomScrollAnnotation;
     }
 }
 

@@ -33,11 +33,11 @@ Namespace Services
                     Select Case type
                         Case AlreLor.Services.ILogger.MessageType.Debug
                             m_OutputWindow.AppendDebugLine(result)
-                        Case AlreLor.Services.ILogger.MessageType.Information
+                        Case AlreLor.Services.ILogger.MessageType.Info
                             m_OutputWindow.AppendInformationLine(result)
                         Case AlreLor.Services.ILogger.MessageType.Warning
                             m_OutputWindow.AppendWarningLine(result)
-                        Case AlreLor.Services.ILogger.MessageType.Important
+                        Case AlreLor.Services.ILogger.MessageType.ReportProgress
                             ' Important has no dedicated method and uses the style named
                             ' "RedBold".
                             m_OutputWindow.AppendLine(result, "RedBold")

@@ -102,11 +102,11 @@ Public Class DevexpressRichEditConrolLogger
             Select Case type
                 Case ILogger.MessageType.Debug
                     AppendDebugLine(s)
-                Case ILogger.MessageType.Information
+                Case ILogger.MessageType.Info
                     AppendLine(s)
                 Case ILogger.MessageType.Warning
                     AppendWarningLine(s)
-                Case ILogger.MessageType.Exception
+                Case ILogger.MessageType.[Error]
                     AppendErrorLine(s)
                 Case ILogger.MessageType.Fatal
                     AppendFatalLine("***** " + s)

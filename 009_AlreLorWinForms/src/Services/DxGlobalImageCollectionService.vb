@@ -216,7 +216,7 @@ Namespace Services
         End Sub
 
         Private Function GetPalette() As DevExpress.Utils.Design.ISvgPaletteProvider
-            Return Skins.SkinHelpers.Instance.Pallette
+            Return SkinHelpers.Instance.Pallette
         End Function
     End Class
 End Namespace

@@ -1,7 +1,7 @@
 Imports System.Collections.Concurrent
 Imports System.Security
 Imports AlreLor.Extensions
-Imports AlreLor.Services.UI.IUserAndPasswordProvider
+Imports UserAndPasswordModel = AlreLor.Services.UI.IUserAndPasswordProvider.UserAndPasswordModel
 
 Namespace Services
 Public Class UserAndPasswordProvider

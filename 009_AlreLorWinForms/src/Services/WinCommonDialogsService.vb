@@ -52,7 +52,7 @@ Public Class WinCommonDialogsService
     ''' For example, {FilterTXT, FilterCSV} gives "Text File (*.txt)|*.txt|Comma Separated File
     ''' (*.csv)|*.csv". An empty array gives an empty string.
     ''' </summary>
-    Public Shared Function CreateDialogFilter(filters As String()) As String
+    Public Shared Function CreateDialogFilter(ParamArray filters As String()) As String
         Return String.Join("|", filters)
     End Function
 

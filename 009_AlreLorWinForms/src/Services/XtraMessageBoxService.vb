@@ -86,7 +86,7 @@ Public Class XtraMessageBoxService
             f.Text &= " - " & f.Owner.Text
             f.Icon = f.Owner.Icon
         Else
-            f.Icon = My.Resources.BusinessObject
+            f.Icon = My.Resources.Resources.BusinessObject
         End If
         For Each ctrl As Object In f.Controls
             If TypeOf ctrl Is SimpleButton Then

@@ -1,0 +1,27 @@
+Imports AlreLor.Services.RunningApplication
+Imports AlreLor.Services.UI
+Imports AlreLor.WinForms
+
+Public Class ServiceWiringTests
+    Public Sub New()
+        EnsureServices()
+    End Sub
+
+    <Fact>
+    Public Sub RegisterCommonWinFormsServicesSetsTheServicesTheProgramReads()
+        Assert.StartsWith("AlreLorWinFormsTests", GlobalProperties.AppContext.ApplicationName)
+        Assert.IsType(Of Services.WinCommonDialogsService)(GlobalProperties.CommonFileDialogs)
+        Assert.IsType(Of Services.DxGlobalImageCollectionService)(GlobalProperties.GlobalImages)
+        Assert.NotNull(GlobalProperties.AppStateService)
+        Assert.NotNull(GlobalProperties.Configuration)
+        Assert.NotNull(GlobalProperties.ExceptionHandler)
+        Assert.NotNull(ServiceProviders.Instance.GetProvider(Of ILicenseHelpersService)())
+        Assert.NotNull(ServiceProviders.Instance.GetProvider(Of IUserAndPasswordProvider)())
+    End Sub
+
+    <Fact>
+    Public Sub ImagesFallBackToBlankPlaceholdersOfTheAskedSize()
+        Assert.Equal(32, GlobalProperties.GlobalImages.GetImage32x32("save").Width)
+        Assert.Equal(16, GlobalProperties.GlobalImages.GetImage16x16("save").Width)
+    End Sub
+End Class
