@@ -6,7 +6,7 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build Solution.slnx -nologo -v q || exit 1
 log=$(mktemp)
-xvfb-run -a dotnet test Solution.slnx --no-build -nologo 2>&1 | tee "$log"
+xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test Solution.slnx --no-build -nologo -m:1 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 passed=$(grep -oE 'Passed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
 failed=$(grep -oE 'Failed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')

@@ -13,6 +13,7 @@ using XMIoT.Framework.Settings;
 using XMIoT.Framework.Settings.Enums;
 using RalvaVik.OpenAIAssistant.Properties;
 using Attribute = XMIoT.Framework.Attribute;
+using File = System.IO.File;
 
 namespace RalvaVik.OpenAIAssistant
 {

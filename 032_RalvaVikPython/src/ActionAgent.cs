@@ -544,10 +544,10 @@ namespace RalvaVik.Python
                                 CreateNoWindow = true
                             }
                         };
-                        cmd.StartInfo.ArgumentList.Add(this.filePath);
+                        cmd.StartInfo.Arguments += " \"" + this.filePath + "\"";
                         foreach (string argument in arguments)
                         {
-                            cmd.StartInfo.ArgumentList.Add(argument);
+                            cmd.StartInfo.Arguments += " \"" + argument.Replace("\"", "\\\"") + "\"";
                         }
 
                         cmd.Start();
@@ -561,7 +561,7 @@ namespace RalvaVik.Python
                             // line, split on CRLF. Only the first two colon-separated parts are
                             // used, so for "temp:12:5" the value is "12". When a name repeats, the
                             // first value wins.
-                            string[] outputVals = result.Trim().Split("\r\n");
+                            string[] outputVals = result.Trim().Split(new[] { "\r\n" }, StringSplitOptions.None);
 
                             Dictionary<string, string> consoleOutput = new Dictionary<string, string>();
                             foreach (string output in outputVals)

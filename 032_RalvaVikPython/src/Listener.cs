@@ -289,7 +289,7 @@ namespace RalvaVik.Python
 			// must fire outside of the GIL (deadlock)
 
 			var output = new JArray();
-			string pyScript = "";
+			string pyScript = script;
 
 			// The save code is added only when globals are configured.
 			pyScript = globals.Count > 0 ? GlobalsSaveInsert(pyScript) : pyScript;

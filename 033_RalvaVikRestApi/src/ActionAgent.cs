@@ -1,6 +1,5 @@
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using Newtonsoft.Json.Schema;
 using RestSharp;
 using System;
 using System.Collections.Generic;
@@ -172,6 +171,11 @@ namespace RalvaVik.RestApi
 
 		public void Destroy()
 		{
+		}
+
+		public string GetConfigurationTemplate(string template, IDictionary<string, string> parameters)
+		{
+			return Rest.GetConfigurationTemplate(template, parameters, ParentOutputs);
 		}
 
 		public IEnumerable<XMIoT.Framework.Attribute> GetInputAttributes(string endpoint, IDictionary<string, string> parameters)

@@ -107,6 +107,11 @@ namespace RalvaVik.RestApi
         {
         }
 
+        public string GetConfigurationTemplate(string template, IDictionary<string, string> parameters)
+        {
+            return Rest.GetConfigurationTemplate(template, parameters, null);
+        }
+
         public string GetVariableValue(string variableName, bool isEncrypted = false)
         {
             var args = new XMIoT.Framework.OnVariableRequestArgs(variableName);

@@ -2,12 +2,10 @@ using NetMQ.Sockets;
 using System;
 using System.Collections.Generic;
 using XMIoT.Framework;
-using RalvaVik.XMQ.Configuration;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using Bogus;
 using NetMQ;
-using XMCodeConfigPOC.EntryConfig;
 using Attribute = XMIoT.Framework.Attribute;
 
 namespace RalvaVik.XMQ

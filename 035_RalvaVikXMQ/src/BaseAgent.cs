@@ -16,6 +16,7 @@ using NetMQ;
 using NetMQ.Sockets;
 using Bogus.DataSets;
 using Attribute = XMIoT.Framework.Attribute;
+using Group = XMIoT.Framework.Settings.Group;
 
 namespace RalvaVik.XMQ
 {
@@ -695,11 +696,13 @@ namespace RalvaVik.XMQ
                         socket.Options.CurveCertificate = NetMQCertificate.CreateFromSecretKey(serverPrivateKey);
                     }
                     // Binds on all interfaces with the given port.
+                    // Mono adds SO_REUSEPORT to the bind, so a second router would share the port: an exclusive probe fails first.
+                    var probe = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Any, int.Parse(port)); probe.Start(); probe.Stop();
                     socket.Bind("tcp://*:" + port);
                     router = new LogicRouter(socket);
                     return true;
                 }
-                catch (NetMQException ex) when (ex.ErrorCode == ErrorCode.AddressAlreadyInUse)
+                catch (Exception ex) when ((ex as NetMQException)?.ErrorCode == ErrorCode.AddressAlreadyInUse || (ex as System.Net.Sockets.SocketException)?.SocketErrorCode == System.Net.Sockets.SocketError.AddressAlreadyInUse)
                 {
                     socket.Dispose();
                     return false;
@@ -741,7 +744,7 @@ namespace RalvaVik.XMQ
 
             private void HandleRouterOutgoingMessages()
             {
-                foreach (var dealer in ConnectedDealers)
+                foreach (var dealer in ConnectedDealers.ToList())
                 {
                     if (dealer.Value == true)
                     {
