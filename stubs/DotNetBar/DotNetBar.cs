@@ -152,8 +152,10 @@ namespace DevComponents.DotNetBar
     }
 
     /// <summary>Toolbar: a ToolStrip.</summary>
-    public class Bar : ToolStrip
+    public class Bar : ToolStrip, ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public Bar() { Items = new SubItemsCollection(this); }
         public new SubItemsCollection Items { get; }
         internal void Mostrar(BaseItem item)

@@ -22,8 +22,10 @@ namespace FastColoredTextBoxNS
         public Place End { get; set; }
     }
 
-    public class FastColoredTextBox : TextBox
+    public class FastColoredTextBox : TextBox, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
         public FastColoredTextBox() { Multiline = true; ScrollBars = ScrollBars.Both; AcceptsTab = true; }
         public bool AutoIndentExistingLines { get; set; }
         public Size AutoScrollMinSize { get; set; }

@@ -18,3 +18,6 @@ namespace MaximusModel.Annotations
         public NotifyPropertyChangedInvocatorAttribute(string parameterName) { }
     }
 }
+
+// Maximus.Global (the Maximus system's global settings): 002 imports the namespace and uses nothing of it.
+namespace Maximus.Global { internal static class NamespaceMarker { } }

@@ -137,3 +137,11 @@ namespace PBM
         }
     }
 }
+
+namespace PBM.FPop
+{
+    /// <summary>The client proxy of the Farmácia Popular authorisation service (declared by 002's rptNFe, not called).</summary>
+    public class ServicoSolicitacaoWSService : System.Web.Services.Protocols.SoapHttpClientProtocol
+    {
+    }
+}

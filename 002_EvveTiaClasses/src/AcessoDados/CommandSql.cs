@@ -268,10 +268,10 @@ namespace EvveTia.Classes.AcessoDados
             return SqlGerado;
         }
 
-        public static IDbCommand Select(string Sql)
+        public static IDbCommand Select(string CommandText)
         {
             IDbCommand SqlGerado = Classes.AcessoDados.DAL.ObjectCommand();
-            SqlGerado.CommandText = Sql;
+            SqlGerado.CommandText = CommandText;
             return SqlGerado;
         }
 

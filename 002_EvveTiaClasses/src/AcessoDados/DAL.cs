@@ -8,7 +8,7 @@ using System.Linq;
 
 namespace EvveTia.Classes.AcessoDados
 {
-    public class DAL
+    public partial class DAL
     {
         public static WsReplic.WsGeral Replic = new WsReplic.WsGeral();
         public static WsInteg.WsIntegrador WsIntegra = new WsInteg.WsIntegrador();

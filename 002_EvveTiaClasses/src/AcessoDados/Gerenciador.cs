@@ -60,7 +60,7 @@ namespace EvveTia.Classes.AcessoDados
             }
             return result;
         }
-        public static List<T> ListT<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere, List<Object> parameters)
+        public static List<T> ListT<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere = null, List<Object> parameters = null)
         {
             IDbCommand cmd = DAL.ObjectCommand();
             List<T> lst = new List<T>();
@@ -142,7 +142,7 @@ namespace EvveTia.Classes.AcessoDados
             return row[column.ColumnName];
         }
 
-        public static List<T> ListTServ<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere, List<Object> parameters)
+        public static List<T> ListTServ<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere = null, List<Object> parameters = null)
         {
             IDbCommand cmd = DAL.ObjectCommand();
             List<T> lst = new List<T>();
@@ -229,7 +229,7 @@ namespace EvveTia.Classes.AcessoDados
             return lst;
         }
 
-        public static T Find<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere, List<Object> parameters)
+        public static T Find<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere = null, List<Object> parameters = null)
         {
             IDbCommand cmd = DAL.ObjectCommand();
             List<T> lst = new List<T>();

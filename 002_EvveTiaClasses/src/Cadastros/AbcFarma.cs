@@ -74,7 +74,7 @@ namespace EvveTia.Classes.Cadastros
             try { con.Open(); }
             catch
             {
-                GeralSoldaren.Message.Show("Servidor Offline. Tente novamente mais tarde.", Config.TipoMensagem.Exclamation);
+                GeralSoldaren.Message.Show("Servidor Offline. Tente novamente mais tarde.", TipoMensagem.Exclamation);
                 return false;
             }
             var conN = new SqlConnection(DAL.StringConnection);
@@ -98,7 +98,7 @@ namespace EvveTia.Classes.Cadastros
             }
             catch (Exception ex)
             {
-                GeralSoldaren.Message.Show("Problema na copia do portal :" + ex.Message, Config.TipoMensagem.Bloqueio);
+                GeralSoldaren.Message.Show("Problema na copia do portal :" + ex.Message, TipoMensagem.Bloqueio);
                 conN.Close();
                 con.Close();
             }

@@ -272,7 +272,7 @@ namespace EvveTia.Classes.Config
         /// <returns></returns>
         public static string LimparCaracteres(string texto)
         {
-            return Geral.Geral.FiltrarNumeros(texto);
+            return Geral.FiltrarNumeros(texto);
         }
         /// <summary>
         /// Keeps only digits, then truncates or zero-pads to exactly QuantCasas: 12.5 with 5 places

@@ -56,7 +56,7 @@ namespace EvveTia.Classes.Convenio
             DataBaseExtensoes.GravarConfigGeral("C_FaixaConv", iC_FaixaConv.ToString());
             var sCodigo = iC_FaixaConv.ToString();
 
-            var iLojas = Geral.Geral.NumeroLoja;
+            var iLojas = Classes.Geral.Geral.NumeroLoja;
             // The new code is the incremented range counter followed by the store number padded to
             // two digits: counter 1234 at store 7 gives 123407. A store number of three or more
             // digits is appended whole, and a long counter can exceed the int range, making

@@ -28,7 +28,7 @@ namespace EvveTia.Classes.Convenio
         public EvveTia.Classes.Geral.Pessoa BPessoa { get; set; }
         public Convenio()
         {
-            BPessoa = new Geral.Pessoa();
+            BPessoa = new Classes.Geral.Pessoa();
         }
 
         public static int SenhaDia()

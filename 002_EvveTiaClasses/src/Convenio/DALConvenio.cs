@@ -30,7 +30,7 @@ namespace EvveTia.Classes.Convenio
 
             Atualizador LT_DadosTemp = Atualizador.LoadFromFile(Path.Combine(caminho, NOME_SITEPBM));
 
-            String Concetor = Config.Criptografia.DecryptPassword(LT_DadosTemp.Conexao).Replace("Provider=SQLOLEDB.1;", String.Empty);
+            String Concetor = Classes.Config.Criptografia.DecryptPassword(LT_DadosTemp.Conexao).Replace("Provider=SQLOLEDB.1;", String.Empty);
             // The catalog entry is cut out up to and including its ';' so soldarenNEW can be
             // appended as the only catalog.
             int Aberto = Concetor.ToUpper().IndexOf("INITIAL CATALOG=");
@@ -51,7 +51,7 @@ namespace EvveTia.Classes.Convenio
             DAL.StringConnection = Concetor + ";Initial Catalog=soldarenNEW";
             LojaAtual = LT_DadosTemp.CodEmpresa;
             // Replication is switched on just by Replic\Conexoes.xml being present.
-            Geral.Geral.UsaReplicSiteConv = File.Exists(Path.Combine(caminho + "\\Replic", NOME_CONEXOES));
+            Classes.Geral.Geral.UsaReplicSiteConv = File.Exists(Path.Combine(caminho + "\\Replic", NOME_CONEXOES));
             DAL.Replic.Url = LT_DadosTemp.sqlProdutos.ToUpper().Replace("WSSNGPC.ASMX", "WsGeral.asmx");
             // Derived from the Replic URL after it is upper-cased, so the path match relies on
             // that casing.

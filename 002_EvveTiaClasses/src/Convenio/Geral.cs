@@ -28,7 +28,7 @@ namespace EvveTia.Classes.Convenio
                 if(string.IsNullOrEmpty(AcessoDados.DAL.StringConnection))
                 {
                 //DESERIALIZA O ATUALIZADOR:
-                    Atualizador _atzconfig = EvveTia.Classes.Convenio.Atualizador.LoadFromFile(@"C:\SOLDAREN\SitePBM.xml");
+                    Atualizador _atzconfig = EvveTia.Atualizador.LoadFromFile(@"C:\SOLDAREN\SitePBM.xml");
                     // The OLE DB provider clause is removed for the connection string; when no
                     // Initial Catalog is present, SoldarenNew is appended.
                     AcessoDados.DAL.StringConnection = _atzconfig.Conexao.Replace("Provider=SQLOLEDB.1;", "") + (_atzconfig.Conexao.ToUpper().Contains("INITIAL") ? "" : ";Initial Catalog=SoldarenNew");

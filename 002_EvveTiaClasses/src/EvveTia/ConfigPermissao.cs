@@ -1,6 +1,7 @@
 using System;
 using System.Linq;
 using EvveTia.Classes.AcessoDados;
+using EvveTia.Classes.Config;
 using System.Windows.Forms;
 
 namespace EvveTia

@@ -9,7 +9,7 @@ namespace EvveTia
         {
             Geral.Message.Show("O sistema gerou o seguinte erro: \n" + ex.Message + " \n "
                                          + "Na rotina: " + Rotina + "\n Sera gravado um log e enviado para a Contoso para correção.", 
-                                         Classes.Config.TipoMensagem.Information); 
+                                         TipoMensagem.Information); 
         }
     }
 }

@@ -134,7 +134,7 @@ namespace EvveTia
         /// </summary>
         /// <returns>lstT</returns>
         /// 
-        public static List<T> ListT<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere, List<object> parameters)
+        public static List<T> ListT<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere = null, List<object> parameters = null)
         {
             IDbCommand cmd = DAL.ObjectCommand();
 
@@ -193,7 +193,7 @@ namespace EvveTia
             return lstT;
         }
        
-        public static List<T> ListTServ<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere, List<object> parameters)
+        public static List<T> ListTServ<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere = null, List<object> parameters = null)
         {
         
        
@@ -289,7 +289,7 @@ namespace EvveTia
         /// </summary>
         /// <returns>T</returns>
         /// 
-        public static T Find<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere, List<object> parameters)
+        public static T Find<T>(StringBuilder strSqlSelect, StringBuilder strSqlWhere = null, List<object> parameters = null)
         {
             //Command do Sql
             IDbCommand cmd = DAL.ObjectCommand();

@@ -2,6 +2,7 @@ using EvveTia.Classes.Config;
 using DalviZa;
 using DalviZa.Db;
 using DalviZa.WinControls;
+using Util = DalviZa.Util;
 using System;
 using System.Data;
 using System.IO;

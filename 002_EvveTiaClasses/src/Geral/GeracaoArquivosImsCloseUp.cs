@@ -52,7 +52,7 @@ namespace EvveTia.Classes.Geral
             return diretorio;
         }   
 
-        protected void CadastroEmpresas(string numeroCadIms, string controleInternoCab, string controleInternoRod)
+        protected internal void CadastroEmpresas(string numeroCadIms, string controleInternoCab, string controleInternoRod)
         {
             var sqlEmprFornecedora = new StringBuilder();
             sqlEmprFornecedora.Append("Select ");
@@ -158,7 +158,7 @@ namespace EvveTia.Classes.Geral
             }
         }
 
-        protected void CadastroProdutos(string numeroCadastro, string controleInternoCab, string controleInternoRod)
+        protected internal void CadastroProdutos(string numeroCadastro, string controleInternoCab, string controleInternoRod)
         {
             var sqlCadProdutos = new StringBuilder();
             sqlCadProdutos.Append("Select Distinct ");
@@ -243,7 +243,7 @@ namespace EvveTia.Classes.Geral
             }
         }
 
-        protected void VendaResumoItens(string numeroCadastroEmpresa, string controleInternoCab, string controleInternoRod)
+        protected internal void VendaResumoItens(string numeroCadastroEmpresa, string controleInternoCab, string controleInternoRod)
         {
             foreach (DateTime data in _listaDeDatas)
             {

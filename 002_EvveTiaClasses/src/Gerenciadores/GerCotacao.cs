@@ -101,7 +101,7 @@ namespace EvveTia.Classes.Gerenciadores
             string strEmail = "";
             bool blnPreco = Colunas.Contains("Preco");
             string[] colun = Colunas.Split(',');
-            Email email = new Email();
+            global::Email email = new global::Email();
 
             IDataReader DR = DAL.GetDataReader(CommandSql.Select("Select Nome,Endereco,senha,smtp,ssl,porta from DETNEW..Email where id IN(Select IdEmail FROM DETNEW..EmpresaNf Where CodEmpresa =1)"));
             DR.Read();
@@ -115,14 +115,14 @@ namespace EvveTia.Classes.Gerenciadores
 
                 IDataReader Dist = DAL.GetDataReader(CommandSql.Select(strSelect));
 
-                List<string> Teste = _Excel.RetornaColunasReader(Dist);
+                List<string> Teste = Geral._Excel.RetornaColunasReader(Dist);
 
                 if (!blnPreco)
                     Teste.Remove("Preco");
                 if(!Colunas.Contains("Fabricante"))
                     Teste.Remove("Fabricante");
                 
-                _Excel.ExportarExcell("ResultadoCot" + NumCot, "C:\\SOLDAREN\\ResultadoCot" + NumCot + "_" + RetornaNomeDist(Convert.ToInt32(Lista[x])) + ".xlsx", Teste.ToArray(), Dist, true);
+                Geral._Excel.ExportarExcell("ResultadoCot" + NumCot, "C:\\SOLDAREN\\ResultadoCot" + NumCot + "_" + RetornaNomeDist(Convert.ToInt32(Lista[x])) + ".xlsx", Teste.ToArray(), Dist, true);
                 strEmail = RetornaEmailDist(Lista[x]);
                 try
                 {
@@ -187,7 +187,7 @@ namespace EvveTia.Classes.Gerenciadores
         public void GerarArquivoCotacao(string strChaveCotacao,string Colunas, int IntLoja, bool blnSeparar, string strNomCot, bool blnGeraQuant, string Assunto, string Mensagem, string Distribuidoras, bool GeraFab)
         {
 
-            Email email = new Email();
+            global::Email email = new global::Email();
             IDataReader DR = DAL.GetDataReader(CommandSql.Select("Select Nome,Endereco,senha,smtp,ssl,porta from DETNEW..Email where id IN(Select IdEmail FROM DETNEW..EmpresaNf Where CodEmpresa =1)"));
             DR.Read();
             email.SetarConfig(DR.GetString(1), DR.GetString(2), DR.GetString(3), DR.GetString(0), Convert.ToBoolean(DR.GetValue(4)), Convert.ToInt32("0" + DR.GetValue(5)));
@@ -198,7 +198,7 @@ namespace EvveTia.Classes.Gerenciadores
             IDataReader Pedidos = DAL.GetDataReader(CommandSql.Select(strCommand));
 
             Colunas += ",Preco,Ean" + (blnGeraQuant ? ",Quant" :"") + (GeraFab ? ",Fabricante" : "");
-            _Excel.ExportarExcell("Cotacao" + strChaveCotacao, "c:\\SOLDAREN\\Cotacao" + strChaveCotacao + ".xlsx", Colunas.Split(','), Pedidos, true);
+            Geral._Excel.ExportarExcell("Cotacao" + strChaveCotacao, "c:\\SOLDAREN\\Cotacao" + strChaveCotacao + ".xlsx", Colunas.Split(','), Pedidos, true);
             
             try
             {

@@ -805,7 +805,7 @@ end
             // Builds the bonus table by sales tier. Rows must stay in descending VdaInividual
             // order because GetPercentual walks adjacent pairs and assumes row i is above row i+1.
             List<TabelaMargemContribuicao> retorno = new List<TabelaMargemContribuicao>();
-            List<TabelaMargemContribuicao> lst2035 = new List<Classes.Tabelas.TabelaMargemContribuicao>();
+            List<TabelaMargemContribuicao> lst2035 = new List<TabelaMargemContribuicao>();
             // Premiacao is 0.5% of the tier (110000 gives 550). The LB columns rise by 0.20 per
             // margin band, from LB20 to LB34.
             TabelaMargemContribuicao l110  = new TabelaMargemContribuicao

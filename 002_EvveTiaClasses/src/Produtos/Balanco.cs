@@ -8,6 +8,7 @@ namespace EvveTia.Classes.Produtos
     using EvveTia.Classes.AcessoDados;
     using EvveTia.Classes.Geral;
     using EvveTia.Classes.Config;
+    using Geral = EvveTia.Classes.Geral.Geral;
     using System.Text;
     using System.Transactions;
     using System.Windows.Forms;

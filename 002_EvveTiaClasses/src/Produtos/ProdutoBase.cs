@@ -332,12 +332,12 @@ namespace EvveTia.Classes.Produtos
                             // With lot control the old quantity is read for the lot. Without it,
                             // the read is for the whole product in the store. NovoValor below is
                             // always read without a lot.
-                            nMov.ValorAntigo = Geral.Geral.ContEstoqLote ? Convert.ToDouble(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true, estoque.Lote).Quantidade) : Convert.ToDouble(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true).Quantidade);
+                            nMov.ValorAntigo = Geral.Geral.ContEstoqLote ? Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true, estoque.Lote).Quantidade) : Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true).Quantidade);
                             nMov.Obs = "";
                             // SUBSTITUICAO replaces the stored quantity with estoque.Quantidade
                             // instead of adding to it.
                             ProdEstoque.AlterarEstoque(estoque.CodEmpresa, produto.CodProduto, estoque.Quantidade, eTipoAlteracaoEstoque.SUBSTITUICAO, estoque.Lote);
-                            nMov.NovoValor = Convert.ToDouble(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true).Quantidade);
+                            nMov.NovoValor = Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true).Quantidade);
                             HistoricoProduto.MovimentacoesProd.Gravar(nMov);
                         }
                     }

@@ -188,7 +188,7 @@ namespace EvveTia.Classes.Recarga
                 }
                 // On success, the ddd and fone recorded are the ones echoed back by the provider
                 // rather than the ones the caller passed in.
-                DAL.ExecuteNonQuery(CommandSql.Select($@"insert into Caixa..Recargas(CodEmpresa,id,NroOperador,Data,Operadora,Valor,Status,CodTrans,Nsu,ddd,fone,tipo) VALUES({Geral.NumeroLoja},{nroProx},{nroOperador},'{DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss")}','{EscapaSql(operadora)}',{valor.ToString("F").Replace(",", ".")},'A','{EscapaSql(c.cod_online)}','{EscapaSql(c.nsu)}','{EscapaSql(c.ddd)}','{EscapaSql(!String.IsNullOrEmpty(c.fone) ? c.fone : c.codigoAssinante)}',5)"));
+                DAL.ExecuteNonQuery(CommandSql.Select($@"insert into Caixa..Recargas(CodEmpresa,id,NroOperador,Data,Operadora,Valor,Status,CodTrans,Nsu,ddd,fone,tipo) VALUES({Geral.NumeroLoja},{nroProx},{nroOperador},'{DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss")}','{EscapaSql(operadora)}',{valor.ToString("F").Replace(",", ".")},'A','{EscapaSql(c.cod_online)}','{EscapaSql(c.nsu.ToString())}','{EscapaSql(c.ddd)}','{EscapaSql(!String.IsNullOrEmpty(c.fone) ? c.fone : c.codigoAssinante)}',5)"));
                 return c;
             }
             catch (Exception ex)
@@ -218,7 +218,7 @@ namespace EvveTia.Classes.Recarga
                         return null;
                     }
                 }
-                DAL.ExecuteNonQuery(CommandSql.Select($"UPDATE Caixa..Recargas SET Fone ='{EscapaSql(fone)}',CodTrans='{EscapaSql(c.cod_online)}',Nsu ='{EscapaSql(c.nsu)}'  WHERE Id ={nroProx} and CodEmpresa = {Geral.NumeroLoja}"));
+                DAL.ExecuteNonQuery(CommandSql.Select($"UPDATE Caixa..Recargas SET Fone ='{EscapaSql(fone)}',CodTrans='{EscapaSql(c.cod_online)}',Nsu ='{EscapaSql(c.nsu.ToString())}'  WHERE Id ={nroProx} and CodEmpresa = {Geral.NumeroLoja}"));
                 return c;
             }
             catch (Exception ex)

@@ -125,7 +125,7 @@ namespace EvveTia.Classes.Report
             loXRLabel1.Font = new System.Drawing.Font(new System.Drawing.FontFamily("Microsoft Sans Serif"), 18F);
 
             loXRLabel1.Text = (String.IsNullOrEmpty(Titulo) ? "TITULO DO RELATORIO" : Titulo);
-            loXRLabel1.TextAlignment = TextAlignment.MiddleCenter;
+            loXRLabel1.TextAlignment = DevExpress.XtraPrinting.TextAlignment.MiddleCenter;
             float ValorFinal = 0;
 
             XRLabel labelToAdd;

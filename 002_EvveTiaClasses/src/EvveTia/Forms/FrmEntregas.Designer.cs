@@ -1378,6 +1378,7 @@ namespace EvveTia.Forms
         private System.Windows.Forms.ComboBox cmbStatus;
         private System.Windows.Forms.ToolStripDropDownButton tolAcao;
         private System.Windows.Forms.ToolStripMenuItem tolDespachar;
+        private System.Windows.Forms.ToolStripMenuItem tolTransferir;
         private System.Windows.Forms.ToolStripMenuItem tolReceber;
         private System.Windows.Forms.ToolStripMenuItem tolNegar;
         private System.Windows.Forms.GroupBox gbExtra;

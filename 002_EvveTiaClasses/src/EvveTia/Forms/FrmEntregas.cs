@@ -8,6 +8,8 @@ using System.Windows.Forms;
 using EvveTia.Classes;
 using System.Reflection;
 using EvveTia.Classes.AcessoDados;
+using Caixa = EvveTia.Classes.Caixa;
+using EvveTia.Classes.Config;
 
 namespace EvveTia.Forms
 {

@@ -5,6 +5,7 @@ using DalviZa.Db;
 using NFeLib.NFE.BaseNF.Informacoes.Identificacao;
 using NFeLib.NFE.BaseNF.Informacoes.PagCobranca;
 using NFeLib.NFE.BaseNF.Servicos.DistribuicaoDFe;
+using NFref = NFeLib.NFE.BaseNF.Informacoes.Identificacao.NFref;
 using System;
 using System.Collections.Generic;
 using System.Text;

@@ -292,7 +292,7 @@ namespace EvveTia.Classes.Forms.Report
                         reportView.EnviaLoja = Convert.ToInt32(chkEnvLoja.Checked);
                         // NumeroLoja is reset to 0 before every insert or delete made from this
                         // screen; it is shared state in Geral that the persistence calls may read.
-                        Geral.NumeroLoja = 0;
+                        Geral.Geral.NumeroLoja = 0;
                         // The Env.Loja check box picks the insert path: Insert when the report is
                         // marked for the stores, InsertSR otherwise. EnviaLoja stores the same
                         // choice as 1 or 0.
@@ -438,14 +438,14 @@ namespace EvveTia.Classes.Forms.Report
                         ReportView reportView = new ReportView();
                         // The number comes from the read-only number box, which is only filled by
                         // a lookup; LimparCampos sets it back to "0".
-                        reportView.NumRelatorio = Extension.ToInt32(txtNumeroRelatorio.Text);
+                        reportView.NumRelatorio = Config.Extension.ToInt32(txtNumeroRelatorio.Text);
                         reportView.NomeRelatorio = txtNomeRelatorio.Text;
                         reportView.StringSql = txtStringSql.Text;
                         reportView.SqlBase = sqlBase;
                         reportView.XmlParametros = txtParametrosXml.Text;
                         reportView.XmlReport = txtXmlReport.Text;
                         reportView.EnviaLoja = Convert.ToInt32(chkEnvLoja.Checked);
-                        Geral.NumeroLoja = 0;
+                        Geral.Geral.NumeroLoja = 0;
                         // An edit is written as a delete followed by a fresh insert under the same
                         // NumRelatorio, so the record keeps its number. The insert path follows
                         // EnviaLoja the same way as on a first save.

@@ -2,7 +2,7 @@ using System;
 using System.Windows.Forms;
 using Janus.Windows.GridEX;
 using EvveTia.Classes.Report;
-using EvveTia.Geral;
+using static EvveTia.Geral;
 using System.Data;
 using Message = EvveTia.Geral.Message;
 

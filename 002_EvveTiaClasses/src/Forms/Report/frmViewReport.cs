@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using System.Windows.Forms;
-using EvveTia.Geral;
+using static EvveTia.Geral;
 using System.Data;
 using EvveTia.Classes.Report;
 using System.IO;

@@ -96,7 +96,7 @@ namespace EvveTia.Classes.Notas.NFE
                 //instancia objeto SignedXml do .NET Framework
                 SignedXml signedXml = new SignedXml(nfXML);
                 signedXml.SigningKey = cert.PrivateKey;
-                Reference reference = new Reference();
+                System.Security.Cryptography.Xml.Reference reference = new System.Security.Cryptography.Xml.Reference();
 
                 // Takes the first element with the tag name given in pUri; if none exists the
                 // indexer yields null and the catch reports the failure.
@@ -121,7 +121,7 @@ namespace EvveTia.Classes.Notas.NFE
 
                 signedXml.AddReference(reference);
 
-                KeyInfo keyInfo = new KeyInfo();
+                System.Security.Cryptography.Xml.KeyInfo keyInfo = new System.Security.Cryptography.Xml.KeyInfo();
                 keyInfo.AddClause(new KeyInfoX509Data(cert));
                 signedXml.KeyInfo = keyInfo;
 
@@ -195,7 +195,7 @@ namespace EvveTia.Classes.Notas.NFE
                 //instancia objeto SignedXml do .NET Framework
                 SignedXml signedXml = new SignedXml(nfXML);
                 signedXml.SigningKey = cert.PrivateKey;
-                Reference reference = new Reference();
+                System.Security.Cryptography.Xml.Reference reference = new System.Security.Cryptography.Xml.Reference();
 
                 XmlAttributeCollection _Uri = nfXML.GetElementsByTagName(pUri)[0].Attributes;
 
@@ -211,7 +211,7 @@ namespace EvveTia.Classes.Notas.NFE
 
                 signedXml.AddReference(reference);
 
-                KeyInfo keyInfo = new KeyInfo();
+                System.Security.Cryptography.Xml.KeyInfo keyInfo = new System.Security.Cryptography.Xml.KeyInfo();
                 keyInfo.AddClause(new KeyInfoX509Data(cert));
                 signedXml.KeyInfo = keyInfo;
 

@@ -4,7 +4,7 @@ using System.Text;
 using System.Data;
 using EvveTia.Classes.AcessoDados;
 using EvveTia.Classes.Geral;
-using EvveTia.Geral;
+using static EvveTia.Geral;
 
 
 namespace EvveTia.Classes.Notas.NFE {

@@ -157,7 +157,7 @@ namespace EvveTia.Classes.Notas.NFE
             try
             {
                 // subjectName is returned but not used here; only the certificate is passed on.
-                var cert = CertificadoDigital.BuscaCertificado(out string subjectName, nfeConfig.CertificadoDigital,
+                var cert = NFeLib.NFE.Utils.CertificadoDigital.BuscaCertificado(out string subjectName, nfeConfig.CertificadoDigital,
                     nfeConfig.SenhaCertificadoDigital, nfeConfig.IsA3,
                     nfeConfig.SerieCertificado
                 );
@@ -198,7 +198,7 @@ namespace EvveTia.Classes.Notas.NFE
 
                     // Each event is signed on its infEvento element before it joins the batch,
                     // because the service checks the signature per event, not per batch.
-                    var doc = CertificadoDigital.Assinar(
+                    var doc = NFeLib.NFE.Utils.CertificadoDigital.Assinar(
                         FuncoesNFe.GeraXMLEventoNFe(evento), "infEvento", cert, out elemento,
                         out var msg);
 
@@ -214,7 +214,7 @@ namespace EvveTia.Classes.Notas.NFE
                 {
                     if (retCancelamento.retEvento.Count > 0)
                     {
-                        foreach (retEvento retEvento in retCancelamento.retEvento)
+                        foreach (var retEvento in retCancelamento.retEvento)
                         {
                             // 135 is the only status stored here; any other status is reported
                             // back with its reason and not persisted.

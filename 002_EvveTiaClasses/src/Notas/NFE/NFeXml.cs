@@ -181,7 +181,7 @@ namespace EvveTia.Classes.Notas.NFE
 
                     // Both fields are trimmed, uppercased, cleaned and limited with Left to 4990
                     // and 1990 characters.
-                    _nfe.infNFe.infAdic = new infAdic
+                    _nfe.infNFe.infAdic = new NFeLib.NFE.BaseNF.Informacoes.Observacoes.infAdic
                     {
                         infCpl = nfCab.InfAdicionais.Trim().ToUpper().LimparTexto(false).Left(4990),
                         infAdFisco = infAdFisco.Trim().ToUpper().LimparTexto(false).Left(1990)
@@ -214,7 +214,7 @@ namespace EvveTia.Classes.Notas.NFE
             }
         }
 
-        private static void MontarTagIde(NFeConfig configNFe, NFBaseCab nfCab, EvveTia.Classes.Geral.Pessoa emitente, EvveTia.Classes.Geral.Pessoa destinatario, List<NFref> LstNfRef, string modNF, string nfeFinalidade)
+        private static void MontarTagIde(NFeConfig configNFe, NFBaseCab nfCab, EvveTia.Classes.Geral.Pessoa emitente, EvveTia.Classes.Geral.Pessoa destinatario, List<NFeLib.NFE.BaseNF.Informacoes.Identificacao.NFref> LstNfRef, string modNF, string nfeFinalidade)
         {
             _nfe.infNFe.versao = configNFe.NFeVersao;
             // Id is "NFe" followed by the access key; cNF and cDV below are cut from the same key.
@@ -272,7 +272,7 @@ namespace EvveTia.Classes.Notas.NFE
             {
                 if (LstNfRef != null)
                 {
-                    _nfe.infNFe.ide.NFref = new List<NFref>();
+                    _nfe.infNFe.ide.NFref = new List<NFeLib.NFE.BaseNF.Informacoes.Identificacao.NFref>();
                     _nfe.infNFe.ide.NFref = LstNfRef;
                 }
                 else

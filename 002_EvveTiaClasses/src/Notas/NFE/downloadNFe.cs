@@ -1,5 +1,5 @@
 using System.Xml;
-using EvveTia.Geral;
+using static EvveTia.Geral;
 
 namespace EvveTia.Classes.Notas.NFE {
     /// <summary>

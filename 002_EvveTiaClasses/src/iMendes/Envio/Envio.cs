@@ -1,5 +1,5 @@
 using EvveTia.Classes.Geral;
-using EvveTia.Classes.Produto;
+using EvveTia.Classes.Produtos;
 using EvveTia.Classes.Usuario;
 using DalviZa.Util;
 using System;

@@ -10,6 +10,8 @@ using System.Xml;
 
 namespace EvveTia.Classes.Notas.NFE.FuncoesDiversas
 {
+    using NFeLib.NFE.BaseNF.Servicos.Inutilizacao;
+    using NFeLib.NFE.BaseNF.Servicos.RecepcaoEvento;
     /// <summary>
     /// Static helpers that build signed-request payloads for the invoice web services: XML
     /// (de)serialization, event and voiding requests, event batches and the access-key check digit.

@@ -16,6 +16,7 @@ using System.Security;
 
 namespace EvveTia.Classes.Notas.NFE.WebService
 {
+    using NFeLib.NFE.BaseNF.Servicos.Autorizacao;
     /// <summary>
     /// Classe que comunica com o webservice
     /// </summary>

@@ -1,0 +1,20 @@
+namespace EvveTia.Classes.SpedContrib.Registros.BlocoC
+{
+    /// <summary>
+    /// SPED Contribuições record C185, with the fixed code in REG.
+    /// </summary>
+    public class RegC185
+    {
+        public string REG { get { return "C185"; } }
+        public string CST_COFINS { get; set; }
+        public string CFOP { get; set; }
+        public string VL_ITEM { get; set; }
+        public string VL_DESC { get; set; }
+        public string ALIQ_COFINS { get; set; }
+        public string QUANT_BC_COFINS { get; set; }
+        public string COD_CTA { get; set; }
+        public string VL_BC_COFINS { get; set; }
+        public string ALIQ_COFINS_QUANT { get; set; }
+        public string VL_COFINS { get; set; }
+    }
+}
