@@ -241,7 +241,22 @@ namespace fvp3.Forms
             }
             Options = bo;
             contentPanel.Controls.Add(new PropertyGrid { Dock = DockStyle.Fill, SelectedObject = bo });
+            var convert = new Button { Text = Resources.strings.HomeConvertFiles, Dock = DockStyle.Bottom };
+            convert.Click += (s, e) =>
+            {
+                var worker = Convert();
+                XtraMessageBox.Show(this, worker.Item1.Count + " " + Resources.strings.HomeConvertFiles + "\n" + string.Join("\n", worker.Item2));
+            };
+            contentPanel.Controls.Add(convert);
             return FileOpenResult.True;
+        }
+
+        /// <summary>Runs the batch with the form's options: the files written and the errors.</summary>
+        public Tuple<System.Collections.Generic.List<string>, System.Collections.Generic.List<string>> Convert()
+        {
+            BatchOptionsHelper.ValidateOptions(Options);
+            var worker = new Batch.Worker.BatchWorker(Options);
+            return Tuple.Create(worker.Run(), worker.Errors);
         }
     }
 

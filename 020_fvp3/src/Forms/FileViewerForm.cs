@@ -48,6 +48,14 @@ namespace fvp3.Forms
         /// <summary>Shows the file's content; false when this viewer cannot.</summary>
         protected virtual bool LoadContent() { return true; }
 
+        /// <summary>Read-only text filling the content area.</summary>
+        protected TextBox ShowText(string text)
+        {
+            var box = new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, Dock = DockStyle.Fill, Text = text };
+            contentPanel.Controls.Add(box);
+            return box;
+        }
+
         public void UpdateFileInfo()
         {
             new FileInfoLoader(this).Execute(currentFilePath, currentFileType, true, true, false);

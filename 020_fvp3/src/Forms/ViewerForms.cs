@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Windows.Forms;
 using DevExpress.XtraRichEdit;
 using DevExpress.XtraSpreadsheet;
@@ -10,8 +11,8 @@ namespace fvp3.Forms
 {
     /// <summary>
     /// Shows the pages of a PDF (or of the PDF preview inside an Apple .pages/.key file, or of a PDF
-    /// taken out of a DICOM file) one under another. Presentations and diagrams need a converter
-    /// this build lacks, so they are not opened here.
+    /// taken out of a DICOM file) one under another. Presentations and diagrams are first converted
+    /// to PDF by their libraries; where that fails they are not opened here.
     /// </summary>
     public class PdfiumForm : FileViewerForm
     {
@@ -30,6 +31,13 @@ namespace fvp3.Forms
             {
                 pdfPath = Util.FileUtils.GetTempCacheFilePath(Guid.NewGuid() + ".pdf");
                 if (!Helper.AppleQuickLookHelper.WriteQuickLookPreviewFile(Helper.QuickLookType.Pdf, currentFilePath, pdfPath)) return false;
+            }
+            else if (currentFileType.Category == FileTypeCategory.Presentation || currentFileType.Category == FileTypeCategory.Visio)
+            {
+                // converted to PDF by the presentation or diagram library first
+                pdfPath = Util.FileUtils.GetTempCacheFilePath(Guid.NewGuid() + ".pdf");
+                var args = new object[] { pdfPath, currentFileType };
+                if (!(currentFileType.Category == FileTypeCategory.Visio ? (fvp3.Task.LoadTask)new fvp3.Task.VisioLoadTask(currentFilePath, args) : new fvp3.Task.PresentationLoadTask(currentFilePath, args)).Execute()) return false;
             }
             else if (currentFileType.Category != FileTypeCategory.Pdf)
             {
@@ -75,7 +83,14 @@ namespace fvp3.Forms
             try
             {
                 Image image;
-                using (var fs = File.OpenRead(currentFilePath)) image = new Bitmap(Image.FromStream(fs));
+                string imagePath = currentFilePath;
+                if (currentFileType == FileType.pages || currentFileType == FileType.key)
+                {
+                    // the Quick Look thumbnail inside the package
+                    imagePath = Util.FileUtils.GetTempCacheFilePath(Guid.NewGuid() + ".jpg");
+                    if (!Helper.AppleQuickLookHelper.WriteQuickLookPreviewFile(Helper.QuickLookType.Jpeg, currentFilePath, imagePath)) return false;
+                }
+                using (var fs = File.OpenRead(imagePath)) image = new Bitmap(Image.FromStream(fs));
                 contentPanel.Controls.Add(new PictureBox { Image = image, Dock = DockStyle.Fill, SizeMode = PictureBoxSizeMode.Zoom });
                 return true;
             }
@@ -102,6 +117,13 @@ namespace fvp3.Forms
         protected override bool LoadContent()
         {
             richEditControl.LoadDocument(currentFilePath);
+            if (Helper.DocumentContentHelper.IsWordprocessingML(currentFilePath))
+            {
+                // shown read-only: the editor stand-in saves only plain text and RTF
+                richEditControl.Text = Helper.DocumentContentHelper.ReadDocxText(currentFilePath);
+                richEditControl.ReadOnly = true;
+                richEditControl.Modified = false;
+            }
             fileOpenedCallbacks?.FileOpenedCallback(this, currentFilePath, currentFileType, false);
             return true;
         }
@@ -135,6 +157,23 @@ namespace fvp3.Forms
         protected override bool LoadContent()
         {
             spreadsheetControl.LoadDocument(currentFilePath);
+            if (!Path.GetExtension(currentFilePath).Equals(".csv", StringComparison.OrdinalIgnoreCase))
+            {
+                try
+                {
+                    foreach (string[] row in Helper.DocumentContentHelper.ReadRows(currentFilePath))
+                    {
+                        while (spreadsheetControl.ColumnCount < row.Length) spreadsheetControl.Columns.Add("c" + spreadsheetControl.ColumnCount, "");
+                        spreadsheetControl.Rows.Add(row);
+                    }
+                }
+                catch (Exception)
+                {
+                    return false;
+                }
+                // shown read-only: the grid stand-in saves only comma-separated text
+                spreadsheetControl.ReadOnly = true;
+            }
             fileOpenedCallbacks?.FileOpenedCallback(this, currentFilePath, currentFileType, false);
             return true;
         }
@@ -160,31 +199,117 @@ namespace fvp3.Forms
         }
     }
 
-    /// <summary>E-mail messages.</summary>
+    /// <summary>E-mail messages (MIME, read by MimeKit): the headers, then the text body.</summary>
     public class EmailForm : FileViewerForm
     {
         public EmailForm(IHomeOperations homeOperations) { }
+
+        protected override bool LoadContent()
+        {
+            try
+            {
+                var m = MimeKit.MimeMessage.Load(currentFilePath);
+                if (m.Headers.Count == 0) return false;
+                ShowText("From: " + m.From + "\r\nTo: " + m.To + "\r\nDate: " + m.Date + "\r\nSubject: " + m.Subject + "\r\n\r\n"
+                    + (m.TextBody ?? (m.HtmlBody == null ? "" : WebForm.HtmlToText(m.HtmlBody))).Replace("\r\n", "\n").Replace("\n", "\r\n"));
+                return true;
+            }
+            catch (FormatException)
+            {
+                return false;
+            }
+        }
     }
 
-    /// <summary>Web pages.</summary>
+    /// <summary>Web pages: their text, read by HtmlAgilityPack.</summary>
     public class WebForm : FileViewerForm
     {
         public WebForm(IHomeOperations homeOperations) { }
+
+        public static string HtmlToText(string html)
+        {
+            var doc = new HtmlAgilityPack.HtmlDocument();
+            doc.LoadHtml(html);
+            foreach (var n in doc.DocumentNode.Descendants().Where(n => n.Name == "script" || n.Name == "style").ToList()) n.Remove();
+            return HtmlAgilityPack.HtmlEntity.DeEntitize(doc.DocumentNode.InnerText).Trim();
+        }
+
+        protected override bool LoadContent()
+        {
+            ShowText(HtmlToText(File.ReadAllText(currentFilePath)));
+            return true;
+        }
     }
 
-    /// <summary>Archives.</summary>
-    public class ArchiveForm : FileViewerForm { }
+    /// <summary>Zip archives: the entries with their sizes and dates.</summary>
+    public class ArchiveForm : FileViewerForm
+    {
+        protected override bool LoadContent()
+        {
+            try
+            {
+                var list = new ListView { View = View.Details, Dock = DockStyle.Fill, FullRowSelect = true };
+                list.Columns.Add("Name", 300);
+                list.Columns.Add("Size", 100);
+                list.Columns.Add("Modified", 160);
+                using (var zip = System.IO.Compression.ZipFile.OpenRead(currentFilePath))
+                {
+                    foreach (var e in zip.Entries) list.Items.Add(new ListViewItem(new[] { e.FullName, e.Length.ToString("N0"), e.LastWriteTime.ToString() }));
+                }
+                contentPanel.Controls.Add(list);
+                return true;
+            }
+            catch (InvalidDataException)
+            {
+                return false;
+            }
+        }
+    }
 
     /// <summary>Project plans.</summary>
     public class MsProjectForm : FileViewerForm { }
 
-    /// <summary>Diagram stencils.</summary>
-    public class VisioStencilsForm : FileViewerForm { }
+    /// <summary>Diagram stencils: one picture per master, drawn by the diagram library.</summary>
+    public class VisioStencilsForm : FileViewerForm
+    {
+        protected override bool LoadContent()
+        {
+            string dir = Util.FileUtils.GetTempCacheFilePath(Guid.NewGuid().ToString());
+            Directory.CreateDirectory(dir);
+            var task = new fvp3.Task.VisioStencilsLoadTask(currentFilePath, new object[] { dir });
+            task.Execute();
+            if (!string.IsNullOrEmpty(task.GetError())) return false;
+            var pictures = new FlowLayoutPanel { Dock = DockStyle.Fill, AutoScroll = true };
+            foreach (string png in Directory.GetFiles(dir, "*.png")) pictures.Controls.Add(new PictureBox { Image = Image.FromFile(png), SizeMode = PictureBoxSizeMode.AutoSize });
+            contentPanel.Controls.Add(pictures);
+            return true;
+        }
+    }
 
-    /// <summary>Audio and video; the player module is not in this build, so it cannot open a file.</summary>
+    /// <summary>
+    /// Audio and video: the media properties and tags, read by TagLibSharp. The player module is
+    /// not in this build, so nothing plays.
+    /// </summary>
     public class AVForm2 : FileViewerForm
     {
-        protected override bool LoadContent() { return false; }
+        protected override bool LoadContent()
+        {
+            try
+            {
+                using (var f = TagLib.File.Create(currentFilePath))
+                {
+                    var p = f.Properties;
+                    ShowText(p.MediaTypes + "\r\nDuration: " + p.Duration + "\r\nCodec: " + p.Description + "\r\nAudio: " + p.AudioSampleRate + " Hz, "
+                        + p.AudioChannels + " ch, " + p.AudioBitrate + " kbps\r\nVideo: " + p.VideoWidth + "x" + p.VideoHeight
+                        + "\r\nTitle: " + f.Tag.Title + "\r\nArtist: " + f.Tag.JoinedPerformers);
+                }
+                return true;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
     }
 
     /// <summary>Files no viewer can show: only their information.</summary>

@@ -55,12 +55,17 @@ namespace fvp3.Helper
             return sb.ToString();
         }
 
+        public static void WriteFileInfo(Data.FileInfo fileInfo, string path)
+        {
+            File.WriteAllText(path, GetFileInfoPlainText(fileInfo));
+        }
+
         public static void DoSaveFileInfo(Data.FileInfo fileInfo)
         {
             using (var dlg = new SaveFileDialog { Filter = "Text (*.txt)|*.txt", FileName = Path.GetFileName(fileInfo.FilePath) + ".txt" })
             {
                 if (dlg.ShowDialog() != DialogResult.OK) return;
-                try { File.WriteAllText(dlg.FileName, GetFileInfoPlainText(fileInfo)); }
+                try { WriteFileInfo(fileInfo, dlg.FileName); }
                 catch (Exception ex)
                 {
                     XtraMessageBox.Show(ex.Message, Resources.strings.Error, MessageBoxButtons.OK, MessageBoxIcon.Error);
