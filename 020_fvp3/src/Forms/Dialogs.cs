@@ -41,7 +41,7 @@ namespace fvp3.Forms
 
     public class AboutForm : SimpleDialog
     {
-        public AboutForm() : base(Resources.strings.HelpAbout, "File Viewer Plus " + AppUtils.GetAppVersion())
+        public AboutForm() : base(Resources.strings.HelpAbout, Application.ProductName + " " + AppUtils.GetAppVersion())
         {
             AddButton("OK", DialogResult.OK);
         }
@@ -266,7 +266,7 @@ namespace fvp3.Forms
         public AppSplashScreen()
         {
             ClientSize = new Size(400, 200);
-            Controls.Add(new Label { Text = "File Viewer Plus", Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter });
+            Controls.Add(new Label { Text = Application.ProductName, Dock = DockStyle.Fill, TextAlign = ContentAlignment.MiddleCenter });
         }
     }
 
