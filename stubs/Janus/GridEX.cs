@@ -197,6 +197,7 @@ namespace Janus.Windows.GridEX
         public GridEX()
         {
             AutoGenerateColumns = true;
+            AllowUserToAddRows = false; // GridEX shows no new-record row unless asked to (AllowAddNew)
             CellDoubleClick += (s, e) => { if (e.RowIndex >= 0) RowDoubleClick?.Invoke(this, new RowActionEventArgs(GetRow(e.RowIndex))); };
             RowPrePaint += (s, e) => FormattingRow?.Invoke(this, new RowLoadEventArgs(GetRow(e.RowIndex)));
         }

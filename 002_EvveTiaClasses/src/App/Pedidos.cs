@@ -16,6 +16,9 @@ namespace EvveTia.Classes.App
 {
     public static class Pedidos
     {
+        /// <summary>Geocoding service address: appSettings "App.GeocodeUrl".</summary>
+        public static string UrlGeocode { get; set; } = System.Configuration.ConfigurationManager.AppSettings["App.GeocodeUrl"] ?? "https://maps.googleapis.com/maps/api/geocode/json";
+
         /// <summary>
         /// Returns every barcode per product: the main code from produto plus each extra code from
         /// ProdCodBarra. UNION ALL keeps duplicates, so one product can appear several times and
@@ -49,7 +52,7 @@ namespace EvveTia.Classes.App
         {
 
             RetConsultaApiGeoGoogle ret = new RetConsultaApiGeoGoogle();
-            string baseUrl = "https://maps.googleapis.com/maps/api/geocode/json?address="+Cep+"&key=YOUR_GOOGLE_API_KEY";
+            string baseUrl = UrlGeocode + "?address="+Cep+"&key=YOUR_GOOGLE_API_KEY";
             var client = new HttpClient();
             client.BaseAddress = new Uri(baseUrl);
             client.DefaultRequestHeaders.Accept.Add(new MediaTypeWithQualityHeaderValue("application/json"));

@@ -70,7 +70,7 @@ namespace EvveTia.Classes.Cadastros
         public static bool BaixarPortal()
         {
             DataTable dtbDados;
-            var con = new SqlConnection(@"Data Source=203.0.113.10,3305\sqlSOLDAREN;Initial Catalog=SoldarenNew;User Id=sa;Password=<password>");
+            var con = new SqlConnection(System.Configuration.ConfigurationManager.AppSettings["AbcFarma.Portal"] ?? @"Data Source=203.0.113.10,3305\sqlSOLDAREN;Initial Catalog=SoldarenNew;User Id=sa;Password=<password>");
             try { con.Open(); }
             catch
             {

@@ -14,10 +14,11 @@ namespace EvveTia.Classes.iMendes
         /// Each query type maps to one endpoint. A type that is not listed throws
         /// KeyNotFoundException.
         /// </summary>
+        private static readonly string _urlBase = System.Configuration.ConfigurationManager.AppSettings["iMendes.Url"] ?? @"http://consultatributos.com.br:8080";
         private static readonly Dictionary<EnumTipoDeConsultaIMendes, string> _dicionarioUrlDeServicos = new Dictionary<EnumTipoDeConsultaIMendes, string>
         {
-            { EnumTipoDeConsultaIMendes.ConsultaEnviaRecebeDados, @"http://consultatributos.com.br:8080/api/v1/public/EnviaRecebeDados"},
-            { EnumTipoDeConsultaIMendes.ConsultaRegrasFiscais, @"http://consultatributos.com.br:8080/api/v1/public/RegrasFiscais" }            
+            { EnumTipoDeConsultaIMendes.ConsultaEnviaRecebeDados, _urlBase + @"/api/v1/public/EnviaRecebeDados"},
+            { EnumTipoDeConsultaIMendes.ConsultaRegrasFiscais, _urlBase + @"/api/v1/public/RegrasFiscais" }            
         };
 
         /// <summary>

@@ -49,7 +49,7 @@ namespace DalviZa.Db
                     NOME = string.IsNullOrEmpty(attr?.NOME) ? pi.Name : attr.NOME,
                     CHAVE_PRIMARIA = attr?.CHAVE_PRIMARIA ?? false,
                     NAO_ATUALIZA_NULO = attr?.NAO_ATUALIZA_NULO ?? false,
-                    CAMPO_NFE = attr?.CAMPO_NFE,
+                    CAMPO_NFE = attr?.CAMPO_NFE ?? string.Empty,
                     VALOR = pi.GetValue(obj, null)
                 });
             }

@@ -25,11 +25,12 @@ namespace EvveTia.Classes.Integracoes.ClienteMelhorCompra
         /// Sign-in, release upload and history endpoints, in that order; only the first two are
         /// used here.
         /// </summary>
+        static readonly string UrlBase = System.Configuration.ConfigurationManager.AppSettings["MelhorCompra.Url"] ?? "http://203.0.113.10:5000";
         string[] _url = new string[]
         {
-            "http://203.0.113.10:5000/auth/signin",
-            "http://203.0.113.10:5000/releases",
-            "http://203.0.113.10:5000/historic/:id"
+            UrlBase + "/auth/signin",
+            UrlBase + "/releases",
+            UrlBase + "/historic/:id"
         };
 
         /// <summary>

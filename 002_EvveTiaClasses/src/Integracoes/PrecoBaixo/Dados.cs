@@ -62,7 +62,7 @@ namespace EvveTia.Classes.Integracoes.PrecoBaixo
         public float entrada { get; set; }
         public List<Colaborador> colaboradores { get; set; }
 
-        private static string _url = "https://servicos.integracao-rede.example/rmd/importa.php";
+        private static string _url = System.Configuration.ConfigurationManager.AppSettings["PrecoBaixo.Url"] ?? "https://servicos.integracao-rede.example/rmd/importa.php";
 
         /// <summary>
         /// Runs the per-salesperson batch and then the store indicators batch, and maps both
