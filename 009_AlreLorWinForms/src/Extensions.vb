@@ -4,7 +4,7 @@ Imports DevExpress.XtraBars
 ''' <summary>
 ''' Extension methods for the ribbon control
 ''' </summary>
-Module Extensions
+Public Module Extensions
 
     ''' <summary>
     ''' Finds a ribbon item by name.

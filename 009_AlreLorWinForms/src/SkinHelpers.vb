@@ -391,6 +391,13 @@ Public Class SkinHelpers
         Help
         Close
         Delete
+        Save
+        OkImage = Ok
+        BtnAccept = Ok
+        AcceptChanges = Ok
+        CancelImage = Cancel
+        BtnCancel = Cancel
+        HelpImage = Help
     End Enum
 
     ''' <summary>
@@ -472,6 +479,8 @@ Public Class SkinHelpers
                 Return GlobalProperties.GlobalImages.GetImage16x16("Help")
             Case CommonImages.Delete
                 Return GlobalProperties.GlobalImages.GetImage16x16("remove")
+            Case CommonImages.Save
+                Return GlobalProperties.GlobalImages.GetImage16x16("Save")
         End Select
 
         Return Nothing

@@ -585,7 +585,7 @@ Public Class DataFactory : Implements IDisposable
             ' GetTypeFromCLSID returns a type even when the class is not registered. The failure
             ' comes from CreateInstance and is caught below as False. GetLogParserInstallDir looks
             ' up the same CLSID in the registry.
-            Dim q As Object = Activator.CreateInstance(Type.GetTypeFromCLSID(New Guid("8CFEBA94-3FC2-45CA-B9A5-9EDACF704F66")))
+            Dim q As Object = New MSUtil.LogQueryClass()
 
             If q Is Nothing Then
                 Return False

@@ -56,6 +56,12 @@ Public Class SQLiteDataSource
     ''' </summary>
     Private m_connectionid As String = -100
 
+    ' The hook runs on every successful open of any SQLite connection (the library's Opened event).
+    Private Shared AfterSucesfullConnectionOpen As Action(Of SQLiteConnection)
+    Shared Sub New()
+        AddHandler SQLiteConnection.Changed, Sub(s, e) If e.EventType = SQLiteConnectionEventType.Opened Then AfterSucesfullConnectionOpen?.Invoke(CType(s, SQLiteConnection))
+    End Sub
+
 #End Region
 
 #Region " Methods "
@@ -68,7 +74,7 @@ Public Class SQLiteDataSource
         ' This hook is a shared member of SQLiteConnection, so each new instance replaces it
         ' for every connection opened afterwards, including connections owned by other
         ' instances.
-        SQLiteConnection.AfterSucesfullConnectionOpen =
+        AfterSucesfullConnectionOpen =
             Sub(_cnn As SQLiteConnection)
 
                 ' All loads share one Try, so the first extension that fails stops the loads

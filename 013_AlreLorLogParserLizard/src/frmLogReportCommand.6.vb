@@ -18,6 +18,7 @@ Imports AlreLor.Services.Logging
 Imports AlreLor.Utilities.Extensions
 Imports AlreLor.WinForms.Extensions
 Imports AlreLor.ApplicationBuildingBlocks.Extensions
+Imports AlreLor.LogParserLizard.DataLayer.LplQuries
 Imports AlreLor.Services.UI
 Imports LplInputFormats
 #End Region

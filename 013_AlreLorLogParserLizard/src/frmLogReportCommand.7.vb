@@ -19,6 +19,9 @@ Imports AlreLor.Services.UI
 Imports AlreLor.WinForms
 Imports AlreLor.WinForms.WinHelpers
 Imports uhttpsharp.Extensions
+Imports AlreLor.LogParserLizard.LplHelpers
+Imports AlreLor.Helpers
+Imports AlreLor.Services.RunningApplication.ExceptionHandlersWithMsgBoxes
 
 #End Region
 
@@ -46,7 +49,7 @@ Partial Class frmLogReportCommand
         ' This range check depends on the declaration order of InputTypes. Every value from
         ' Active_Directory up to, but not including, JSONInput is refused, so reordering the
         ' enum changes which inputs are blocked.
-        If iInputFormat >= InputTypes.Active_Directory AndAlso iInputFormat < InputTypes.JSONInput Then
+        If iInputFormat >= InputTypes.REGEX Then
             MessageBoxes.ShowError($"The {iInputFormat.ToString.TrimEnd("I"c)} input type Is available only In Log Parser Lizard And can't be used in logparser command line.", "")
             Exit Sub
         End If
@@ -60,7 +63,7 @@ Partial Class frmLogReportCommand
         sbParameters.Append(GetLogparserCommandLineParameters(oInputFormatProperites))
 
 
-        If iOutputFormat <> OutputTypes.Null Then
+        If iOutputFormat <> OutputTypes.None Then
             sbParameters.Append(" ")
             Dim oOutputFormatProperites = GetOutputFormatPropertiesObject(iOutputFormat)
             SetObject(oOutputFormatProperites, Query.fld_OutputProperties)
@@ -95,7 +98,7 @@ Partial Class frmLogReportCommand
             SetObject(oInputFormatProperites, Query.fld_Options)
             sbParameters.Append(GetLogparserCommandLineParameters(oInputFormatProperites))
 
-            If iOutputFormat <> OutputTypes.Null Then
+            If iOutputFormat <> OutputTypes.None Then
                 sbParameters.Append(" ")
                 Dim oOutputFormatProperites = GetOutputFormatPropertiesObject(iOutputFormat)
                 SetObject(oOutputFormatProperites, Query.fld_OutputProperties)

@@ -44,7 +44,7 @@ Partial Public Class frmMain
     Friend WithEvents BarButtonItem22 As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents DefaultBarAndDockingController1 As DevExpress.XtraBars.DefaultBarAndDockingController
     Friend WithEvents BarButtonItem34 As DevExpress.XtraBars.BarButtonItem
-    Private WithEvents ucRowPreview As WinForms.ucPreviewView
+    Friend WithEvents ucRowPreview As WinForms.ucPreviewView
 
     Dim m_QueriesSet As DataLayer.QueriesSet
     ''' <summary>

@@ -32,25 +32,6 @@ Partial Public Class frmMain
 
 #Region "Fields"
 
-    Private m_QueriesSet As QueriesSet
-    Private m_EnableWaitForm As Boolean
-
-    Private Shared Property m_imgListQueryTypes As ImageCollection
-    Private m_DefaultFontSize As Single
-    Private m_DefaultMenuFontSize As Single
-
-    Friend WithEvents pnlProperties As DevExpress.XtraBars.Docking.DockPanel
-    Friend WithEvents grdProperties As ucPropertyGrid
-    Friend WithEvents pnlOutputWindow As DevExpress.XtraBars.Docking.DockPanel
-    Private WithEvents m_Output As ucOutputWindow
-    Private WithEvents btnTest As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents btnNew As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents RibbonControl1 As DevExpress.XtraBars.Ribbon.RibbonControl
-    Friend WithEvents galMenuSkins As DevExpress.XtraBars.RibbonGalleryBarItem
-    Friend WithEvents pnlPreview As DevExpress.XtraBars.Docking.DockPanel
-    Friend WithEvents imgColDataSources As DevExpress.Utils.ImageCollection
-    Friend WithEvents galDataSourceType As DevExpress.XtraBars.Ribbon.GalleryDropDown
-    Friend WithEvents galPalleteSkins As DevExpress.XtraBars.RibbonGalleryBarItem
 #End Region
 #Region "Properties"
     Public ReadOnly Property Output() As ucOutputWindow
@@ -362,6 +343,7 @@ Partial Public Class frmMain
                         Close()
                         Application.Exit()
                         Close()
+                        Return
                     End If
                 End If
 

@@ -365,7 +365,7 @@ Partial Public Class frmMain
                         Dim queryText As String
                         If Path.GetExtension(fname).ToLower = ".sql" Then
                             queryText = File.ReadAllText(fname)
-                            q.fld_QueryType = DataFactory.InputTypes.BUILTIN_QueryType_SQL
+                            q.fld_QueryType = GlobalAppProperties.AppStateService.GetValue(Of Integer)("LastQueryTypeUsed", 1)
                         Else
                             ' Data files get a starter query over the quoted path, e.g.
                             ' "C:\logs\a.csv" gives "SELECT TOP 100 * FROM 'C:\logs\a.csv'".

@@ -148,21 +148,21 @@ Partial Public Class frmMain
                 ' settings first. SQL Server and OLE DB skip it when a default connection string
                 ' is already set.
                 Select Case QueryType
-                    Case DataFactory.InputTypes.LogParserExecutable, DataFactory.InputTypes.VbDotNetDataSource, DataFactory.InputTypes.PowerShellScript, DataFactory.InputTypes.CsDotNetDataSource, DataFactory.InputTypes.CredSSP
+                    Case DataFactory.InputTypes.VbDotNetDataSource, DataFactory.InputTypes.PowerShellScript, DataFactory.InputTypes.CsDotNetDataSource
                         frmQueryCmd.ShowQueryProperties(0)
-                    Case DataFactory.InputTypes.MSSqlServer
+                    Case DataFactory.InputTypes.TSQL
                         If MyAppSettings.OtherOptions.SqlServerConnectionString = "" Then
                             frmQueryCmd.ShowQueryProperties(0)
                         End If
-                    Case DataFactory.InputTypes.OleDatabase
+                    Case DataFactory.InputTypes.OLEDB
                         If MyAppSettings.OtherOptions.OLEDBConnectionString = "" Then
                             frmQueryCmd.ShowQueryProperties(0)
                         End If
-                    Case DataFactory.InputTypes.AdsiDirectoryServices
+                    Case DataFactory.InputTypes.ADSI
                         If MyAppSettings.OtherOptions.OLEDBConnectionString = "" Then
                             frmQueryCmd.ShowQueryProperties(0)
                         End If
-                    Case DataFactory.InputTypes.HadoopHiveQuery
+                    Case DataFactory.InputTypes.MySQL
                         frmQueryCmd.ShowQueryProperties(0)
                 End Select
             End If
@@ -409,7 +409,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region "Load Navigation Bar"
-    Public Sub LoadQueries(selectedGroupId As Guid)
+    Public Sub LoadQueries(Optional selectedGroupId As Guid = Nothing)
         UcQueriesNavBar1.LoadQueries(selectedGroupId)
     End Sub
 

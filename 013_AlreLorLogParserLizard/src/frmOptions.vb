@@ -206,7 +206,7 @@ Public Class frmOptions
 
     Private Sub LoadLayouts()
         Me.ddlQueryWindowLayout.Properties.Items.Clear()
-        For Each layout In MyAppSettings.AvailibleQueryWindowLayouts
+        For Each layout As String In MyAppSettings.AvailibleQueryWindowLayouts
             ' Display names drop the prefix, the ".xml" suffix and the dots. The "Grouped" prefix
             ' must be removed before the shorter one, or "Grouped " would stay in the name.
             ' Example: "Query.Form.Layout.Grouped.Two.Panes.xml" becomes "Two Panes".

@@ -24,8 +24,8 @@ namespace DevExpress.DashboardWin.Bars
     public partial class ContentArrangeInRowsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class ContentArrangementCountBarItem : DevExpress.XtraBars.BarEditItem { }
     public partial class ContentAutoArrangeBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class ConvertDashboardItemTypeBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class ConvertGeoPointMapBaseBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class ConvertDashboardItemTypeBarItem : DevExpress.XtraBars.BarSubItem { }
+    public partial class ConvertGeoPointMapBaseBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class ConvertToBoundImageBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class ConvertToBubbleMapBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class ConvertToCardBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -33,7 +33,7 @@ namespace DevExpress.DashboardWin.Bars
     public partial class ConvertToChoroplethMapBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class ConvertToComboBoxBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class ConvertToDateFilterBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class ConvertToFilterElementsBaseBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class ConvertToFilterElementsBaseBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class ConvertToGaugeBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class ConvertToGeoPointMapBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class ConvertToGridBarItem : DevExpress.XtraBars.BarButtonItem { }
@@ -235,27 +235,27 @@ namespace DevExpress.DashboardWin.Bars
     public partial class PieTooltipsBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotAutoExpandColumnBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotAutoExpandRowBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class PivotColumnTotalsPositionBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class PivotColumnTotalsPositionBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotColumnTotalsPositionFarBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotColumnTotalsPositionNearBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class PivotInitialStateBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class PivotInitialStateBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotInitialStateRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
     public partial class PivotLayoutRibbonPageGroup : DevExpress.XtraBars.Ribbon.RibbonPageGroup { }
-    public partial class PivotLayoutTypeBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class PivotLayoutTypeBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotLayoutTypeCompactBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotLayoutTypeTabularBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotResetLayoutOptionsBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class PivotRowTotalsPositionBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class PivotRowTotalsPositionBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotRowTotalsPositionBottomBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotRowTotalsPositionTopBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotShowColumnGrandTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotShowColumnTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class PivotShowGrandTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class PivotShowGrandTotalsBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotShowRowGrandTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotShowRowTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
-    public partial class PivotShowTotalsBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class PivotShowTotalsBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotToolsRibbonPageCategory : DevExpress.XtraBars.Ribbon.RibbonPageCategory { public object Control { get; set; } }
-    public partial class PivotValuesPositionBarItem : DevExpress.XtraBars.BarButtonItem { }
+    public partial class PivotValuesPositionBarItem : DevExpress.XtraBars.BarSubItem { }
     public partial class PivotValuesPositionColumnsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class PivotValuesPositionRowsBarItem : DevExpress.XtraBars.BarButtonItem { }
     public partial class QuickAccessRedoBarItem : DevExpress.XtraBars.BarButtonItem { }

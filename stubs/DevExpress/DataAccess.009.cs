@@ -75,9 +75,14 @@ namespace DevExpress.DataAccess.Wizard.Services
 
 namespace DevExpress.DataAccess.UI.Wizard { }
 
+namespace DevExpress.DataAccess.Wizard
+{
+    [Flags] public enum SqlWizardOptions { None = 0, EnableCustomSql = 1, QueryBuilderLight = 2, AlwaysSaveCredentials = 4, DecideQueryStorageType = 8, SaveFileDataSourceDirectoryByDefault = 16, SetConnectionNameAsReadonly = 32 }
+}
+
 namespace DevExpress.DataAccess.UI.Sql
 {
-    [Flags] public enum SqlWizardOptions { None = 0, EnableCustomSql = 1, QueryBuilderLight = 2, AlwaysSaveCredentials = 4 }
+    using DevExpress.DataAccess.Wizard;
     public partial class EditQueryContext
     {
         public IWin32Window Owner { get; set; }

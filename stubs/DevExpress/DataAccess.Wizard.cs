@@ -6,7 +6,11 @@ using System.Collections.Generic;
 
 namespace DevExpress.DataAccess.Wizard
 {
-    public enum DataSourceType { Xpo, Entity, Sql, Object, Excel, Federation, Json, MongoDB, Ef }
+    /// <summary>One shared instance per kind, compared by reference.</summary>
+    public sealed partial class DataSourceType
+    {
+        public static readonly DataSourceType Xpo = new DataSourceType(), Entity = new DataSourceType(), Sql = new DataSourceType(), Object = new DataSourceType(), Excel = new DataSourceType();
+    }
 
     public interface IWizardRunnerContext { }
 }

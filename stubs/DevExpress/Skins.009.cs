@@ -58,7 +58,8 @@ namespace DevExpress.Utils.Svg
 {
     public static partial class SvgPaletteHelper
     {
-        /// <summary>The plain skins have no SVG palette.</summary>
-        public static DevExpress.Utils.Design.ISvgPaletteProvider GetSvgPalette(DevExpress.LookAndFeel.UserLookAndFeel lookAndFeel, DevExpress.Utils.Drawing.ObjectState state) { return null; }
+        /// <summary>No skin palette is rebuilt: each colour stays as given.</summary>
+        public static DevExpress.Utils.Design.ISvgPaletteProvider GetSvgPalette(DevExpress.LookAndFeel.UserLookAndFeel lookAndFeel, DevExpress.Utils.Drawing.ObjectState state) { return new PlainPalette(); }
+        sealed class PlainPalette : DevExpress.Utils.Design.ISvgPaletteProvider { public System.Drawing.Color GetColor(System.Drawing.Color c) { return c; } }
     }
 }

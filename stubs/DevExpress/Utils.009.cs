@@ -42,7 +42,7 @@ namespace DevExpress.Utils.Animation
 
 namespace DevExpress.Utils.VisualEffects
 {
-    public enum TargetElementRegion { Default, Control, Client }
+    public enum TargetElementRegion { Default, Control, Client, Header }
     public enum GuideFlyoutLocation { Default, Top, Bottom, Left, Right }
     public partial class GuideProperties
     {

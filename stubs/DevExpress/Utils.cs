@@ -63,12 +63,32 @@ namespace DevExpress.Utils
         public void EndInit() { }
         public ImageCollection() { }
         public ImageCollection(IContainer container) { container?.Add(this); }
-        public ImageList.ImageCollection Images { get { return list.Images; } }
+        public ImageCollectionImages Images { get { return images ?? (images = new ImageCollectionImages(list)); } }
+        ImageCollectionImages images;
         readonly ImageList list = new ImageList();
         public Size ImageSize { get { return list.ImageSize; } set { list.ImageSize = value; } }
         public ImageCollectionStreamer ImageStream { get; set; }
         public bool IsDpiAware { get; set; }
         public void InsertGalleryImage(string name, string galleryName, Image image, int index) { list.Images.Add(name, image); }
+    }
+
+    /// <summary>The images of an ImageCollection. The streamed images of a form's resources are not kept,
+    /// so naming a slot past the end fills it with blank placeholders.</summary>
+    public partial class ImageCollectionImages : System.Collections.IEnumerable
+    {
+        readonly ImageList list;
+        public ImageCollectionImages(ImageList list) { this.list = list; }
+        public int Count { get { return list.Images.Count; } }
+        public Image this[int index] { get { return list.Images[index]; } }
+        public Image this[string key] { get { return list.Images[key]; } }
+        public void Add(Image image) { list.Images.Add(image); }
+        public void Add(string key, Image image) { list.Images.Add(key, image); }
+        public void SetKeyName(int index, string name)
+        {
+            while (list.Images.Count <= index) list.Images.Add(new Bitmap(list.ImageSize.Width, list.ImageSize.Height));
+            list.Images.SetKeyName(index, name);
+        }
+        public System.Collections.IEnumerator GetEnumerator() { return list.Images.GetEnumerator(); }
     }
 
     public partial class ImageCollectionStreamer

@@ -202,7 +202,7 @@ namespace DevExpress.XtraBars
         public BarSubItem() { }
         public BarSubItem(BarManager manager, string caption) : base() { Manager = manager; Caption = caption; }
         public MenuDrawMode MenuDrawMode { get; set; }
-        public void AddItem(BarItem item) { ItemLinks.Add(item); }
+        public BarItemLink AddItem(BarItem item) { return ItemLinks.Add(item); }
         public void AddItems(BarItem[] items) { foreach (var i in items) ItemLinks.Add(i); }
     }
     public partial class BarButtonGroup : BarLinkContainerItem { }
@@ -297,7 +297,7 @@ namespace DevExpress.XtraBars
         public LinkPersistInfoCollection LinksPersistInfo { get { return linksPersistInfo ?? (linksPersistInfo = new LinkPersistInfoCollection(ItemLinks)); } }
         LinkPersistInfoCollection linksPersistInfo;
         public StandaloneBarDockControl StandaloneBarDockControl { get; set; }
-        public void AddItem(BarItem item) { ItemLinks.Add(item); }
+        public BarItemLink AddItem(BarItem item) { return ItemLinks.Add(item); }
         public void AddItems(BarItem[] items) { foreach (var i in items) ItemLinks.Add(i); }
     }
 
@@ -396,7 +396,7 @@ namespace DevExpress.XtraBars
         public event CancelEventHandler BeforePopup;
         public event EventHandler Popup;
         public event EventHandler CloseUp;
-        public void AddItem(BarItem item) { ItemLinks.Add(item); }
+        public BarItemLink AddItem(BarItem item) { return ItemLinks.Add(item); }
         public void AddItems(BarItem[] items) { foreach (var i in items) ItemLinks.Add(i); }
         public void HidePopup() { Visible = false; }
         /// <summary>Shows the links as a plain context menu at a screen point.</summary>

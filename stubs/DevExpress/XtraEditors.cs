@@ -260,6 +260,30 @@ namespace DevExpress.XtraEditors
 
     public static partial class XtraMessageBox
     {
+        // The box's own (non-public) conversions, which callers reach by reflection.
+        static Icon MessageBoxIconToIcon(MessageBoxIcon icon)
+        {
+            switch (icon)
+            {
+                case MessageBoxIcon.Error: return SystemIcons.Error;
+                case MessageBoxIcon.Question: return SystemIcons.Question;
+                case MessageBoxIcon.Warning: return SystemIcons.Warning;
+                case MessageBoxIcon.Information: return SystemIcons.Information;
+                default: return null;
+            }
+        }
+        static DialogResult[] MessageBoxButtonsToDialogResults(MessageBoxButtons buttons)
+        {
+            switch (buttons)
+            {
+                case MessageBoxButtons.OKCancel: return new[] { DialogResult.OK, DialogResult.Cancel };
+                case MessageBoxButtons.AbortRetryIgnore: return new[] { DialogResult.Abort, DialogResult.Retry, DialogResult.Ignore };
+                case MessageBoxButtons.YesNoCancel: return new[] { DialogResult.Yes, DialogResult.No, DialogResult.Cancel };
+                case MessageBoxButtons.YesNo: return new[] { DialogResult.Yes, DialogResult.No };
+                case MessageBoxButtons.RetryCancel: return new[] { DialogResult.Retry, DialogResult.Cancel };
+                default: return new[] { DialogResult.OK };
+            }
+        }
         public static bool SmartTextWrap { get; set; }
         public static DefaultBoolean AllowHtmlText { get; set; }
         public static DialogResult Show(string text) { return MessageBox.Show(text); }
@@ -330,10 +354,15 @@ namespace DevExpress.XtraEditors
         public bool Visible { get; set; } = true;
     }
 
+    public partial class NavigatorCustomButtonCollection : List<NavigatorCustomButton>
+    {
+        public NavigatorCustomButton Add() { var b = new NavigatorCustomButton(); Add(b); return b; }
+    }
+
     public partial class NavigatorButtonsBase
     {
         public object ImageList { get; set; }
-        public List<NavigatorCustomButton> CustomButtons { get; } = new List<NavigatorCustomButton>();
+        public NavigatorCustomButtonCollection CustomButtons { get; } = new NavigatorCustomButtonCollection();
         public NavigatorButtonBase Remove { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Remove };
         public NavigatorButtonBase Append { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Append };
         public NavigatorButtonBase Edit { get; } = new NavigatorButtonBase { ButtonType = NavigatorButtonType.Edit };

@@ -43,6 +43,7 @@ namespace DevExpress.XtraGrid
         public BaseView FocusedView { get { return MainView; } set { } }
         public GridViewCollection ViewCollection { get; } = new GridViewCollection();
         public DevExpress.XtraEditors.Repository.RepositoryItemCollection RepositoryItems { get; } = new DevExpress.XtraEditors.Repository.RepositoryItemCollection();
+        [System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Content)]
         public GridEmbeddedNavigator EmbeddedNavigator { get; } = new GridEmbeddedNavigator();
         public bool UseEmbeddedNavigator { get; set; }
         public DevExpress.LookAndFeel.UserLookAndFeel LookAndFeel { get; } = new DevExpress.LookAndFeel.UserLookAndFeel();
@@ -79,7 +80,7 @@ namespace DevExpress.XtraGrid
         /// <summary>When the view has its own columns, shows those (by FieldName) instead of generated ones.</summary>
         protected override void OnDataSourceChanged(EventArgs e)
         {
-            if (mainView is GridView gv && gv.Columns.Count > 0)
+            if (mainView is GridView gv && gv.Columns.Count > 0 && !gv.AutoPopulated)
             {
                 AutoGenerateColumns = false;
                 base.Columns.Clear();
@@ -90,6 +91,8 @@ namespace DevExpress.XtraGrid
                 }
             }
             base.OnDataSourceChanged(e);
+            // As the grid does, a view without columns gets one for each field of the new data source.
+            if (mainView is ColumnView cv && (cv.Columns.Count == 0 || cv.AutoPopulated)) { cv.PopulateColumns(); cv.AutoPopulated = true; }
         }
         protected override void OnCurrentCellChanged(EventArgs e) { base.OnCurrentCellChanged(e); (mainView as ColumnView)?.RaiseFocusedRowChanged(); }
         protected override void OnSelectionChanged(EventArgs e) { base.OnSelectionChanged(e); (mainView as ColumnView)?.RaiseSelectionChanged(); }
@@ -275,6 +278,7 @@ namespace DevExpress.XtraGrid.Views.Base
     public partial class ColumnView : BaseView
     {
         public ColumnView() { Columns = new GridColumnCollection(this); }
+        internal bool AutoPopulated;
         public GridColumnCollection Columns { get; }
         public GridColumn FocusedColumn { get; set; }
         public string ActiveFilterString { get; set; }
@@ -338,8 +342,14 @@ namespace DevExpress.XtraGrid.Views.Base
         public void ClearSorting() { }
         public void ShowFindPanel() { }
         public void ApplyFindFilter(string text) { }
-        public void PopulateColumns() { }
-        public void PopulateColumns(object dataSource) { }
+        public void PopulateColumns() { PopulateColumns(DataSource); }
+        public void PopulateColumns(object dataSource)
+        {
+            var cv = this as ColumnView;
+            if (cv == null || dataSource == null) return;
+            cv.Columns.Clear();
+            foreach (PropertyDescriptor p in ListBindingHelper.GetListItemProperties(ListBindingHelper.GetList(dataSource, GridControl?.DataMember ?? ""))) cv.Columns.AddVisible(p.Name);
+        }
         public virtual void BestFitColumns() { GridControl?.AutoResizeColumns(); }
         public void BestFitColumns(bool useRowsLimit) { BestFitColumns(); }
         public event FocusedRowChangedEventHandler FocusedRowChanged;

@@ -138,10 +138,16 @@ namespace DevExpress.XtraLayout
 
     public partial class TabbedControlGroup : LayoutControlGroup
     {
-        public List<LayoutControlGroup> TabPages { get; } = new List<LayoutControlGroup>();
+        public TabbedGroupPages TabPages { get; } = new TabbedGroupPages();
         public LayoutControlGroup SelectedTabPage { get; set; }
         public int SelectedTabPageIndex { get { return TabPages.IndexOf(SelectedTabPage); } set { SelectedTabPage = value >= 0 && value < TabPages.Count ? TabPages[value] : null; } }
         public event DevExpress.XtraTab.TabPageChangedEventHandler SelectedPageChanged;
+    }
+
+    // The designer adds the pages as a BaseLayoutItem() array.
+    public class TabbedGroupPages : List<LayoutControlGroup>
+    {
+        public void AddRange(BaseLayoutItem[] items) { foreach (var i in items) Add((LayoutControlGroup)i); }
     }
 
     public partial class OptionsCustomizationForm

@@ -51,7 +51,7 @@ namespace uhttpsharp.Handlers
     {
         public Task Handle(IHttpContext context, Func<Task> next)
         {
-            context.Response = new HttpResponse(HttpResponseCode.NotFound, "These are not the droids you are looking for.", context.Request.Headers.KeepAliveConnection());
+            context.Response = new HttpResponse(HttpResponseCode.NotFound, "Not found.", context.Request.Headers.KeepAliveConnection());
             return Task.FromResult(0);
         }
     }

@@ -3,7 +3,7 @@ Imports DevExpress.XtraEditors
 ''' <summary>Asks the user for one line of text.</summary>
 Public Class InputBoxDialog
     Inherits XtraForm
-    Private ReadOnly lblPrompt As New Label With {.Dock = DockStyle.Top, .Height = 48}
+    Public ReadOnly lblPrompt As New Label With {.Dock = DockStyle.Top, .Height = 48}
     Public ReadOnly txtInput As New TextEdit With {.Dock = DockStyle.Top}
 
     Public Sub New(prompt As String, title As String)

@@ -81,6 +81,8 @@ Namespace Misc
         Inherits DevExpress.XtraEditors.Repository.RepositoryItemButtonEdit
         Public Property TruncateText As Boolean
         Public Property HighlightCellText As Boolean
+        Public Property LinesCount As Integer
+        Public Property ScrollBars As System.Windows.Forms.ScrollBars
     End Class
 End Namespace
 

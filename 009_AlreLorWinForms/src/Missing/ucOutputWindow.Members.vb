@@ -1,6 +1,8 @@
 Partial Public Class ucOutputWindow
     ''' <summary>When set, appended lines that may hold secrets are replaced by a notice.</summary>
     Public Property MaskSensitiveInformation As Boolean
+    ''' <summary>When set, the view scrolls to the end after appending.</summary>
+    Public Property ScrollToCarretOnAppend As Boolean = True
 
     ''' <summary>The output window's ribbon.</summary>
     Public ReadOnly Property Ribbon As DevExpress.XtraBars.Ribbon.RibbonControl
@@ -19,8 +21,6 @@ Partial Public Class ucOutputWindow
 End Class
 
 Partial Public Class ucPreviewView
-    ''' <summary>When set, the view scrolls to the end after appending.</summary>
-    Public Property ScrollToCarretOnAppend As Boolean = True
     ''' <summary>When set, previewed text that may hold secrets is masked.</summary>
     Public Property MaskSensitiveInformation As Boolean
 End Class

@@ -183,7 +183,7 @@ Public Class QueriesSet
                 m_QueryGropus.AcceptChanges()
                 m_Queries.AddNew()
                 m_Queries.fld_QueryGroupGUID = m_QueryGropus.fld_QueryGroupGUID
-                m_Queries.fld_QueryType = InputTypes.BINI
+                m_Queries.fld_QueryType = DataFactory.InputTypes.BINI
 
                 m_Queries.fld_Query = $"-- New query set is created because query set file '{m_FileName}' is missing{vbCrLf}SELECT TOP 100 * FROM System"
                 m_Queries.fld_QueryName = "New Query"

@@ -175,7 +175,7 @@ Namespace LocalWebServer
             LocalMachineIpAddress = IPAddress.Loopback
             Dim ipEnd As System.Net.IPEndPoint = Nothing
             Using socket = New Socket(AddressFamily.InterNetwork, SocketType.Dgram, ProtocolType.IP)
-                socket.Connect("8.8.8.8", 65530)
+                socket.Connect(MyAppSettings.WebServerProbeAddress, 65530)
 
                 If TypeOf socket.LocalEndPoint Is System.Net.IPEndPoint Then
                     ipEnd = CType(socket.LocalEndPoint, System.Net.IPEndPoint)

@@ -22,6 +22,19 @@ Namespace DataSourceClasses
             RELATION_ON_SAME_COLUMNS
             JOIN_ON_FIRST_COLUMN
             JOIN_ON_SAME_COLUMNS
+            UNION
+            UNIONALL
+            INTERSECT
+            INTERSECTALL
+            EXCEPT
+            EXCEPTALL
+            MINUS
+            MINUSALL
+            UNIONSUMMARIZE
+            UNIONALLSUMMARIZE
+            UNIONUNIQUE
+            INTERSECTUNIQUE
+            EXCEPTUNIQUE
         End Enum
 
 
@@ -186,11 +199,15 @@ Namespace DataSourceClasses
             Try
                 Select Case o
                     ' t1 is changed in place. Columns of t2 missing from t1 are added to it.
-                    Case QuerySplittersEnum.MERGE, QuerySplittersEnum.LPL_UNION
+                    Case QuerySplittersEnum.MERGE, QuerySplittersEnum.LPL_UNION, QuerySplittersEnum.UNIONALL, QuerySplittersEnum.UNIONALLSUMMARIZE
                         'just merge -> repeat records
                         t1.Merge(t2, preserveChanges:=False, missingSchemaAction:=MissingSchemaAction.Add)
                         Return t1
-                    Case QuerySplittersEnum.LPL_INTERSECT
+                    Case QuerySplittersEnum.UNION, QuerySplittersEnum.UNIONSUMMARIZE, QuerySplittersEnum.UNIONUNIQUE
+                        Return DataTableOperations.Union(t1, t2)
+                    Case QuerySplittersEnum.EXCEPT, QuerySplittersEnum.EXCEPTALL, QuerySplittersEnum.MINUS, QuerySplittersEnum.MINUSALL, QuerySplittersEnum.EXCEPTUNIQUE
+                        Return DataTableOperations.Difference(t1, t2)
+                    Case QuerySplittersEnum.LPL_INTERSECT, QuerySplittersEnum.INTERSECT, QuerySplittersEnum.INTERSECTALL, QuerySplittersEnum.INTERSECTUNIQUE
                         Return DataTableOperations.Intersect(t1, t2)
                     Case QuerySplittersEnum.LPL_PRODUCT
                         Return DataTableOperations.Product(t1, t2)

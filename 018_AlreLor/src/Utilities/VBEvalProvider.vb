@@ -129,7 +129,7 @@ Public Class VBEvalProvider
         End Set
     End Property
 
-    Public Function Eval(vbCode As String, parameters As Object()) As Object
+    Public Function Eval(vbCode As String, ParamArray parameters As Object()) As Object
         vbCode = TextHelpers.ProcessImportText(vbCode, "'")
         Me.m_oCompilerErrors.Clear()
         Dim vbOptions As New Dictionary(Of String, String)

@@ -14,6 +14,19 @@ Public Interface IMarketingHelperService
 		ProductURL = 11
 		Slogan = 12
 		Description = 13
+		ShareByTwitter = TweetAbout
+		ShareByFacebook = ShareOnFacebook
+		ShareByLinkedIn = ShareOnLinkedIn
+		FacebookPage = LikeOurFacebookPage
+		OfficialWebSite = AlreLorWebSite
+		OfficialHelp = AlreLorSupportPortal
+		ShareByEamil = ShareOnEmail
+		BuyLogParserLizard = BuyUrl
+		AppUrl = 14
+		SocialNetwork_Twitter = 15
+		SocialNetwork_LinkedIn = 16
+		RegisterOnline = 17
+		LocalValues_AccountSettings = 18
 	End Enum
 	''' <summary>
 	''' Both lookups take the same enum, so one member may have a URL, a text, or both.
