@@ -44,7 +44,7 @@ cd "$run"
 if [ -f "$site/../config/paths" ]; then
   while read -r sample winpath; do
     [ -n "$sample" ] || continue
-    cp "$site/../config/$sample" "$winpath"
+    mkdir -p "$(dirname "$winpath")" && cp "$site/../config/$sample" "$winpath"
     mkdir -p "$(dirname "${winpath//\\//}")" && cp "$site/../config/$sample" "${winpath//\\//}"
   done < "$site/../config/paths"
 fi

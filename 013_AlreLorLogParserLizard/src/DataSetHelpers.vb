@@ -44,13 +44,18 @@ Namespace Global.AlreLor.Utilities
         Private Sub New()
         End Sub
 
-        Public Shared Sub DataTable2CSV(data As DataTable, fileName As String)
-            Write(data, fileName, ","c)
+        ''' <summary>Results come as a DataTable or as a DataSet, whose first table is written.</summary>
+        Public Shared Sub DataTable2CSV(data As Object, fileName As String)
+            Write(FirstTable(data), fileName, ","c)
         End Sub
 
-        Public Shared Sub DataTable2TSV(data As DataTable, fileName As String)
-            Write(data, fileName, ControlChars.Tab)
+        Public Shared Sub DataTable2TSV(data As Object, fileName As String)
+            Write(FirstTable(data), fileName, ControlChars.Tab)
         End Sub
+
+        Private Shared Function FirstTable(data As Object) As DataTable
+            Return If(TypeOf data Is DataSet, CType(data, DataSet).Tables(0), CType(data, DataTable))
+        End Function
 
         Private Shared Sub Write(data As DataTable, fileName As String, separator As Char)
             Dim quote = Function(v As Object) As String

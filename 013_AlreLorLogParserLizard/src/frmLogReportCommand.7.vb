@@ -46,9 +46,8 @@ Partial Class frmLogReportCommand
         Dim iInputFormat As InputTypes = GetSelectedLogFormatType()
         Dim iOutputFormat As OutputTypes = GetSelectedOutputFormatType()
 
-        ' This range check depends on the declaration order of InputTypes. Every value from
-        ' Active_Directory up to, but not including, JSONInput is refused, so reordering the
-        ' enum changes which inputs are blocked.
+        ' This range check depends on the declaration order of InputTypes: every value from REGEX
+        ' on is one of this program's own input types, which the command line cannot run.
         If iInputFormat >= InputTypes.REGEX Then
             MessageBoxes.ShowError($"The {iInputFormat.ToString.TrimEnd("I"c)} input type Is available only In Log Parser Lizard And can't be used in logparser command line.", "")
             Exit Sub

@@ -11,6 +11,8 @@ using EvveTia.Classes.Financeiro;
 using EvveTia.Classes.Geral;
 using EvveTia.Classes.Produtos;
 using DalviZa.Db;
+using Atualizador = EvveTia.Atualizador;
+using Geral = EvveTia.Classes.Config.Geral;
 
 namespace WEBBI
 {

@@ -95,6 +95,7 @@ namespace EvveTia.Classes.Config
         }
         public static string TrataStringSql(this string texto) => (texto ?? "").Replace("'", "''");
         public static string LimparCaracteres(this string texto) => Function.LimparCaracteres(texto);
+        public static bool IsDate(this string texto) => Function.IsDate(texto);
         public static string LimpaPrecoSql(this string texto) => Geral.LimpaPrecoSql(texto);
         public static string FormatarPrecoSQL(this decimal valor) => Geral.FormatarPrecoSQL(valor);
         /// <summary>The digits of the text left-padded with zeros to tamanho.</summary>

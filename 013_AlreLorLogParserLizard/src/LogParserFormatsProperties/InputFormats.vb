@@ -236,7 +236,7 @@ Namespace LogParserFormatsProperties
         <Description("Use this regular expression to get the records that match the text line and parse the fields. " &
                      "If you leave this empty, entire file content is a record and fields are extracted using FullRecordRegExParser " &
                      "(useful for extracting fields from large amount of text based files,for instance Bad.Email.log files)")>
-        <Editor("AlreLor.WinForms.RegExBuilder.PropertyGridEditor_RegularExpressionStringBuilder, AlreLor.RegExBuilder", GetType(Drawing.Design.UITypeEditor))>
+        <Editor("AlreLor.WinForms.RegExBuilder.PropertyGridEditor_RegularExpressionStringBuilder, AlreLor.WinForms", GetType(Drawing.Design.UITypeEditor))>
         Public Property LineRegularExpression As String
             Get
                 Return o.LineRegularExpression

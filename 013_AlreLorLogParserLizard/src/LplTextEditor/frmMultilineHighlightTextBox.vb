@@ -28,7 +28,8 @@ Namespace Global.AlreLor.LplTextEditor
 
         Public Overrides Property Text As String
             Get
-                Return txtEditor.Text
+                ' The base constructor reads Text before the editor field is set.
+                Return If(txtEditor Is Nothing, MyBase.Text, txtEditor.Text)
             End Get
             Set(value As String)
                 txtEditor.Text = value

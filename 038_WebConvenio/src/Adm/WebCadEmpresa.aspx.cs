@@ -254,6 +254,7 @@ namespace WebConvenio.Adm
         {
             // The company code goes in Session so the page this redirects to can read it.
             Session["Empresa"] = Convert.ToInt32(txtCodigo.Text);
+            Session["CodConv"] = Session["Empresa"];
             Response.Redirect("~/Emp/AdmEmpresa.aspx");
         }
 

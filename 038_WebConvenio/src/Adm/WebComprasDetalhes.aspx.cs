@@ -92,7 +92,7 @@ namespace WebConvenio.Adm
         {
             // The company code is joined into the SQL text, and the rows come back ordered by
             // name.
-            ole3 = DAL.GetDataReader(CommandSql.Select("Select Pessoa.CodPessoa,Nome,Compras from Conveniados inner join Pessoa on Pessoa.CodPessoa = Conveniados.CodPessoa where CodConvenio='" + CodigoConve.ToString() + "' order by nome"));
+            ole3 = EvveTia.Classes.AcessoDados.DAL.GetDataReader(CommandSql.Select("Select Pessoa.CodPessoa,Nome,Compras from Conveniados inner join Pessoa on Pessoa.CodPessoa = Conveniados.CodPessoa where CodConvenio='" + CodigoConve.ToString() + "' order by nome"));
 
             while (ole3.Read())
             {

@@ -32,17 +32,17 @@ Namespace Services.RunningApplication
         Private Sub SetDatesFirstRun()
             If String.IsNullOrEmpty(CommonServiceProviders.Configuration.GetConfig("DFR")) Then
                 m_IsFirstRun = True
-                CommonServiceProviders.Configuration.SetConfig("DFR", DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss"), True)
+                CommonServiceProviders.Configuration.SetConfig("DFR", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), True)
             End If
 
             If String.IsNullOrEmpty(CommonServiceProviders.Configuration.GetConfig("DFR_" & AppContext.ApplicationVersionMajor)) Then
                 m_IsFirstRunMajorVersion = True
-                CommonServiceProviders.Configuration.SetConfig("DFR_" & AppContext.ApplicationVersionMajor, DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss"), True)
+                CommonServiceProviders.Configuration.SetConfig("DFR_" & AppContext.ApplicationVersionMajor, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), True)
             End If
 
             If String.IsNullOrEmpty(CommonServiceProviders.Configuration.GetConfig("DFR_" & AppContext.ApplicationVersionShort)) Then
                 m_IsFirstRunLastVersion = True
-                CommonServiceProviders.Configuration.SetConfig("DFR_" & AppContext.ApplicationVersionShort, DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss"), True)
+                CommonServiceProviders.Configuration.SetConfig("DFR_" & AppContext.ApplicationVersionShort, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), True)
             End If
         End Sub
 
@@ -253,7 +253,7 @@ Namespace Services.RunningApplication
                     If Not String.IsNullOrEmpty(dataStr.Length) Then
                         Return DateTime.Parse(dataStr)
                     Else
-                        CommonServiceProviders.Configuration.SetConfig("DFR", DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss"), True)
+                        CommonServiceProviders.Configuration.SetConfig("DFR", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), True)
                     End If
                 Catch
                     If Debugger.IsAttached Then Throw

@@ -25,7 +25,7 @@ namespace Max.Desktop
             // second copy sees a length of 2 and stops before touching config or the database.
             var processName = Process.GetCurrentProcess().ProcessName;
             var processByName = Process.GetProcessesByName(processName);
-            if(processByName.Length > 1)
+            if(processByName.Length > 1 || OutraInstancia(Path.GetFileName(Application.ExecutablePath)))
             {
                 MessageBox.Show("Não é possível abrir duas instâncias deste programa!", "Atenção", MessageBoxButtons.OK, MessageBoxIcon.Hand);
                 Application.Exit();
@@ -55,6 +55,28 @@ namespace Max.Desktop
                 else
                     Application.Run(new Forms.FrmDownloadXmlNFe(config));
             }
+        }
+
+        /// <summary>
+        /// Under Mono every other process is named after the runtime ("mono-sgen"), so the name
+        /// check above only finds this one: there another Mono process counts as a copy when its
+        /// command line (/proc/&lt;id&gt;/cmdline, absent on Windows) names the same program file.
+        /// </summary>
+        internal static bool OutraInstancia(string arquivo)
+        {
+            var atual = Process.GetCurrentProcess().Id;
+            foreach (var p in Process.GetProcesses())
+            {
+                try
+                {
+                    var cmd = "/proc/" + p.Id + "/cmdline";
+                    var args = p.Id != atual && File.Exists(cmd) ? File.ReadAllText(cmd).Split('\0') : new string[1];
+                    if (Path.GetFileName(args[0] ?? "").StartsWith("mono") && Array.Exists(args, a => Path.GetFileName(a) == arquivo))
+                        return true;
+                }
+                catch { }
+            }
+            return false;
         }
     }
 }

@@ -4,7 +4,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Text;
 
-namespace Lanrevex.Desktop.Dados
+namespace Max.Desktop.Dados
 {
     /// <summary>
     /// One row of the LogErros table. The day and the time of day are stored in separate columns.

@@ -1,6 +1,6 @@
 using System.Windows.Forms;
 
-namespace Lanrevex.Desktop.Dados
+namespace Max.Desktop.Dados
 {
     /// <summary>
     /// Settings row for the company. The table is used as a single-row store, and each read takes

@@ -6,7 +6,7 @@ using System.Data.SQLite;
 using System.IO;
 using System.Windows.Forms;
 
-namespace Lanrevex.Desktop.Dados
+namespace Max.Desktop.Dados
 {
     /// <summary>
     /// Static helpers over one local SQLite file. Each call opens its own connection and closes it

@@ -38,7 +38,9 @@ namespace Max.Desktop.Forms
         {
             InitializeComponent();
             var frmLogin = new FrmLoginSync();
-            if (frmLogin.DialogResult != DialogResult.OK) Application.Exit();
+            // The login is never shown here, so its result is always None; under Mono an Exit before
+            // Application.Run ends the coming message loop at once, so it only runs while a loop runs.
+            if (frmLogin.DialogResult != DialogResult.OK && Application.MessageLoop) Application.Exit();
             _configGeral = configGeral;
         }
 

@@ -15,6 +15,7 @@ using NFeLib.NFE.Utils;
 using NFeLib.NFE.WebServices;
 using distDFeInt = NFeLib.NFE.BaseNF.Servicos.DistribuicaoDFe.distDFeInt;
 using distNSU = NFeLib.NFE.BaseNF.Servicos.DistribuicaoDFe.distNSU;
+using Parametrizacao = Max.Desktop.Dados.Parametrizacao;
 namespace Max.Desktop.Processos
 {
     /// <summary>

@@ -1,0 +1,181 @@
+Imports System.Reflection
+Imports System.Threading
+Imports AlreLor.LogParserLizard
+Imports AlreLor.LogParserLizard.DataLayer
+
+' The jobs share the program's global services and settings, so no two tests run at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Ends the jobs' UI thread once the collection has run, so the test host unloads cleanly.</summary>
+<CollectionDefinition("Jobs")>
+Public Class JobsCollection
+    Implements ICollectionFixture(Of JobsUiThread)
+End Class
+
+Public Class JobsUiThread
+    Implements IDisposable
+    Public Sub Dispose() Implements IDisposable.Dispose
+        JobsSetup.EndUi()
+    End Sub
+End Class
+
+''' <summary>
+''' Fresh folder and the program's own start-up set-up (Main.SetupOnStart), without the licence
+''' check: the jobs begin behind it, with a form constructed directly on a UI thread.
+''' </summary>
+Friend Module JobsSetup
+    Private ReadOnly Gate As New Object
+    Private m_Root As String
+
+    Public Function Root() As String
+        SyncLock Gate
+            If m_Root Is Nothing Then
+                m_Root = Path.Combine(Path.GetTempPath(), "lplj_" & Guid.NewGuid().ToString("N"))
+                Directory.CreateDirectory(m_Root)
+                Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(m_Root, "data"))
+                AlreLor.CommonServiceProviders.Configuration = New AlreLor.Services.RunningApplication.ConfigurationManagerService(New MyAppContext().ApplicationName)
+                Dim userFolder = Path.Combine(m_Root, "Log Parser Lizard")
+                MyAppSettings.OtherOptions.DefaultUserFilesFolder = userFolder
+                MyAppSettings.SaveApplicationOptions()
+                ' The starting files, as the program offers to copy them on a first start.
+                My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "User's Personal Data Folder", "Log Parser Lizard"), userFolder)
+                GetType(frmMain).Assembly.GetType("AlreLor.LogParserLizard.Main").GetMethod("SetupOnStart", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, Nothing)
+            End If
+            Return m_Root
+        End SyncLock
+    End Function
+
+    Private m_UiThread As Thread
+    Private m_Invoker As Form
+
+    ''' <summary>One STA thread with a message loop serves every window of the jobs.</summary>
+    Public Function UiForm() As Form
+        Return UiInvoker()
+    End Function
+
+    Private Function UiInvoker() As Form
+        SyncLock Gate
+            If m_UiThread Is Nothing OrElse Not m_UiThread.IsAlive OrElse m_Invoker.IsDisposed Then
+                Dim ready As New ManualResetEventSlim()
+                m_UiThread = New Thread(Sub()
+                                            Try
+                                                m_Invoker = New Form()
+                                                Dim h = m_Invoker.Handle
+                                            Finally
+                                                ready.Set()
+                                            End Try
+                                            Application.Run()
+                                        End Sub)
+                m_UiThread.SetApartmentState(ApartmentState.STA)
+                m_UiThread.IsBackground = True
+                m_UiThread.Start()
+                Assert.True(ready.Wait(TimeSpan.FromSeconds(30)), "no UI thread")
+            End If
+            Return m_Invoker
+        End SyncLock
+    End Function
+
+    Public Sub EndUi()
+        If m_UiThread Is Nothing OrElse Not m_UiThread.IsAlive Then Return
+        m_Invoker.BeginInvoke(Sub()
+                                  For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                      f.Dispose()
+                                  Next
+                                  Application.ExitThread()
+                              End Sub)
+        m_UiThread.Join(TimeSpan.FromSeconds(20))
+    End Sub
+
+    ''' <summary>Shows a form on the UI thread; returns once it is shown.</summary>
+    Public Function ShowOnUi(Of T As Form)(make As Func(Of T)) As T
+        Dim f As T = Nothing
+        Dim shown As New ManualResetEventSlim()
+        UiInvoker().BeginInvoke(Sub()
+                                    f = make()
+                                    AddHandler f.Shown, Sub() shown.Set()
+                                    f.Show()
+                                End Sub)
+        Assert.True(shown.Wait(TimeSpan.FromSeconds(40)), "form not shown; open: " & OpenFormsText())
+        Return f
+    End Function
+
+    ''' <summary>Binds the form services to the window, as Main does for the window it runs.</summary>
+    Public Function AsAppForm(Of T As Form)(f As T) As T
+        AlreLor.ServiceProviders.Instance.SetProvider(Of AlreLor.WinForms.Services.IApplicationFormsService)(New MyAppFormsService(f))
+        Return f
+    End Function
+
+    Public Sub OnUi(f As Form, a As Action)
+        f.Invoke(a)
+    End Sub
+
+    Public Function Field(target As Object, name As String) As Object
+        Dim t = target.GetType()
+        Do While t IsNot Nothing
+            Dim fi = t.GetField(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic)
+            If fi IsNot Nothing Then Return fi.GetValue(target)
+            Dim pi = t.GetProperty(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If pi IsNot Nothing Then Return pi.GetValue(target)
+            t = t.BaseType
+        Loop
+        Return Nothing
+    End Function
+
+    Public Function Invoke(target As Object, name As String, ParamArray args As Object()) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(target, args)
+    End Function
+
+    ''' <summary>Texts of the modal dialogs answered (OK/Cancel) while waiting.</summary>
+    Public ReadOnly Dialogs As New List(Of String)
+
+    ''' <summary>A query set file of its own holding one SQLite query; returns the query's id.</summary>
+    Public Function NewQuerySet(file As String, name As String, text As String) As Guid
+        Root()
+        Dim qs As New QueriesSet(file)
+        qs.LoadSet()
+        Dim groupId = qs.AddGroup("Jobs")
+        Dim q As New LplQuries(qs)
+        q.AddNew()
+        q.fld_QueryGroupGUID = groupId
+        q.fld_QueryName = name
+        q.fld_QueryType = DataFactory.InputTypes.SQLite
+        q.fld_Query = text
+        Return qs.SaveQuery(q)
+    End Function
+
+    Public Function WaitFor(cond As Func(Of Boolean), Optional seconds As Integer = 60, Optional answer As Boolean = True, Optional reply As DialogResult = DialogResult.Cancel) As Boolean
+        Dim deadline = Date.Now.AddSeconds(seconds)
+        Do Until cond()
+            If Date.Now > deadline Then Return False
+            Thread.Sleep(200)
+            If Not answer Then Continue Do
+            For Each d As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If d.Modal AndAlso d.IsHandleCreated Then
+                    d.BeginInvoke(Sub()
+                                      Dim text = d.Text & ": " & String.Join(" ", AllTexts(d))
+                                      SyncLock Dialogs
+                                          If Not Dialogs.Contains(text) Then Dialogs.Add(text)
+                                      End SyncLock
+                                      d.DialogResult = reply
+                                  End Sub)
+                End If
+            Next
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Closes a window, answering No to the offer to save its changes.</summary>
+    Public Sub CloseForm(f As Form)
+        If f.IsDisposed OrElse Not f.IsHandleCreated Then Return
+        f.BeginInvoke(Sub() f.Close())
+        WaitFor(Function() f.IsDisposed OrElse Not f.IsHandleCreated, 30, reply:=DialogResult.No)
+    End Sub
+
+    Public Function OpenFormsText() As String
+        Return String.Join(" || ", Application.OpenForms.Cast(Of Form)().Select(Function(o) o.GetType().Name & ":" & o.Text & ":" & String.Join("|", AllTexts(o).Where(Function(x) x <> ""))))
+    End Function
+
+    Private Function AllTexts(c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x.Text}.Concat(AllTexts(x)))
+    End Function
+End Module

@@ -1,0 +1,68 @@
+using System;
+using System.Linq;
+using Newtonsoft.Json.Linq;
+using RalvaVik.Filter.Parser;
+using Xunit;
+using static RalvaVik.Tests.Jobs;
+
+namespace RalvaVik.Tests
+{
+    public class FilterTests
+    {
+        [Fact]
+        public void Filter_routes_records_to_the_outputs_of_the_filters_they_match()
+        {
+            var run = Run(Job("RalvaVik.Filter.Filter, RalvaVikFilter", new JArray(
+                    Setting("Filter", "Filter", "[[\"Speed\", \">\", 50], \"and\", [\"Name\", \"startswith\", \"a\"]]"),
+                    Setting("Filter", "Filter2", "[\"Name\", \"=\", \"{Other}\"]"),
+                    Setting("Filter", "Filter3", "null")),
+                "Speed:Double,Name:String,Other:String",
+                new[] { new[] { new { Speed = 60, Name = "ab", Other = "x" }, new { Speed = 10, Name = "b", Other = "b" }, new { Speed = 70, Name = "c", Other = "z" } } }));
+
+            Assert.Equal("ab", (string)run.Output("Output").Single()["Name"]);
+            Assert.Equal("b", (string)run.Output("Output2").Single()["Name"]);
+            Assert.Equal("c", (string)run.Output("False").Single()["Name"]);
+            Assert.Empty(run.Output("Output3"));
+        }
+
+        [Fact]
+        public void Expression_converts_to_sql_kql_and_query_dsl()
+        {
+            var filter = ExpressionReader.Evaluate("[\"!\", [\"Speed\", \">\", 50], \"or\", [\"Name\", \"contains\", \"o'k\"]]");
+
+            Assert.Equal("NOT ((Speed > 50) OR (Name LIKE '%o''k%'))", filter.ConvertToSQL());
+            Assert.Equal("not ((Speed > 50) or (Name contains \"o'k\"))", filter.ConvertToKQL());
+            Assert.Equal("{ \"bool\": { \"must_not\": {\"term\": {\"Speed\": 5 }}}}", ExpressionReader.Evaluate("[\"Speed\", \"<>\", 5]").ConvertToQueryDSL());
+        }
+
+        [Fact]
+        public void Like_pattern_matches_sql_wildcards()
+        {
+            var like = ExpressionReader.Evaluate("[\"Name\", \"Like\", \"a_c%\"]");
+
+            Assert.True(like.Evaluate(JObject.Parse("{\"Name\": \"abcde\"}")));
+            Assert.False(like.Evaluate(JObject.Parse("{\"Name\": \"xabc\"}")));
+        }
+
+        [Fact]
+        public void Mixing_and_with_or_is_rejected()
+        {
+            var ex = Assert.Throws<Exception>(() => ExpressionReader.Evaluate("[[\"A\", \"=\", 1], \"and\", [\"B\", \"=\", 2], \"or\", [\"C\", \"=\", 3]]"));
+            Assert.Contains("mixing", ex.Message);
+        }
+
+        [Fact]
+        public void Validate_names_fields_missing_from_the_stream()
+        {
+            var filter = new RalvaVik.Filter.Filter();
+            filter.OnRequestParentOutputAttributes += (s, e) => e.ParentOutputs = new[] { new XMIoT.Framework.Attribute("Speed", XMIoT.Framework.Settings.Enums.Types.Double) };
+
+            var errors = filter.Validate(new System.Collections.Generic.Dictionary<string, string>
+            {
+                ["Filter"] = "[\"Sped\", \">\", \"{Limit}\"]", ["Filter2"] = "[\"Speed\", \"<\", 5]", ["Filter3"] = "[\"Speed\", \"=\", 0]"
+            });
+
+            Assert.Equal("Error 1: Filter references fields not found in the stream - Sped, Limit", Assert.Single(errors));
+        }
+    }
+}
