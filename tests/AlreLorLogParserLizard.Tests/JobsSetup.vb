@@ -34,7 +34,7 @@ Friend Module JobsSetup
                 Directory.CreateDirectory(m_Root)
                 Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(m_Root, "data"))
                 AlreLor.CommonServiceProviders.Configuration = New AlreLor.Services.RunningApplication.ConfigurationManagerService(New MyAppContext().ApplicationName)
-                Dim userFolder = Path.Combine(m_Root, "Log Parser Lizard")
+                Dim userFolder = Path.Combine(m_Root, "UserFiles")
                 MyAppSettings.OtherOptions.DefaultUserFilesFolder = userFolder
                 MyAppSettings.SaveApplicationOptions()
                 ' The starting files, as the program offers to copy them on a first start.

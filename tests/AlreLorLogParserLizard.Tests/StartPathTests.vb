@@ -20,7 +20,7 @@ Public Class StartPathTests
         ' A fresh configuration (trial dates, options) and a fresh user-files folder.
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(root, "data"))
         AlreLor.CommonServiceProviders.Configuration = New AlreLor.Services.RunningApplication.ConfigurationManagerService(New MyAppContext().ApplicationName)
-        MyAppSettings.OtherOptions.DefaultUserFilesFolder = Path.Combine(root, "Log Parser Lizard")
+        MyAppSettings.OtherOptions.DefaultUserFilesFolder = Path.Combine(root, "UserFiles")
         MyAppSettings.SaveApplicationOptions()
 
         Dim dialogs As New List(Of String)
@@ -69,7 +69,7 @@ Public Class StartPathTests
         Loop
 
         Assert.False(app.IsAlive, "still running; dialogs seen: " & String.Join(", ", dialogs))
-        Assert.True(File.Exists(Path.Combine(root, "Log Parser Lizard", "LogParserLizardQueries.xml")), "starting files not copied")
+        Assert.True(File.Exists(Path.Combine(root, "UserFiles", "LogParserLizardQueries.xml")), "starting files not copied")
         Assert.Contains("SQLite Samples", groups)
         Assert.Contains("SQLite Samples", navigator)
         Assert.Contains("Numbers and squares", navigator)
