@@ -4,6 +4,9 @@ using DalviZa;
 using DalviZa.Db;
 using Xunit;
 
+// Mono 6.8 crashes natively now and then when a refused SQL connection runs beside the other classes.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace DalviZaTests
 {
     public class ReplicacaoTests
