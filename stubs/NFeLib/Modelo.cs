@@ -59,6 +59,23 @@ namespace NFeLib.NFE.BaseNF.Informacoes
         public string fone { get; set; }
     }
 
+    /// <summary>An address (the schema's TEndereco): enderEmit and enderDest.</summary>
+    [Serializable]
+    public abstract class TEndereco
+    {
+        public string xLgr { get; set; }
+        public string nro { get; set; }
+        public string xCpl { get; set; }
+        public string xBairro { get; set; }
+        public string cMun { get; set; }
+        public string xMun { get; set; }
+        public string UF { get; set; }
+        public string CEP { get; set; }
+        public string cPais { get; set; }
+        public string xPais { get; set; }
+        public string fone { get; set; }
+    }
+
 }
 
 namespace NFeLib.NFE.BaseNF.Informacoes.Identificacao
@@ -113,19 +130,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Emitente
     }
 
     [Serializable]
-    public partial class enderEmit
+    public partial class enderEmit : TEndereco
     {
-        public string xLgr { get; set; }
-        public string nro { get; set; }
-        public string xCpl { get; set; }
-        public string xBairro { get; set; }
-        public string cMun { get; set; }
-        public string xMun { get; set; }
-        public string UF { get; set; }
-        public string CEP { get; set; }
-        public string cPais { get; set; }
-        public string xPais { get; set; }
-        public string fone { get; set; }
     }
 
 }
@@ -145,19 +151,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Destinatario
     }
 
     [Serializable]
-    public partial class enderDest
+    public partial class enderDest : TEndereco
     {
-        public string xLgr { get; set; }
-        public string nro { get; set; }
-        public string xCpl { get; set; }
-        public string xBairro { get; set; }
-        public string cMun { get; set; }
-        public string xMun { get; set; }
-        public string UF { get; set; }
-        public string CEP { get; set; }
-        public string cPais { get; set; }
-        public string xPais { get; set; }
-        public string fone { get; set; }
     }
 
 }
@@ -264,11 +259,11 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
         public ICMSSN900 ICMSSN900 { get; set; }
     }
 
+    // A group that opens with all of another group's members derives from it: XmlSerializer writes
+    // the base class's members first, so the elements keep the schema order.
     [Serializable]
-    public partial class ICMS00
+    public partial class ICMS00 : ICMS40
     {
-        public string orig { get; set; }
-        public string CST { get; set; }
         public string modBC { get; set; }
         public decimal? vBC { get; set; }
         public decimal? pICMS { get; set; }
@@ -278,10 +273,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
     }
 
     [Serializable]
-    public partial class ICMS10
+    public partial class ICMS10 : ICMS40
     {
-        public string orig { get; set; }
-        public string CST { get; set; }
         public string modBC { get; set; }
         public decimal? vBC { get; set; }
         public decimal? pICMS { get; set; }
@@ -300,10 +293,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
     }
 
     [Serializable]
-    public partial class ICMS20
+    public partial class ICMS20 : ICMS40
     {
-        public string orig { get; set; }
-        public string CST { get; set; }
         public string modBC { get; set; }
         public decimal? pRedBC { get; set; }
         public decimal? vBC { get; set; }
@@ -322,10 +313,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
     }
 
     [Serializable]
-    public partial class ICMS60
+    public partial class ICMS60 : ICMS40
     {
-        public string orig { get; set; }
-        public string CST { get; set; }
         public decimal? vBCSTRet { get; set; }
         public decimal? pST { get; set; }
         public decimal? vICMSSubstituto { get; set; }
@@ -336,18 +325,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
     }
 
     [Serializable]
-    public partial class ICMS70
+    public partial class ICMS70 : ICMS20
     {
-        public string orig { get; set; }
-        public string CST { get; set; }
-        public string modBC { get; set; }
-        public decimal? pRedBC { get; set; }
-        public decimal? vBC { get; set; }
-        public decimal? pICMS { get; set; }
-        public decimal? vICMS { get; set; }
-        public decimal? vBCFCP { get; set; }
-        public decimal? pFCP { get; set; }
-        public decimal? vFCP { get; set; }
         public string modBCST { get; set; }
         public decimal? pMVAST { get; set; }
         public decimal? pRedBCST { get; set; }
@@ -360,10 +339,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
     }
 
     [Serializable]
-    public partial class ICMS90
+    public partial class ICMS90 : ICMS40
     {
-        public string orig { get; set; }
-        public string CST { get; set; }
         public string modBC { get; set; }
         public decimal? vBC { get; set; }
         public decimal? pRedBC { get; set; }
@@ -384,10 +361,8 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
     }
 
     [Serializable]
-    public partial class ICMSSN101
+    public partial class ICMSSN101 : ICMSSN102
     {
-        public string orig { get; set; }
-        public string CSOSN { get; set; }
         public decimal? pCredSN { get; set; }
         public decimal? vCredICMSSN { get; set; }
     }
@@ -400,20 +375,16 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao
     }
 
     [Serializable]
-    public partial class ICMSSN500
+    public partial class ICMSSN500 : ICMSSN102
     {
-        public string orig { get; set; }
-        public string CSOSN { get; set; }
         public decimal? vBCSTRet { get; set; }
         public decimal? pST { get; set; }
         public decimal? vICMSSTRet { get; set; }
     }
 
     [Serializable]
-    public partial class ICMSSN900
+    public partial class ICMSSN900 : ICMSSN102
     {
-        public string orig { get; set; }
-        public string CSOSN { get; set; }
         public string modBC { get; set; }
         public decimal? vBC { get; set; }
         public decimal? pRedBC { get; set; }
@@ -616,6 +587,7 @@ namespace NFeLib.NFE.BaseNF.Informacoes.Observacoes
 namespace NFeLib.NFE.BaseNF.Servicos.RecepcaoEvento
 {
     [Serializable]
+    [XmlRoot(Namespace = "http://www.portalfiscal.inf.br/nfe")]
     public partial class evento
     {
         [XmlAttribute]
@@ -628,15 +600,16 @@ namespace NFeLib.NFE.BaseNF.Servicos.RecepcaoEvento
     {
         [XmlAttribute]
         public string Id { get; set; }
+        // Schema order: cOrgao, tpAmb, CNPJ or CPF, chNFe, dhEvento, tpEvento, nSeqEvento, verEvento, detEvento.
+        public string cOrgao { get; set; }
+        public string tpAmb { get; set; }
         public string CNPJ { get; set; }
         public string CPF { get; set; }
-        public string cOrgao { get; set; }
         public string chNFe { get; set; }
         public string dhEvento { get; set; }
-        public string tpAmb { get; set; }
         public string tpEvento { get; set; }
-        public string verEvento { get; set; }
         public string nSeqEvento { get; set; }
+        public string verEvento { get; set; }
         [XmlElement("detEvento")]
         public detEvento soldarenEvento { get; set; } = new detEvento();
     }
@@ -682,4 +655,86 @@ namespace NFeLib.NFE.BaseNF.Servicos.Inutilizacao
         public string xServ { get; set; }
     }
 
+}
+
+namespace NFeLib.NFE.BaseNF.Servicos.DistribuicaoDFe
+{
+    /// <summary>Query of the distribution service: from an NSU, or one access key.</summary>
+    [Serializable]
+    [XmlRoot(Namespace = "http://www.portalfiscal.inf.br/nfe")]
+    public partial class distDFeInt
+    {
+        [XmlAttribute]
+        public string versao { get; set; }
+        public string tpAmb { get; set; }
+        public string cUFAutor { get; set; }
+        public string CNPJ { get; set; }
+        public distNSU distNSU { get; set; }
+        public consChNFe consChNFe { get; set; }
+    }
+
+    [Serializable]
+    public partial class distNSU
+    {
+        public string ultNSU { get; set; }
+    }
+
+    [Serializable]
+    public partial class consChNFe
+    {
+        public string chNFe { get; set; }
+    }
+
+    [Serializable]
+    [XmlRoot(Namespace = "http://www.portalfiscal.inf.br/nfe")]
+    public partial class retDistDFeInt
+    {
+        public string cStat { get; set; }
+        public string xMotivo { get; set; }
+        public string ultNSU { get; set; }
+        public string maxNSU { get; set; }
+        public loteDistDFeInt loteDistDFeInt { get; set; } = new loteDistDFeInt();
+    }
+
+    [Serializable]
+    public partial class loteDistDFeInt
+    {
+        [XmlElement("docZip")]
+        public List<docZip> docZip { get; set; } = new List<docZip>();
+    }
+
+    /// <summary>One document: base64 of its gzip, with its NSU and schema name.</summary>
+    [Serializable]
+    public partial class docZip
+    {
+        [XmlAttribute]
+        public string NSU { get; set; }
+        [XmlAttribute]
+        public string schema { get; set; }
+        [XmlText]
+        public string Value { get; set; }
+    }
+
+    /// <summary>Summary of an NF-e for the interested party; NSU, dEmi and XmlProc are filled by the reader.</summary>
+    [Serializable]
+    [XmlRoot(Namespace = "http://www.portalfiscal.inf.br/nfe")]
+    public partial class resNFe
+    {
+        [XmlIgnore]
+        public string NSU { get; set; }
+        public string chNFe { get; set; }
+        public string CNPJ { get; set; }
+        public string xNome { get; set; }
+        public string IE { get; set; }
+        [XmlIgnore]
+        public DateTime dEmi { get; set; }
+        public string tpNF { get; set; }
+        public decimal vNF { get; set; }
+        public string digVal { get; set; }
+        public DateTime dhRecbto { get; set; }
+        public string cSitNFe { get; set; }
+        public string cSitConf { get; set; }
+        [XmlIgnore]
+        public System.Xml.XmlDocument XmlProc { get; set; }
+    }
 }

@@ -1,5 +1,4 @@
 // Stands in for NFeLib: namespaces that callers import.
-namespace NFeLib.NFE { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.BaseNF { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.BaseNF.Informacoes { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.BaseNF.Informacoes.Destinatario { internal static class NamespaceMarker { } }
@@ -13,7 +12,6 @@ namespace NFeLib.NFE.BaseNF.Informacoes.TranspVolumes { internal static class Na
 namespace NFeLib.NFE.BaseNF.Informacoes.Totais { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.BaseNF.Servicos.Autorizacao { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.BaseNF.Servicos.ConsSitNFe { internal static class NamespaceMarker { } }
-namespace NFeLib.NFE.BaseNF.Servicos.DistribuicaoDFe { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.BaseNF.Servicos.Inutilizacao { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.BaseNF.Servicos.RecepcaoEvento { internal static class NamespaceMarker { } }
 namespace NFeLib.NFE.Processos { internal static class NamespaceMarker { } }

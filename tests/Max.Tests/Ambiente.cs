@@ -33,7 +33,7 @@ namespace Max.Tests
             // once the library's settings load, Mono serves the test host's appSettings, so they are set here.
             var ajustes = System.Configuration.ConfigurationManager.AppSettings;
             typeof(System.Collections.Specialized.NameObjectCollectionBase).GetProperty("IsReadOnly", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(ajustes, false);
-            foreach (var servico in new[] { "DistribuicaoDFe", "NFeDownloadNFe", "RecepcaoEvento" })
+            foreach (var servico in new[] { "DistribuicaoDFe", "RecepcaoEvento" })
                 ajustes["NFe.AN.2.55." + servico] = SefazUrl;
         }
 

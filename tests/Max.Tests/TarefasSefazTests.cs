@@ -9,6 +9,7 @@ using Max.Desktop.Forms;
 using Max.Desktop.Processos;
 using Max.Desktop.Utils;
 using NFeLib.NFE.Utils;
+using NFeLib.NFE.WebServices;
 using Xunit;
 
 namespace Max.Tests
@@ -65,6 +66,26 @@ namespace Max.Tests
                 Assert.Equal(10.50m, importar.ListaNFeDest[1].vNF);
                 Assert.Equal("000000000000002", importar.GetUltimoNsuRetornado);
                 Assert.Throws<System.Data.SqlClient.SqlException>(() => new NotaDestinadaServico(1).Gravar(importar.ListaNFeDest, "NAO"));
+            }
+        }
+
+        [Fact]
+        public void ConsultaPorNSU_SemServicoAvisaEDocZipIlegivelEPulado()
+        {
+            ConfigGeralTests.Parametrizar(Ambiente.Certificado(DateTime.Now.AddDays(-1), DateTime.Now.AddYears(1)));
+            var param = Parametrizacao.Consulta();
+            var cert = Util.ValidaArquivoCertDigital(param.CertDig, param.SenhaCertDig);
+            var semServico = new ImportarNFeDestinadas(param, cert, param.UltimoNsuRetSefaz);
+            semServico.Importar();
+            Assert.StartsWith("Erro de Comunicação", semServico.GetErros);
+
+            using (new SefazLocal(p => p.Contains("<ultNSU>000000000000000</ultNSU>")
+                ? Lote("000000000000001", "<docZip NSU=\"000000000000001\" schema=\"resNFe_v1.01.xsd\">AAAA</docZip>") : Lote("000000000000001")))
+            {
+                var importar = new ImportarNFeDestinadas(param, cert, param.UltimoNsuRetSefaz);
+                importar.Importar();
+                Assert.Empty(importar.ListaNFeDest);
+                Assert.Equal("000000000000001", importar.GetUltimoNsuRetornado);
             }
         }
 

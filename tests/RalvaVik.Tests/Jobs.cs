@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Collections.Specialized;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -32,11 +33,35 @@ namespace RalvaVik.Tests
         public static JObject Upload(string key, string name, string content) =>
             Setting("FileUpload", key, new JObject { ["Name"] = name, ["Content"] = Convert.ToBase64String(Encoding.UTF8.GetBytes(content)) });
 
+        /// <summary>The settings template shipped for the agent type, as the host finds it beside the assembly.</summary>
+        public static string Component(string type) =>
+            File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Components", type, "Component.json"));
+
         public static AgentRun Run(JObject job)
         {
             var run = new AgentRun(job);
             run.Run();
             return run;
+        }
+
+        /// <summary>Runs the job as the README does, in an AgentHost.exe process of its own, and returns what it
+        /// printed. Agents that embed Python call their stand-in this way: with both in one Mono process, a garbage
+        /// collection waits for the thread inside Python, which waits for the stand-in's thread the collection stopped.</summary>
+        public static (string Output, string Errors) RunHost(JObject job, string name = null, string value = null)
+        {
+            var file = Path.GetTempFileName();
+            File.WriteAllText(file, job.ToString());
+            var start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AgentHost.exe") + "\" \"" + file + "\"")
+            { UseShellExecute = false, RedirectStandardOutput = true, RedirectStandardError = true };
+            if (name != null) start.EnvironmentVariables[name] = value;
+            using (var host = Process.Start(start))
+            {
+                var errors = host.StandardError.ReadToEndAsync();
+                var output = host.StandardOutput.ReadToEnd();
+                host.WaitForExit();
+                File.Delete(file);
+                return (output, errors.Result);
+            }
         }
 
         public static JArray Output(this AgentRun run, string endpoint = "Output") =>

@@ -7,7 +7,7 @@ using static RalvaVik.Tests.Jobs;
 
 namespace RalvaVik.Tests
 {
-    [Collection("Embedded Python"), Trait("Category", "EmbeddedPython")]
+    /// <summary>The Python agent runs in an AgentHost.exe process of its own (see Jobs.RunHost).</summary>
     public class OllamaTests
     {
         public OllamaTests() { EmbeddedPython.Use(); }
@@ -59,14 +59,14 @@ namespace RalvaVik.Tests
         {
             using (var chat = Chat())
             {
-                var run = Run(Job("RalvaVik.Ollama.ActionAgentPython, RalvaVikOllama", new JArray(
+                var (output, errors) = RunHost(Job("RalvaVik.Ollama.ActionAgentPython, RalvaVikOllama", new JArray(
                         Setting("CheckBox", "UseEnvironmentVariables", true), Setting("DropDown", "Accelerator", "Cpu"),
                         Setting("DropDown", "OllamaHostUrl", chat.Url), Setting("DropDown", "OllamaModel", "llama3"),
                         Setting("Grid", "InputGrid", "[{'Name': 'messages.system.content', 'Mapping': 'Sys'}, {'Name': 'messages.user.content', 'Mapping': 'Question'}]")),
                     "Sys:String,Question:String", new[] { new[] { new { Sys = "Be brief", Question = "It's 'quoted'?" } } }));
 
-                Assert.Empty(run.Errors);
-                Assert.Equal("system: Be brief | user: It's 'quoted'? @", (string)run.Output().Single()["GeneratedText"]);
+                Assert.DoesNotContain("error:", errors);
+                Assert.Equal("system: Be brief | user: It's 'quoted'? @", (string)JArray.Parse(output.Split('\t')[1])[0]["GeneratedText"]);
             }
         }
     }

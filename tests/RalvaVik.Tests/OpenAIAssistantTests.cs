@@ -1,20 +1,16 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using AgentHost;
 using Newtonsoft.Json.Linq;
 using Xunit;
 using static RalvaVik.Tests.Jobs;
 
 namespace RalvaVik.Tests
 {
-    [Collection("Embedded Python"), Trait("Category", "EmbeddedPython")]
+    /// <summary>The agent runs in an AgentHost.exe process of its own (see Jobs.RunHost), pointed at the stand-in by OPENAI_BASE_URL.</summary>
     public class OpenAIAssistantTests
     {
         public OpenAIAssistantTests() { EmbeddedPython.Use(); }
-
-        /// <summary>One stand-in serves the whole run: Python reads its address once, at start.</summary>
-        internal static readonly Lazy<StandIn> Service = new Lazy<StandIn>(Assistants);
 
         /// <summary>An assistants stand-in: threads keep the user messages they are sent, and each run
         /// answers "assistant heard: last message (count)".</summary>
@@ -39,33 +35,31 @@ namespace RalvaVik.Tests
         [Fact]
         public void Runs_the_assistant_script_per_record_and_keeps_the_thread()
         {
+            using (var service = Assistants())
             {
-                var run = new AgentRun(Job("RalvaVik.OpenAIAssistant.ActionAgent, RalvaVikOpenAIAssistant", new JArray(
+                var (output, errors) = RunHost(Job("RalvaVik.OpenAIAssistant.ActionAgent, RalvaVikOpenAIAssistant", new JArray(
                         Setting("CheckBox", "UseEnvironmentVariables", true), Setting("DropDown", "Accelerator", "Cpu"),
                         Setting("TextBox", "OpenApiKey", "sk-test"), Setting("TextBox", "AssistantId", "asst_1"),
-                        Setting("DropDown", "UserInput", "Q"), Setting("CheckBox", "PersistThread", true)), "Q:String"));
-                run.Start();
-                run.Receive(JArray.Parse("[{\"Q\": \"Hi\"}]"));
-                run.Receive(JArray.Parse("[{\"Q\": \"Again\"}]"));
-                run.Stop();
+                        Setting("DropDown", "UserInput", "Q"), Setting("CheckBox", "PersistThread", true)),
+                    "Q:String", new[] { new[] { new { Q = "Hi" } }, new[] { new { Q = "Again" } } }), "OPENAI_BASE_URL", service.Url + "v1");
 
-                Assert.Empty(run.Errors);
-                Assert.Equal(new[] { "asst_1 heard: Hi (1)", "asst_1 heard: Again (2)" }, run.Output().Select(o => (string)o["AssistantMessage"]));
+                Assert.Equal("", errors);
+                Assert.Equal("Output\t[{\"Q\":\"Hi\",\"AssistantMessage\":\"asst_1 heard: Hi (1)\"}]\nOutput\t[{\"Q\":\"Again\",\"AssistantMessage\":\"asst_1 heard: Again (2)\"}]\n", output);
             }
         }
 
         [Fact]
         public void A_refused_key_is_reported_as_an_error()
         {
+            using (var service = Assistants())
             {
-                var run = new AgentRun(Job("RalvaVik.OpenAIAssistant.ActionAgent, RalvaVikOpenAIAssistant", new JArray(
+                var (output, errors) = RunHost(Job("RalvaVik.OpenAIAssistant.ActionAgent, RalvaVikOpenAIAssistant", new JArray(
                         Setting("CheckBox", "UseEnvironmentVariables", true), Setting("TextBox", "OpenApiKey", "wrong"),
-                        Setting("TextBox", "AssistantId", "asst_1"), Setting("DropDown", "UserInput", "Q")), "Q:String"));
-                run.Start();
-                run.Receive(JArray.Parse("[{\"Q\": \"Hi\"}]"));
+                        Setting("TextBox", "AssistantId", "asst_1"), Setting("DropDown", "UserInput", "Q")),
+                    "Q:String", new[] { new[] { new { Q = "Hi" } } }), "OPENAI_BASE_URL", service.Url + "v1");
 
-                Assert.Empty(run.Published);
-                Assert.Contains("401", run.Errors.Single().Message);
+                Assert.Equal("", output);
+                Assert.StartsWith("error: Receive: HTTP Error 401", errors);
             }
         }
     }

@@ -14,11 +14,8 @@ namespace RalvaVik.Tests
         [DllImport("libc")]
         private static extern int setenv(string name, string value, int overwrite);
 
-        /// <summary>The assistants stand-in starts first: its script learns the address from OPENAI_BASE_URL,
-        /// which Python reads once when it starts.</summary>
         public static void Use()
         {
-            Set("OPENAI_BASE_URL", () => OpenAIAssistantTests.Service.Value.Url + "v1");
             Set("PYTHONNET_PYDLL", () => Directory.GetDirectories("/usr/lib", "*-linux-gnu*").SelectMany(d => Directory.GetFiles(d, "libpython3*.so.1.0")).First());
             Set("PYTHONHOME", () => "/usr");
         }

@@ -108,11 +108,9 @@ namespace RalvaVik.Tests
         [Fact]
         public void Template_offers_the_operations_and_one_inputs_grid_per_input_table()
         {
-            var template = new JArray(Setting("FileUpload", "MetadataFile", null), Setting("DropDown", "Operation", null), Setting("DropDown", "ResultEntity", null),
-                Setting("Grid", "InputsGrid1", null), Setting("Grid", "InputsGrid2", null), Setting("Grid", "InputsGrid3", null));
             var agent = new RalvaVik.RestApi.ContextProvider();
 
-            var settings = XMIoT.Framework.Settings.Settings.Parse(agent.GetConfigurationTemplate(template.ToString(), new System.Collections.Generic.Dictionary<string, string>
+            var settings = XMIoT.Framework.Settings.Settings.Parse(agent.GetConfigurationTemplate(Component("RalvaVik.RestApi.ContextProvider"), new System.Collections.Generic.Dictionary<string, string>
             {
                 ["MetadataFile"] = Upload("MetadataFile", "orders.json", Metadata)["Value"].ToString(), ["Operation"] = "PriceOrder"
             }));

@@ -65,15 +65,9 @@ namespace RalvaVik.Tests
         [Fact]
         public void Template_generates_a_key_that_validates()
         {
-            var template = new JArray(
-                Setting("CheckBox", "UseVariables", false), Setting("TextBox", "zMQIdentity", null), Setting("TextBox", "zMQAddress", null),
-                Setting("VariableBox", "zMQAddressVar", null), Setting("TokenBox", "zMQSubscriptions", null), Setting("CheckBox", "UseAuth", true),
-                Setting("TextBox", "CurveServerKey", null), Setting("VariableBox", "CurveServerKeyVar", null),
-                new JObject { ["Type"] = "Group", ["Key"] = "GenerateKeyGroup", ["Settings"] = new JArray(
-                    Setting("Title", "GenerateKeyTitle", null), Setting("Button", "GenerateKeyButton", null), Setting("TextBox", "GenerateKeyBox", null)) });
             var agent = new RalvaVik.XMQ.Listener();
 
-            var settings = XMIoT.Framework.Settings.Settings.Parse(agent.GetConfigurationTemplate(template.ToString(), new Dictionary<string, string> { ["UseAuth"] = "true", ["GenerateKeyButton"] = "true" }));
+            var settings = XMIoT.Framework.Settings.Settings.Parse(agent.GetConfigurationTemplate(Component("RalvaVik.XMQ.Listener"), new Dictionary<string, string> { ["UseAuth"] = "true", ["GenerateKeyButton"] = "true" }));
             var key = settings.Find<XMIoT.Framework.Settings.TextBox>("GenerateKeyBox").Value;
 
             Assert.False(string.IsNullOrEmpty(settings.Find<XMIoT.Framework.Settings.TextBox>("zMQIdentity").Value));

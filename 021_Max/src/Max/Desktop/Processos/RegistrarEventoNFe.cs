@@ -7,6 +7,7 @@ using NFeLib.NFE.BaseNF.Servicos.RecepcaoEvento;
 using NFeLib.NFE.Processos;
 using NFeLib.NFE.Utils;
 using NFeLib.NFE.WebServices;
+using TipoEvento = NFeLib.NFE.Utils.TipoEvento;
 
 namespace Max.Desktop.Processos
 {
