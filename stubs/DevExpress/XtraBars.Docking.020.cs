@@ -1,5 +1,5 @@
 // Stand-in for DevExpress.XtraBars.Docking2010 (tabbed documents) as fvp3 uses it: closing goes
-// through DocumentClosing, which may cancel it.
+// through DocumentClosing, which may cancel it, then closes the document's form.
 using System.Collections.Generic;
 using DevExpress.Utils;
 
@@ -14,6 +14,9 @@ namespace DevExpress.XtraBars.Docking2010.Views
             var e = new DocumentCancelEventArgs(document);
             DocumentClosing?.Invoke(this, e);
             if (e.Cancel) return false;
+            // an MDI child's document goes once its form has closed (see DocumentManager.MdiParent)
+            var form = document.Control as System.Windows.Forms.Form;
+            if (form != null && form.MdiParent != null) { form.Close(); return !Documents.Contains(document); }
             return Controller_Close(document);
         }
     }

@@ -1,5 +1,6 @@
 // Stand-in for DevExpress.XtraBars.Docking, .Docking2010 (document manager, views) and .Navigation:
-// dock panels are plain docked Panels; the document manager keeps its views and documents.
+// dock panels are plain docked Panels; the document manager keeps its views and documents (MDI children
+// of its MdiParent become documents; the active one is brought to the front).
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -115,7 +116,26 @@ namespace DevExpress.XtraBars.Docking2010
         public void EndInit() { }
         public Views.BaseView View { get { return view; } set { ViewChanging?.Invoke(this, new ViewEventArgs(value)); view = value; if (value != null) value.Manager = this; } }
         public Views.ViewCollection ViewCollection { get; } = new Views.ViewCollection();
-        public Form MdiParent { get; set; }
+        Form mdiParent;
+        public Form MdiParent
+        {
+            get { return mdiParent; }
+            set
+            {
+                mdiParent = value;
+                if (value == null) return;
+                value.ControlAdded += (s, e) => WatchMdiClient(e.Control as MdiClient);
+                foreach (Control c in value.Controls) WatchMdiClient(c as MdiClient);
+                value.MdiChildActivate += (s, e) => { var f = value.ActiveMdiChild; if (f != null && View != null && View.ActiveDocument?.Control != f) View.ActivateDocument(f); };
+            }
+        }
+        /// <summary>Each MDI child becomes a document of the view; one leaving the MDI area (closed) is removed.</summary>
+        void WatchMdiClient(MdiClient client)
+        {
+            if (client == null) return;
+            client.ControlAdded += (s, e) => View?.AddDocument(e.Control);
+            client.ControlRemoved += (s, e) => View?.RemoveDocumentOf(e.Control);
+        }
         public ContainerControl ContainerControl { get; set; }
         public DefaultBoolean ShowThumbnailsInTaskBar { get; set; }
         public BarAndDockingController BarAndDockingController { get; set; }
@@ -171,7 +191,9 @@ namespace DevExpress.XtraBars.Docking2010.Views
         public bool UseSplashScreen { get; set; }
         public virtual BaseDocument AddDocument(Control control)
         {
-            var d = CreateDocument(control);
+            var d = Documents.Find(x => x.Control == control);
+            if (d != null) { Activate(d); return d; }
+            d = CreateDocument(control);
             d.Caption = control.Text;
             Documents.Add(d);
             if (Manager?.MdiParent != null && control is Form f && !f.TopLevel == false) { f.MdiParent = Manager.MdiParent; }
@@ -183,8 +205,22 @@ namespace DevExpress.XtraBars.Docking2010.Views
         protected virtual BaseDocument CreateDocument(Control control) { return new Tabbed.Document { Control = control }; }
         public void ActivateDocument(Control control) { var d = Documents.Find(x => x.Control == control); if (d != null) Activate(d); }
         public void ActivateDocument(BaseDocument document) { if (document != null) Activate(document); }
-        public void Activate(BaseDocument d) { active = d; DocumentActivated?.Invoke(this, new DocumentEventArgs(d)); Manager?.RaiseDocumentActivate(d); }
-        public bool Controller_Close(BaseDocument d) { Documents.Remove(d); DocumentClosed?.Invoke(this, new DocumentEventArgs(d)); return true; }
+        internal void RemoveDocumentOf(Control control) { var d = Documents.Find(x => x.Control == control); if (d != null) Controller_Close(d); }
+        public void Activate(BaseDocument d)
+        {
+            active = d;
+            // the active document is the one shown: in front of the other documents
+            if (Manager?.MdiParent != null && d?.Control != null) { (d.Control.Parent as MdiClient)?.BringToFront(); d.Control.BringToFront(); }
+            DocumentActivated?.Invoke(this, new DocumentEventArgs(d)); Manager?.RaiseDocumentActivate(d);
+        }
+        public bool Controller_Close(BaseDocument d)
+        {
+            Documents.Remove(d);
+            if (active == d) active = null;
+            DocumentClosed?.Invoke(this, new DocumentEventArgs(d));
+            if (active == null && Documents.Count > 0) Activate(Documents[Documents.Count - 1]);
+            return true;
+        }
         public event DocumentEventHandler DocumentActivated;
         public event DocumentEventHandler DocumentClosed;
         public event DocumentCancelEventHandler DocumentClosing;

@@ -378,7 +378,9 @@ namespace DevExpress.XtraBars
     public partial class PopupControl : Component
     {
         public DevExpress.XtraBars.Ribbon.RibbonControl Ribbon { get; set; }
-        public BarManager Manager { get; set; }
+        BarManager manager;
+        /// <summary>The manager set, else that of the ribbon the popup belongs to.</summary>
+        public BarManager Manager { get { return manager ?? Ribbon?.Manager; } set { manager = value; } }
     }
 
     public partial class PopupMenuBase : PopupControl, ISupportInitialize

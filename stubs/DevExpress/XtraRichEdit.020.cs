@@ -92,23 +92,11 @@ namespace DevExpress.XtraRichEdit.Commands
 {
     public enum RichEditCommandId { None, FileSave, FileSaveAs, PrintPreview }
 
-    public partial class RichEditCommand
+    public partial class RichEditCommand : DevExpress.Utils.Commands.Command
     {
         public RichEditCommand(IRichEditControl control) { Control = control; }
 
         public IRichEditControl Control { get; }
-
-        /// <summary>Runs the command when its UI state says it is enabled.</summary>
-        public virtual void Execute()
-        {
-            var state = new DefaultCommandUIState();
-            UpdateUIStateCore(state);
-            if (state.Enabled) ExecuteCore();
-        }
-
-        protected virtual void ExecuteCore() { }
-
-        protected virtual void UpdateUIStateCore(ICommandUIState state) { }
     }
 
     public partial class SaveDocumentCommand : RichEditCommand

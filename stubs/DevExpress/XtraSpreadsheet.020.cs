@@ -100,23 +100,11 @@ namespace DevExpress.XtraSpreadsheet.Commands
 {
     public enum SpreadsheetCommandId { None, FileSave, FileSaveAs, FilePrintPreview }
 
-    public partial class SpreadsheetCommand
+    public partial class SpreadsheetCommand : DevExpress.Utils.Commands.Command
     {
         public SpreadsheetCommand(ISpreadsheetControl control) { Control = control; }
 
         public ISpreadsheetControl Control { get; }
-
-        /// <summary>Runs the command when its UI state says it is enabled.</summary>
-        public virtual void Execute()
-        {
-            var state = new DefaultCommandUIState();
-            UpdateUIStateCore(state);
-            if (state.Enabled) ExecuteCore();
-        }
-
-        protected virtual void ExecuteCore() { }
-
-        protected virtual void UpdateUIStateCore(ICommandUIState state) { }
     }
 
     public partial class SaveDocumentCommand : SpreadsheetCommand

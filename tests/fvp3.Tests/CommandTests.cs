@@ -28,6 +28,10 @@ namespace fvp3.Tests
         /// </summary>
         internal static List<string> Answer(Action run, Func<Form, DialogResult?> answer)
         {
+            // Mono posts WinForms completions (BackgroundWorker) to the thread that made its first control; xunit runs tests on several threads
+            var invoker = new Control();
+            invoker.CreateControl();
+            typeof(WindowsFormsSynchronizationContext).GetField("invoke_control", BindingFlags.NonPublic | BindingFlags.Static)?.SetValue(null, invoker);
             var seen = new List<string>();
             var known = new HashSet<Form>();
             int ticks = 0;
@@ -77,37 +81,98 @@ namespace fvp3.Tests
             return prefix;
         }
 
+        internal static DevExpress.XtraBars.Docking2010.Views.Tabbed.TabbedView View(MainForm form)
+        {
+            return (DevExpress.XtraBars.Docking2010.Views.Tabbed.TabbedView)typeof(MainForm).GetField("tabbedView1", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+        }
+
         [Fact]
-        public void FileInfo_ShownToggledAndExported()
+        public void FileInfo_ShownToggledAndExportedFromTheActiveTab()
         {
             MainFormTests.UseDefaults();
-            string path = RoutingTests.MakeFile(".zzz");
-            using (var viewer = new UnknownFileForm())
+            string path = RoutingTests.MakeFile(".zzz"), export = Path.Combine(BatchTests.NewFolder(), "info.txt");
+            using (var form = new MainForm())
             {
-                viewer.OpenFile(path, Data.FileType.unknown);
-                viewer.Show();
+                MainFormTests.Show(form);
+                form.DoOpenFile(path);
+                var viewer = Assert.IsType<UnknownFileForm>(View(form).ActiveDocument.Control);
                 var panel = viewer.Controls.Cast<Control>().SelectMany(c => c.Controls.Cast<Control>()).OfType<Controls.FileInfoControl>().Single();
-                Assert.False(panel.Visible);
-                viewer.ToggleFileInfoView();
-                Assert.True(panel.Visible);
+                bool before = panel.Visible;
+                Click(form, "homeTabFileInfoButton", f => DialogResult.OK);
+                Assert.NotEqual(before, panel.Visible);
 
-                string export = Path.GetTempFileName();
-                FileInfoHelper.WriteFileInfo(viewer.GetFileInfo(), export);
-                string text = File.ReadAllText(export);
-                Assert.Contains("Name: sample.zzz", text);
-                Assert.Contains("Size: 21 bytes", text);
+                bool typed = false;
+                var seen = Click(form, "exportFileInfoButton", f =>
+                {
+                    // the save dialog suggests the file's name; the path is typed over it once
+                    if (!typed)
+                    {
+                        typed = true;
+                        f.Controls.OfType<ComboBox>().Single(c => c.Text == "sample.zzz.txt").Text = export;
+                        f.AcceptButton.PerformClick();
+                    }
+                    return null;
+                });
+                Assert.Contains(seen, s => s.Contains("sample.zzz.txt"));
+            }
+            string text = File.ReadAllText(export);
+            Assert.Contains("Name: sample.zzz", text);
+            Assert.Contains("Size: 21 bytes", text);
+        }
+
+        [Fact]
+        public void Inspect_OpensTheHexViewOfTheActiveTab()
+        {
+            MainFormTests.UseDefaults();
+            using (var form = new MainForm())
+            {
+                MainFormTests.Show(form);
+                form.DoOpenFile(RoutingTests.MakeFile(".zzz"));
+                var seen = Click(form, "homeTabInspectButton", f => DialogResult.OK);
+                Assert.Contains(seen, s => s.StartsWith("InspectForm") && s.Contains("68 65 6C 6C 6F"));
             }
         }
 
         [Fact]
-        public void Inspect_OpensTheHexView()
+        public void CloseAndCloseAll_CloseTheTabsAndBringBackTheHomeTab()
         {
             MainFormTests.UseDefaults();
-            string path = RoutingTests.MakeFile(".zzz");
             using (var form = new MainForm())
             {
-                var seen = Answer(() => form.ShowInspector(path), f => DialogResult.OK);
-                Assert.Contains(seen, s => s.StartsWith("InspectForm") && s.Contains("68 65 6C 6C 6F"));
+                MainFormTests.Show(form);
+                form.DoOpenFile(RoutingTests.MakeFile(".zzz"));
+                form.DoOpenFile(RoutingTests.MakeFile(".yyy"));
+                form.DoOpenFile(RoutingTests.MakeFile(".xxx"));
+                Click(form, "closeBarButton", f => DialogResult.OK);
+                Assert.Equal(2, form.MdiChildren.Length);
+                Assert.Same(form.MdiChildren.Last(), View(form).ActiveDocument.Control);
+                Click(form, "closeAllDocumentsItem", f => DialogResult.OK);
+                Assert.Empty(form.MdiChildren);
+                Assert.IsType<Controls.HomeControl>(Assert.Single(View(form).Documents).Control);
+            }
+        }
+
+        [Fact]
+        public void NewWindow_StartsTheProgramAgain()
+        {
+            MainFormTests.UseDefaults();
+            Globals.GlobalSettings.SingleWindowMode = false;
+            string data = BatchTests.NewFolder(), exe = typeof(MainForm).Assembly.Location;
+            // the new program keeps its settings in this folder; it stops at the licence check, and is ended here
+            Environment.SetEnvironmentVariable("XDG_DATA_HOME", data);
+            try
+            {
+                using (var form = new MainForm()) Click(form, "newWindowBarButtonItem", f => DialogResult.OK);
+                for (int i = 0; i < 300 && !Directory.EnumerateFiles(data, "lprefs.dat", SearchOption.AllDirectories).Any(); i++) Thread.Sleep(100);
+                Assert.NotEmpty(Directory.EnumerateFiles(data, "lprefs.dat", SearchOption.AllDirectories));
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("XDG_DATA_HOME", null);
+                foreach (var p in System.Diagnostics.Process.GetProcesses())
+                {
+                    try { if (File.ReadAllText("/proc/" + p.Id + "/cmdline").Contains(exe)) p.Kill(); } catch (Exception) { }
+                }
             }
         }
 

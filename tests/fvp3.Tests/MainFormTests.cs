@@ -1,4 +1,5 @@
 using System;
+using System.Collections.ObjectModel;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -7,6 +8,7 @@ using fvp3.Controls;
 using fvp3.Forms;
 using fvp3.Helper;
 using fvp3_id;
+using Microsoft.VisualBasic.ApplicationServices;
 using Xunit;
 
 namespace fvp3.Tests
@@ -18,6 +20,16 @@ namespace fvp3.Tests
             Globals.LocalSettings = SettingsHelper.GetDefaultLocalSettings();
             Globals.GlobalSettings = SettingsHelper.GetDefaultGlobalSettings();
             Globals.FvpFileIdUtil = new FileIdUtil("missing-defs.dat");
+        }
+
+        /// <summary>
+        /// Shows the window as the program does, closing the dialogs its start brings (the test host's arguments
+        /// name no file); no automatic update check, which would call another test's feed.
+        /// </summary>
+        internal static void Show(MainForm form)
+        {
+            Globals.LocalSettings.AutoCheckUpdates = false;
+            CommandTests.Answer(form.Show, f => System.Windows.Forms.DialogResult.Cancel);
         }
 
         [Fact]
@@ -34,6 +46,21 @@ namespace fvp3.Tests
             }
         }
     
+        [Fact]
+        public void CommandLine_OfALaterStart_OpensItsFileInTheRunningWindow()
+        {
+            UseDefaults();
+            string path = RoutingTests.MakeFile(".zzz");
+            using (var form = new MainForm())
+            {
+                var controller = new Program.SingleInstanceController();
+                typeof(WindowsFormsApplicationBase).GetProperty("MainForm", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(controller, form);
+                typeof(WindowsFormsApplicationBase).GetMethod("OnStartupNextInstance", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(controller, new object[] { new StartupNextInstanceEventArgs(new ReadOnlyCollection<string>(new[] { "fvp3.exe", path }), true) });
+                Assert.Equal(path, Assert.IsType<UnknownFileForm>(Assert.Single(form.MdiChildren)).GetCurrentFilePath());
+            }
+        }
+
         [Theory]
         [InlineData(".txt", typeof(RegisterToViewForm))]
         [InlineData(".zzz", typeof(UnknownFileForm))]

@@ -27,6 +27,11 @@ namespace fvp3.Tests
                 case ".xlsx": DocumentContentHelper.WriteRows(path, new List<string[]> { new[] { "item", "qty" }, new[] { "pen", "3" } }); break;
                 case ".png": using (var b = new Bitmap(4, 4)) b.Save(path); break;
                 case ".eml": File.WriteAllText(path, "From: a@example.com\r\nTo: b@example.com\r\nSubject: Hi\r\nContent-Type: text/plain\r\n\r\nhello mail\r\n"); break;
+                case ".msg":
+                    using (var msg = OpenMcdf.RootStorage.Create(path, OpenMcdf.Version.V3, OpenMcdf.StorageModeFlags.None))
+                        foreach (var p in new[] { "001A=IPM.Note", "0037=Hi", "1000=hello mail", "0C1F=a@example.com" })
+                            using (var s = msg.CreateStream("__substg1.0_" + p.Substring(0, 4) + "001F")) s.Write(Encoding.Unicode.GetBytes(p.Substring(5)), 0, Encoding.Unicode.GetByteCount(p.Substring(5)));
+                    break;
                 case ".html": File.WriteAllText(path, "<html><head><style>p{}</style></head><body><p>hello&amp;web</p></body></html>"); break;
                 case ".zip":
                 case ".pages":
@@ -68,11 +73,13 @@ namespace fvp3.Tests
         [InlineData(".cs", typeof(SourceCodeForm), "class C")]
         [InlineData(".wav", typeof(AVForm2), "Audio")]
         [InlineData(".eml", typeof(EmailForm), "Subject: Hi")]
+        [InlineData(".msg", typeof(EmailForm), "hello mail")]
         [InlineData(".zip", typeof(ArchiveForm), "inner.txt")]
         [InlineData(".html", typeof(WebForm), "hello&web")]
         [InlineData(".mpp", typeof(MsProjectForm), "")]
         [InlineData(".vssx", typeof(VisioStencilsForm), "")]
         [InlineData(".zzz", typeof(UnknownFileForm), "")]
+        [InlineData(".pptx", typeof(UnknownFileForm), "")]
         [InlineData(".fvp", typeof(BatchOptionsForm), "")]
         public void OpenFile_RoutesEachTypeToItsViewer(string extension, Type expected, string shown)
         {
@@ -119,6 +126,7 @@ namespace fvp3.Tests
 
         [Theory]
         [InlineData(".eml")]
+        [InlineData(".msg")]
         [InlineData(".zip")]
         [InlineData(".wav")]
         [InlineData(".xlsx")]
@@ -127,7 +135,7 @@ namespace fvp3.Tests
             MainFormTests.UseDefaults();
             string path = Path.Combine(BatchTests.NewFolder(), "broken" + extension);
             File.WriteAllBytes(path, new byte[] { 0, 1, 2, 3 });
-            var viewers = new Dictionary<string, FileViewerForm> { { ".eml", new EmailForm(null) }, { ".zip", new ArchiveForm() }, { ".wav", new AVForm2() }, { ".xlsx", new SpreadsheetForm() } };
+            var viewers = new Dictionary<string, FileViewerForm> { { ".eml", new EmailForm(null) }, { ".msg", new EmailForm(null) }, { ".zip", new ArchiveForm() }, { ".wav", new AVForm2() }, { ".xlsx", new SpreadsheetForm() } };
             using (var viewer = viewers[extension])
             {
                 Assert.Equal(FileOpenResult.False, viewer.OpenFile(path, FileType.GetFileType(extension)));

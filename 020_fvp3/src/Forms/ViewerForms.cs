@@ -199,7 +199,10 @@ namespace fvp3.Forms
         }
     }
 
-    /// <summary>E-mail messages (MIME, read by MimeKit): the headers, then the text body.</summary>
+    /// <summary>
+    /// E-mail messages (MIME, read by MimeKit; Outlook .msg, read by MsgReader): the headers, then the
+    /// text body.
+    /// </summary>
     public class EmailForm : FileViewerForm
     {
         public EmailForm(IHomeOperations homeOperations) { }
@@ -208,16 +211,38 @@ namespace fvp3.Forms
         {
             try
             {
+                if (currentFileType == FileType.msg) return LoadMsg();
                 var m = MimeKit.MimeMessage.Load(currentFilePath);
                 if (m.Headers.Count == 0) return false;
-                ShowText("From: " + m.From + "\r\nTo: " + m.To + "\r\nDate: " + m.Date + "\r\nSubject: " + m.Subject + "\r\n\r\n"
-                    + (m.TextBody ?? (m.HtmlBody == null ? "" : WebForm.HtmlToText(m.HtmlBody))).Replace("\r\n", "\n").Replace("\n", "\r\n"));
+                ShowMessage(m.From, m.To, m.Date, m.Subject, m.TextBody, m.HtmlBody);
                 return true;
             }
             catch (FormatException)
             {
                 return false;
             }
+        }
+
+        private bool LoadMsg()
+        {
+            try
+            {
+                using (var m = new MsgReader.Outlook.Storage.Message(currentFilePath, FileAccess.Read))
+                {
+                    ShowMessage(m.GetEmailSender(false, false), m.GetEmailRecipients(MsgReader.Outlook.RecipientType.To, false, false), m.SentOn, m.Subject, m.BodyText, m.BodyHtml);
+                }
+                return true;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
+        private void ShowMessage(object from, object to, object date, string subject, string textBody, string htmlBody)
+        {
+            ShowText("From: " + from + "\r\nTo: " + to + "\r\nDate: " + date + "\r\nSubject: " + subject + "\r\n\r\n"
+                + (textBody ?? (htmlBody == null ? "" : WebForm.HtmlToText(htmlBody))).Replace("\r\n", "\n").Replace("\n", "\r\n"));
         }
     }
 

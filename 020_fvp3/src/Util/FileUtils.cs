@@ -55,7 +55,8 @@ namespace fvp3.Util
 
         public static string GetLocalAppDataFolder() { return Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData); }
 
-        public static string GetCurrentProcessPath() { return Process.GetCurrentProcess().MainModule.FileName; }
+        /// <summary>The program's own file (under Mono the process's main module is the runtime).</summary>
+        public static string GetCurrentProcessPath() { return typeof(FileUtils).Assembly.Location; }
 
         public static string GetCurrentProcessDirectoryWithTrailingBackslash()
         {
