@@ -11,7 +11,7 @@ dotnet build Solution.slnx -nologo -v q || exit 1
 log=$(mktemp)
 rc=0
 run() { xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test "$@" --no-build -nologo --blame-hang-timeout 10m 2>&1 | tee -a "$log"; [ "${PIPESTATUS[0]}" -eq 0 ] || rc=1; }
-run Solution.slnx -m:1 --filter "Category!=EmbeddedPython&FullyQualifiedName!~AlreLorLogParserLizard.Tests.Jobs"
+run Solution.slnx -m:1 --filter "Category!=EmbeddedPython"
 run tests/RalvaVik.Tests/RalvaVik.Tests.csproj --filter "Category=EmbeddedPython"
 passed=$(grep -oE 'Passed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')
 failed=$(grep -oE 'Failed: +[0-9]+' "$log" | awk '{s+=$2} END {print s+0}')

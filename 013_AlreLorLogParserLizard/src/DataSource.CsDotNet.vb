@@ -68,9 +68,8 @@ Public Class CsDotNetDataSource
         Dim results As System.CodeDom.Compiler.CompilerResults = provider.CompileAssemblyFromSource(parameters, CodeToinsert.ToString)
 
         Dim Errors As CodeDom.Compiler.CompilerErrorCollection = results.Errors
-        ' Any entry, even a lone warning, makes the call throw. Warnings are only listed when
-        ' TreatWarningsAsErrors is set.
-        If Errors.Count <> 0 Then
+        ' Warnings stop the run, and are listed, only when TreatWarningsAsErrors is set.
+        If Errors.HasErrors OrElse (Me.TreatWarningsAsErrors AndAlso Errors.Count <> 0) Then
             Dim sberror As New Text.StringBuilder("Compile Errors: " & vbNewLine)
             For Each errRec As System.CodeDom.Compiler.CompilerError In Errors
                 If Me.TreatWarningsAsErrors = True OrElse errRec.IsWarning = False Then

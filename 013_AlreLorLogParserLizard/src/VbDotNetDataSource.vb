@@ -24,7 +24,7 @@ Public Class VbDotNetDataSource : Inherits OtherDataSourceBase
 	Public Property TreatWarningsAsErrors() As Boolean
 
 	Public Sub New()
-		Assemblies = New String() {"system.dll", "System.Core.dll", "system.xml.dll", "system.data.dll", "System.ServiceModel.dll", "System.xml.Linq.dll", "System.Data.Linq.dll"}
+		Assemblies = New String() {"system.dll", "System.Core.dll", "system.xml.dll", "system.data.dll", "System.ServiceModel.dll", "System.Xml.Linq.dll", "System.Data.Linq.dll"}
 		[Imports] = New String() {"System", "System.Xml", "System.Data", "System.Collections", "System.Collections.Generic", "System.Linq", "System.Data.Linq", "AlreLor", "AlreLor.LogParserLizard", "AlreLor.LogParser.InputFormats"}
 		SimpleMode = True
 		[Namespace] = "LplDotNetDataSource"

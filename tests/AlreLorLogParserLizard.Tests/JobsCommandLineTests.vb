@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.RunningApplication
 
-''' <summary>Issue 8, job 2: a command line opens a saved query from a query set, runs it and writes its output file.</summary>
+''' <summary>Issue 8, job 2: a command line opens a saved query from a query set, runs it, writes its output file and starts the web server.</summary>
 <Collection("Jobs")>
 Public Class JobsCommandLineTests
 
@@ -14,11 +14,17 @@ Public Class JobsCommandLineTests
         Dim outDir = Path.Combine(root, "out")
         GlobalAppProperties.AppContext.CommandLine = New CommandLineArguments(
             {"-qset:" & setFile, "-qid:" & id.ToString(), "-run:true", "-const=LIMIT=3",
-             "-outdir:" & outDir, "-outfname:numbers", "-SaveToCSV:true", "-CloseWindowOnFinish:true"})
+             "-outdir:" & outDir, "-outfname:numbers", "-SaveToCSV:true", "-CloseWindowOnFinish:true", "-RunWebServer:true"})
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        LocalWebServer.WebServer.Instance.ServerPortHTTP = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
         Dim csv = Path.Combine(outDir, "numbers.csv")
         Dim main = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmMain()))
         ' The run finishes while the licence check that the shown main window starts waits unanswered.
         Assert.True(JobsSetup.WaitFor(Function() File.Exists(csv), answer:=False), "no output file")
+        Assert.True(LocalWebServer.WebServer.Instance.IsActive, "web server not started")
+        LocalWebServer.WebServer.Instance.StopServer()
         ' CloseWindowOnFinish closes the query window; its offer to save the edited query is answered No.
         Assert.True(JobsSetup.WaitFor(Function() main.IsDisposed OrElse Not CBool(main.Invoke(Function() main.MdiChildren.OfType(Of frmLogReportCommand)().Any(Function(w) w.Visible))), reply:=DialogResult.No), "query window stayed open")
         Assert.Contains(JobsSetup.Dialogs, Function(d) d.Contains("Closing: Numbers"))

@@ -1,11 +1,11 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
-''' <summary>Issue 8, job 1: a new query window runs a query over a log file and shows the rows.</summary>
+''' <summary>Issue 8: a new query window runs a query (over a log file, the COM engine's formats, inline VB/C# script) and shows the rows; its run parameters save the results, which the trial gate refuses once the trial is over.</summary>
 <Collection("Jobs")>
 Public Class JobsQueryTests
 
-    Private Shared Function RunInNewQueryWindow(queryType As DataFactory.InputTypes, text As String) As DataSet
+    Friend Shared Function RunInNewQueryWindow(queryType As DataFactory.InputTypes, text As String, Optional rp As RunQueryParameters = Nothing) As DataSet
         JobsSetup.Root()
         Dim qs As New QueriesSet(MyAppSettings.DefaultQuerySet)
         qs.LoadSet()
@@ -17,7 +17,7 @@ Public Class JobsQueryTests
         q.fld_Query = text
         Dim f = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmLogReportCommand With {.Query = q}))
         Try
-            JobsSetup.OnUi(f, Sub() f.RunQuery())
+            JobsSetup.OnUi(f, Sub() f.RunQuery(rp))
             Assert.True(JobsSetup.WaitFor(Function() CBool(f.Invoke(Function() f.Results IsNot Nothing AndAlso Not CType(JobsSetup.Field(f, "BackgroundWorker1"), ComponentModel.BackgroundWorker).IsBusy))), "query did not finish; " & JobsSetup.OpenFormsText())
             Dim shown As Object = Nothing
             JobsSetup.OnUi(f, Sub() shown = CType(CType(JobsSetup.Field(f, "grdReport"), AlreLor.WinForms.ucDatasetGridView).DataSource, DataSet).Copy())
@@ -48,5 +48,46 @@ Public Class JobsQueryTests
         Assert.Contains("log-query engine is not installed", t.Rows(0)("Message").ToString())
         ' The error is also reported to the user once the batches have run.
         Assert.Contains(JobsSetup.Dialogs, Function(d) d.Contains("There were errors while executing the script"))
+    End Sub
+
+    <Theory>
+    <InlineData(DataFactory.InputTypes.VbDotNetDataSource, "Dim t As New DataTable(""T"") : t.Columns.Add(""N"", GetType(Integer)) : t.Rows.Add(7) : t.Rows.Add(8) : Return t")>
+    <InlineData(DataFactory.InputTypes.CsDotNetDataSource, "namespace LplDotNetDataSource { public class EvalRuntimeClass { public object EvaluateIt() { var t = new System.Data.DataTable(""T""); t.Columns.Add(""N"", typeof(int)); t.Rows.Add(7); t.Rows.Add(8); return t; } } }")>
+    Public Sub InlineScriptSourceReturnsRows(queryType As DataFactory.InputTypes, script As String)
+        Dim t = RunInNewQueryWindow(queryType, script).Tables.Cast(Of DataTable)().Last()
+        Assert.Equal({7, 8}, t.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("N"))))
+    End Sub
+
+    Private Shared Function ExportRun(name As String) As String
+        Dim outDir = Path.Combine(JobsSetup.Root(), name)
+        Dim rp As New RunQueryParameters With {.OutputFolder = outDir, .OutputFileName = "sq",
+            .Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV Or RunQueryParameters.RunQueryParametersFlags.SaveGridToXlsx}
+        RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 1 AS N, 'one' AS S UNION ALL SELECT 2, 'two'", rp)
+        Return Path.Combine(outDir, "sq")
+    End Function
+
+    <Fact>
+    Public Sub RunParametersSaveResultsAsCsvAndXlsx()
+        Dim out = ExportRun("export")
+        Assert.Equal({"N,S", "1,one", "2,two"}, File.ReadAllLines(out & ".csv").Where(Function(l) l.Trim() <> "").Select(Function(l) l.Replace("""", "")))
+        Using x = IO.Compression.ZipFile.OpenRead(out & ".xlsx")
+            Assert.Contains(x.Entries, Function(e) e.FullName = "xl/workbook.xml")
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AfterTheTrialExportsRefuse()
+        Dim cfg = AlreLor.CommonServiceProviders.Configuration
+        Dim key = "DFR_" & GlobalAppProperties.AppContext.ApplicationVersionMajor
+        Dim first = cfg.GetConfig(key)
+        cfg.SetConfig(key, Date.Now.AddDays(-21).ToString("yyyy-MM-dd HH:mm:ss"), True)
+        Try
+            Assert.True(MyAppSettings.IsTrialExpired)
+            Dim out = ExportRun("expired")
+            Assert.False(File.Exists(out & ".csv"))
+            Assert.False(File.Exists(out & ".xlsx"))
+        Finally
+            cfg.SetConfig(key, CStr(first), True)
+        End Try
     End Sub
 End Class

@@ -6,7 +6,10 @@ Imports AlreLor.LogParserLizard.DataLayer
 ' The jobs share the program's global services and settings, so no two tests run at once.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-''' <summary>Ends the jobs' UI thread once the collection has run, so the test host unloads cleanly.</summary>
+''' <summary>
+''' Ends the jobs' UI thread once the collection has run and closes the SQLite connections that the data source
+''' keeps for the process's life, so the test host unloads cleanly (finalized at the unload, they crash Mono).
+''' </summary>
 <CollectionDefinition("Jobs")>
 Public Class JobsCollection
     Implements ICollectionFixture(Of JobsUiThread)
@@ -15,7 +18,10 @@ End Class
 Public Class JobsUiThread
     Implements IDisposable
     Public Sub Dispose() Implements IDisposable.Dispose
-        JobsSetup.EndUi()
+        JobsSetup.EndUi(True)
+        For Each c As IDisposable In CType(GetType(SQLiteDataSource).GetField("m_DbConnections", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing), IDictionary).Values
+            c.Dispose()
+        Next
     End Sub
 End Class
 
@@ -33,6 +39,8 @@ Friend Module JobsSetup
                 m_Root = Path.Combine(Path.GetTempPath(), "lplj_" & Guid.NewGuid().ToString("N"))
                 Directory.CreateDirectory(m_Root)
                 Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(m_Root, "data"))
+                ' Mono's VBCodeProvider runs "vbnc" from PATH; the build writes one beside the tests.
+                Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
                 AlreLor.CommonServiceProviders.Configuration = New AlreLor.Services.RunningApplication.ConfigurationManagerService(New MyAppContext().ApplicationName)
                 Dim userFolder = Path.Combine(m_Root, "UserFiles")
                 MyAppSettings.OtherOptions.DefaultUserFilesFolder = userFolder
@@ -40,50 +48,71 @@ Friend Module JobsSetup
                 ' The starting files, as the program offers to copy them on a first start.
                 My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "User's Personal Data Folder", "Log Parser Lizard"), userFolder)
                 GetType(frmMain).Assembly.GetType("AlreLor.LogParserLizard.Main").GetMethod("SetupOnStart", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, Nothing)
+                ' As Main does with the program's (here no) arguments.
+                GlobalAppProperties.AppContext.CommandLine = New AlreLor.RunningApplication.CommandLineArguments(New String() {})
             End If
             Return m_Root
         End SyncLock
     End Function
 
+    Private ReadOnly UiWork As New System.Collections.Concurrent.BlockingCollection(Of Action)
     Private m_UiThread As Thread
     Private m_Invoker As Form
 
-    ''' <summary>One STA thread with a message loop serves every window of the jobs.</summary>
-    Public Function UiForm() As Form
-        Return UiInvoker()
-    End Function
-
-    Private Function UiInvoker() As Form
+    ''' <summary>
+    ''' One STA thread runs every window of the tests, one message loop after another (the program's Main, the
+    ''' jobs' loop): under Mono the WinForms synchronization context posts (a BackgroundWorker's completion) to
+    ''' the thread that made it first, so that thread must outlive every loop.
+    ''' </summary>
+    Public Sub OnUiThread(a As Action)
         SyncLock Gate
-            If m_UiThread Is Nothing OrElse Not m_UiThread.IsAlive OrElse m_Invoker.IsDisposed Then
-                Dim ready As New ManualResetEventSlim()
+            If m_UiThread Is Nothing Then
                 m_UiThread = New Thread(Sub()
-                                            Try
-                                                m_Invoker = New Form()
-                                                Dim h = m_Invoker.Handle
-                                            Finally
-                                                ready.Set()
-                                            End Try
-                                            Application.Run()
+                                            For Each w In UiWork.GetConsumingEnumerable()
+                                                w()
+                                            Next
                                         End Sub)
                 m_UiThread.SetApartmentState(ApartmentState.STA)
                 m_UiThread.IsBackground = True
                 m_UiThread.Start()
+            End If
+            UiWork.Add(a)
+        End SyncLock
+    End Sub
+
+    Private Function UiInvoker() As Form
+        SyncLock Gate
+            If m_Invoker Is Nothing OrElse m_Invoker.IsDisposed Then
+                Dim ready As New ManualResetEventSlim()
+                OnUiThread(Sub()
+                               m_Invoker = New Form()
+                               Dim h = m_Invoker.Handle
+                               ready.Set()
+                               Application.Run()
+                               ' A window that ends the loop (Application.Exit) leaves the next call to start another.
+                               m_Invoker.Dispose()
+                           End Sub)
                 Assert.True(ready.Wait(TimeSpan.FromSeconds(30)), "no UI thread")
             End If
             Return m_Invoker
         End SyncLock
     End Function
 
-    Public Sub EndUi()
-        If m_UiThread Is Nothing OrElse Not m_UiThread.IsAlive Then Return
-        m_Invoker.BeginInvoke(Sub()
-                                  For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                      f.Dispose()
-                                  Next
-                                  Application.ExitThread()
-                              End Sub)
-        m_UiThread.Join(TimeSpan.FromSeconds(20))
+    ''' <summary>Ends the jobs' message loop, so the UI thread takes its next work; the last time, the thread too.</summary>
+    Public Sub EndUi(Optional last As Boolean = False)
+        If m_Invoker IsNot Nothing AndAlso Not m_Invoker.IsDisposed Then
+            m_Invoker.BeginInvoke(Sub()
+                                      For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                          f.Dispose()
+                                      Next
+                                      Application.ExitThread()
+                                  End Sub)
+        End If
+        If m_UiThread Is Nothing Then Return
+        Dim idle As New ManualResetEventSlim()
+        OnUiThread(AddressOf idle.Set)
+        idle.Wait(TimeSpan.FromSeconds(20))
+        If last Then UiWork.CompleteAdding() : m_UiThread.Join(TimeSpan.FromSeconds(20))
     End Sub
 
     ''' <summary>Shows a form on the UI thread; returns once it is shown.</summary>
@@ -103,6 +132,18 @@ Friend Module JobsSetup
     Public Function AsAppForm(Of T As Form)(f As T) As T
         AlreLor.ServiceProviders.Instance.SetProvider(Of AlreLor.WinForms.Services.IApplicationFormsService)(New MyAppFormsService(f))
         Return f
+    End Function
+
+    ''' <summary>The main window, constructed on the UI thread and not shown (showing it starts the licence check), with its query set loaded.</summary>
+    Public Function MainWindow() As frmMain
+        Root()
+        Dim f = UiInvoker()
+        Return CType(f.Invoke(Function()
+                                  Dim m = AsAppForm(New frmMain())
+                                  Dim h = m.Handle
+                                  m.LoadQueries()
+                                  Return m
+                              End Function), frmMain)
     End Function
 
     Public Sub OnUi(f As Form, a As Action)
@@ -143,7 +184,31 @@ Friend Module JobsSetup
         Return qs.SaveQuery(q)
     End Function
 
-    Public Function WaitFor(cond As Func(Of Boolean), Optional seconds As Integer = 60, Optional answer As Boolean = True, Optional reply As DialogResult = DialogResult.Cancel) As Boolean
+    ''' <summary>Answers a file dialog with a path, as a user typing it and pressing Save or Open.</summary>
+    Public Function FileAnswer(path As String) As Func(Of Form, DialogResult)
+        Return Function(d)
+                   If d.GetType().FullName <> "System.Windows.Forms.CommonDialog+DialogForm" Then Return DialogResult.Cancel
+                   Dim all = AllControls(d).ToList()
+                   all.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("(*.")).Text = path
+                   all.OfType(Of Button)().First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                   Return DialogResult.None
+               End Function
+    End Function
+
+    ''' <summary>Runs a command on the UI thread and answers its dialogs until it returns.</summary>
+    Public Sub RunAnswering(command As Action, Optional pick As Func(Of Form, DialogResult) = Nothing)
+        Dim done As New ManualResetEventSlim()
+        UiInvoker().BeginInvoke(Sub()
+                                    Try
+                                        command()
+                                    Finally
+                                        done.Set()
+                                    End Try
+                                End Sub)
+        Assert.True(WaitFor(Function() done.IsSet, pick:=pick), "command did not return; " & OpenFormsText())
+    End Sub
+
+    Public Function WaitFor(cond As Func(Of Boolean), Optional seconds As Integer = 60, Optional answer As Boolean = True, Optional reply As DialogResult = DialogResult.Cancel, Optional pick As Func(Of Form, DialogResult) = Nothing) As Boolean
         Dim deadline = Date.Now.AddSeconds(seconds)
         Do Until cond()
             If Date.Now > deadline Then Return False
@@ -152,11 +217,13 @@ Friend Module JobsSetup
             For Each d As Form In Application.OpenForms.Cast(Of Form)().ToList()
                 If d.Modal AndAlso d.IsHandleCreated Then
                     d.BeginInvoke(Sub()
+                                      If Not d.Modal OrElse d.IsDisposed Then Return
                                       Dim text = d.Text & ": " & String.Join(" ", AllTexts(d))
                                       SyncLock Dialogs
                                           If Not Dialogs.Contains(text) Then Dialogs.Add(text)
                                       End SyncLock
-                                      d.DialogResult = reply
+                                      Dim r = If(pick Is Nothing, reply, pick(d))
+                                      If r <> DialogResult.None Then d.DialogResult = r
                                   End Sub)
                 End If
             Next
@@ -176,6 +243,10 @@ Friend Module JobsSetup
     End Function
 
     Private Function AllTexts(c As Control) As IEnumerable(Of String)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x.Text}.Concat(AllTexts(x)))
+        Return AllControls(c).Select(Function(x) x.Text)
+    End Function
+
+    Public Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 End Module

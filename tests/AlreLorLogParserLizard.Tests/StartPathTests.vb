@@ -7,6 +7,7 @@ Imports AlreLor.LogParserLizard
 ''' up to the main window. Dialogs are answered as a new user would: Yes to copying the starting files,
 ''' Cancel to the others; then the main window is closed.
 ''' </summary>
+<Collection("Jobs")>
 Public Class StartPathTests
 
     Private Shared Function Member(target As Object, name As String) As Object
@@ -28,13 +29,21 @@ Public Class StartPathTests
         Dim navigator As New List(Of String)
         Dim output As String = Nothing
 
-        Dim app As New Thread(Sub() GetType(frmMain).Assembly.EntryPoint.Invoke(Nothing, {New String() {}}))
-        app.SetApartmentState(ApartmentState.STA)
-        app.IsBackground = True
-        app.Start()
+        Dim ended As New ManualResetEventSlim()
+        Dim failure As Exception = Nothing
+        ' Main runs its own message loop on the tests' UI thread.
+        JobsSetup.EndUi()
+        JobsSetup.OnUiThread(Sub()
+                                 Try
+                                     GetType(frmMain).Assembly.EntryPoint.Invoke(Nothing, {New String() {}})
+                                 Catch ex As Exception
+                                     failure = ex
+                                 End Try
+                                 ended.Set()
+                             End Sub)
 
         Dim deadline = Date.Now.AddMinutes(2)
-        Do While app.IsAlive AndAlso Date.Now < deadline
+        Do While Not ended.IsSet AndAlso Date.Now < deadline
             Thread.Sleep(500)
             For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                 If TypeOf f Is frmMain Then
@@ -68,7 +77,8 @@ Public Class StartPathTests
             Next
         Loop
 
-        Assert.False(app.IsAlive, "still running; dialogs seen: " & String.Join(", ", dialogs))
+        Assert.True(ended.IsSet, "still running; dialogs seen: " & String.Join(", ", dialogs))
+        Assert.Null(failure)
         Assert.True(File.Exists(Path.Combine(root, "UserFiles", "LogParserLizardQueries.xml")), "starting files not copied")
         Assert.Contains("SQLite Samples", groups)
         Assert.Contains("SQLite Samples", navigator)

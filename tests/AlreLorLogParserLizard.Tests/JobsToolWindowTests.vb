@@ -1,0 +1,40 @@
+Imports AlreLor.LogParserLizard
+
+''' <summary>Issue 8: the main ribbon's tool windows open.</summary>
+<Collection("Jobs")>
+Public Class JobsToolWindowTests
+
+    <Fact>
+    Public Sub RibbonOpensToolWindows()
+        JobsSetup.Root()
+        Dim main = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmMain()))
+        ' The tools open while the licence check that the shown main window starts waits unanswered.
+        Assert.True(JobsSetup.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Modal), answer:=False))
+        Dim opened As New List(Of String)
+        Dim text = Path.Combine(JobsSetup.Root(), "notes.txt")
+        File.WriteAllText(text, "a note")
+        Try
+            For Each cmd In {"Options", "Constants", "Code Snippets", "Notes", "WYSIWYG Report Designer", "DashboardViewer", "RegEx Builder", "TextEditor", "Local Web Server"}
+                Dim before = Application.OpenForms.Cast(Of Form)().ToList()
+                main.BeginInvoke(Sub() JobsSetup.Invoke(main, "ExecuteCommand", cmd))
+                Dim f As Form = Nothing
+                Do
+                    Assert.True(JobsSetup.WaitFor(Function()
+                                                      f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) Not before.Contains(o))
+                                                      Return f IsNot Nothing
+                                                  End Function, 30, answer:=False), cmd & " opened no window; " & JobsSetup.OpenFormsText())
+                    If f.GetType().Name <> "DialogForm" Then Exit Do
+                    ' The text editor first asks for the file to open.
+                    before.Add(f)
+                    f.Invoke(JobsSetup.FileAnswer(text), f)
+                Loop
+                opened.Add(f.GetType().Name)
+                ' Closed without answering other dialogs: the licence check's stays open.
+                f.Invoke(Sub() If f.Modal Then f.DialogResult = DialogResult.Cancel Else f.Close())
+            Next
+        Finally
+            JobsSetup.CloseForm(main)
+        End Try
+        Assert.Equal({"frmOptions", "frmConstants", "frmCodeSnippets", "frmNotesWindow", "frmSnapReportEdit", "frmDashboardView", "frmRegexBuilder", "frmMultilineHighlightTextBox", "frmWebServer"}, opened)
+    End Sub
+End Class
