@@ -122,7 +122,7 @@ namespace DevExpress.Compression
     public partial class ZipArchive : IDisposable
     {
         readonly List<string> files = new List<string>();
-        public void AddFile(string fileName) { files.Add(fileName); }
+        public void AddFile(string fileName) { if (!File.Exists(fileName)) throw new FileNotFoundException("File not found.", fileName); files.Add(fileName); }
         public void Save(string fileName)
         {
             using (var w = new BinaryWriter(File.Create(fileName)))

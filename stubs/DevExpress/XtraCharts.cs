@@ -94,7 +94,7 @@ namespace DevExpress.XtraCharts
         public new void ResetText() { }
         public void ResetSummaryFunctions() { }
         public void ResetLegendTextPattern() { }
-        public void ExportToImage(string fileName, System.Drawing.Imaging.ImageFormat format) { using (var b = Draw()) b.Save(fileName, format); }
+        public void ExportToImage(string fileName, System.Drawing.Imaging.ImageFormat format) { using (var s = File.Create(fileName)) ExportToImage(s, format); }
         public void ExportToImage(Stream stream, System.Drawing.Imaging.ImageFormat format) { using (var b = Draw()) b.Save(stream, format); }
         public void ExportToPdf(string fileName) { }
         public void SaveToFile(string fileName) { File.WriteAllText(fileName, "<Chart />"); }

@@ -58,9 +58,9 @@ namespace DevExpress.XtraGrid
         public void Print() { }
         public void ExportToCsv(string path) { ExportText(path, ","); }
         public void ExportToText(string path) { ExportText(path, "\t"); }
-        public void ExportToXlsx(string path) { ExportText(path, "\t"); }
+        public void ExportToXlsx(string path) { DevExpress.XtraPrinting.DocumentExport.WriteXlsx(path, new[] { (true, ShownRows()) }); }
         public void ExportToXls(string path) { ExportText(path, "\t"); }
-        public void ExportToHtml(string path) { ExportText(path, "\t"); }
+        public void ExportToHtml(string path) { DevExpress.XtraPrinting.DocumentExport.WriteHtml(path, new[] { (true, ShownRows()) }); }
         public void ExportToPdf(string path) { ExportText(path, "\t"); }
         public void ExportToRtf(string path) { ExportText(path, "\t"); }
         public void ExportToDocx(string path) { ExportText(path, "\t"); }
@@ -69,12 +69,19 @@ namespace DevExpress.XtraGrid
         void ExportText(string path, string sep)
         {
             var sb = new System.Text.StringBuilder();
+            foreach (var r in ShownRows()) sb.AppendLine(string.Join(sep, r));
+            System.IO.File.WriteAllText(path, sb.ToString());
+        }
+
+        /// <summary>The shown columns' headers, then each row's shown values.</summary>
+        internal List<string[]> ShownRows()
+        {
             var cols = new List<DataGridViewColumn>();
             foreach (DataGridViewColumn c in Columns) if (c.Visible) cols.Add(c);
-            sb.AppendLine(string.Join(sep, cols.ConvertAll(c => c.HeaderText)));
+            var rows = new List<string[]> { cols.ConvertAll(c => c.HeaderText).ToArray() };
             foreach (DataGridViewRow r in Rows)
-                sb.AppendLine(string.Join(sep, cols.ConvertAll(c => Convert.ToString(r.Cells[c.Index].FormattedValue))));
-            System.IO.File.WriteAllText(path, sb.ToString());
+                rows.Add(cols.ConvertAll(c => Convert.ToString(r.Cells[c.Index].FormattedValue)).ToArray());
+            return rows;
         }
 
         /// <summary>When the view has its own columns, shows those (by FieldName) instead of generated ones.</summary>

@@ -202,6 +202,7 @@ namespace DevExpress.XtraLayout
             {
                 if (i is LayoutControlItem li && li.Control == c) return li;
                 if (i is LayoutControlGroup sub) { var r = Find(sub, c); if (r != null) return r; }
+                if (i is TabbedControlGroup tabs) foreach (var page in tabs.TabPages) { var r = Find(page, c); if (r != null) return r; }
             }
             return null;
         }

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress.XtraPrinting (printable component link, text export options, bricks): the
-// members 009 uses; as in the rest of the printing stand-in, links build and export nothing.
+// members 009 uses; a grid's printable link gives the grid's rows to the HTML and xlsx exports.
 using System;
 using System.Drawing;
 
@@ -11,6 +11,10 @@ namespace DevExpress.XtraPrinting
         public PrintableComponentLink(PrintingSystem ps) : base(ps) { }
         public object Component { get; set; }
         public event EventHandler CreatePageForEachLink;
+        internal override System.Collections.Generic.IEnumerable<(bool Table, System.Collections.Generic.List<string[]> Rows)> Content()
+        {
+            return Component is DevExpress.XtraGrid.GridControl grid ? new[] { (true, grid.ShownRows()) } : base.Content();
+        }
     }
     public partial class TextExportOptions
     {
@@ -51,7 +55,7 @@ namespace DevExpress.XtraPrinting
     public partial class BrickGraphics
     {
         public PrintingSystem PrintingSystem { get; set; }
-        public Brick DrawBrick(Brick brick) { return brick; }
+        public Brick DrawBrick(Brick brick) { return Add(brick); }
     }
     public partial class PrintingSystem : IDisposable
     {

@@ -32,7 +32,7 @@ Public Class JobsMySqlTests
                                           End Function, 30, answer:=False), "MariaDB did not start")
             options.OLEDBConnectionString = $"Server=127.0.0.1;Port={port};Uid=root;Database=mysql;SslMode=None"
             Dim ds = JobsQueryTests.RunInNewQueryWindow(DataFactory.InputTypes.MySQL,
-                "CREATE TABLE hits (page VARCHAR(20), n INT); INSERT INTO hits VALUES ('/a', 2), ('/b', 5), ('/a', 3); SELECT page, SUM(n) AS total FROM hits GROUP BY page ORDER BY total DESC")
+                "CREATE TABLE hits (page VARCHAR(20), n INT); INSERT INTO hits VALUES ('/a', 2), ('/b', 4), ('/a', 3); SELECT page, SUM(n) AS total FROM hits GROUP BY page ORDER BY total DESC")
             Dim t = ds.Tables(ds.Tables.Count - 1)
             Assert.Equal({"/a", "/b"}, t.Rows.Cast(Of DataRow)().Select(Function(r) r("page").ToString()))
             Assert.Equal(5L, CLng(t.Rows(0)("total")))

@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
-''' <summary>Issue 8: query sets (open, groups, clone, save as) and .lplquery files, through the main window.</summary>
+''' <summary>Issue 8: query sets (open, groups, clone, save as), .lplquery files and saved .dt.xml/.ds.xml data, through the main window.</summary>
 <Collection("Jobs")>
 Public Class JobsQuerySetTests
 
@@ -51,6 +51,31 @@ Public Class JobsQuerySetTests
             Dim names = saved.Groups.DataTable.Rows.Cast(Of DataRow)().Select(Function(r) r("QueryGroupName").ToString())
             Assert.Contains("Renamed", names)
             Assert.DoesNotContain("Other", names)
+        Finally
+            JobsSetup.CloseForm(main)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DataTableAndDataSetFilesOpenInDataView()
+        Dim ds As New DataSet("Saved")
+        ds.Tables.Add("Hits").Columns.Add("Page")
+        ds.Tables(0).Rows.Add("/a")
+        Dim dsFile = Path.Combine(JobsSetup.Root(), "hits.ds.xml")
+        ds.WriteXml(dsFile, XmlWriteMode.WriteSchema)
+        Dim dtFile = Path.Combine(JobsSetup.Root(), "pages.dt.xml")
+        ds.Tables(0).Rows.Add("/b")
+        ds.Tables(0).WriteXml(dtFile, XmlWriteMode.WriteSchema)
+        Dim main = JobsSetup.MainWindow()
+        Try
+            For Each c In {(dtFile, "pages", "Page", "/b"), (dsFile, "hits", "Page", "/a")}
+                Dim view = CType(main.Invoke(Function() main.OpenFile(c.Item1, Nothing)), frmDataView)
+                Assert.Equal(c.Item2, view.Text)
+                Dim t = CType(main.Invoke(Function() CType(JobsSetup.Field(view, "grdReport"), AlreLor.WinForms.ucDatasetGridView).DataSource), Object)
+                Dim table = If(TypeOf t Is DataSet, CType(t, DataSet).Tables(0), CType(t, DataTable))
+                Assert.Equal(c.Item4, table.Rows(table.Rows.Count - 1)(c.Item3).ToString())
+                JobsSetup.CloseForm(view)
+            Next
         Finally
             JobsSetup.CloseForm(main)
         End Try

@@ -5,7 +5,7 @@ Imports AlreLor.LogParserLizard.DataLayer
 <Collection("Jobs")>
 Public Class JobsQueryTests
 
-    Friend Shared Function RunInNewQueryWindow(queryType As DataFactory.InputTypes, text As String, Optional rp As RunQueryParameters = Nothing) As DataSet
+    Friend Shared Function RunInNewQueryWindow(queryType As DataFactory.InputTypes, text As String, Optional rp As RunQueryParameters = Nothing, Optional withResults As Action(Of frmLogReportCommand) = Nothing) As DataSet
         JobsSetup.Root()
         Dim qs As New QueriesSet(MyAppSettings.DefaultQuerySet)
         qs.LoadSet()
@@ -15,12 +15,17 @@ Public Class JobsQueryTests
         q.fld_QueryType = queryType
         q.fld_QueryName = "New Query 1"
         q.fld_Query = text
+        ' As the program's quick query does.
+        q.SetFlag(LplQuries.QueryFlags.DisplayGrid)
+        q.SetFlag(LplQuries.QueryFlags.DisplayChart)
+        q.SetFlag(LplQuries.QueryFlags.DisplayDashboard)
         Dim f = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmLogReportCommand With {.Query = q}))
         Try
             JobsSetup.OnUi(f, Sub() f.RunQuery(rp))
-            Assert.True(JobsSetup.WaitFor(Function() CBool(f.Invoke(Function() f.Results IsNot Nothing AndAlso Not CType(JobsSetup.Field(f, "BackgroundWorker1"), ComponentModel.BackgroundWorker).IsBusy))), "query did not finish; " & JobsSetup.OpenFormsText())
+            Assert.True(JobsSetup.WaitFor(Function() CBool(f.Invoke(Function() f.Results IsNot Nothing AndAlso Not CType(JobsSetup.Field(f, "BackgroundWorker1"), ComponentModel.BackgroundWorker).IsBusy AndAlso CType(JobsSetup.Field(f, "grdReport"), AlreLor.WinForms.ucDatasetGridView).DataSource IsNot Nothing AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Modal)))), "query did not finish; " & JobsSetup.OpenFormsText())
             Dim shown As Object = Nothing
             JobsSetup.OnUi(f, Sub() shown = CType(CType(JobsSetup.Field(f, "grdReport"), AlreLor.WinForms.ucDatasetGridView).DataSource, DataSet).Copy())
+            withResults?.Invoke(f)
             Return CType(shown, DataSet)
         Finally
             JobsSetup.CloseForm(f)
@@ -58,10 +63,9 @@ Public Class JobsQueryTests
         Assert.Equal({7, 8}, t.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("N"))))
     End Sub
 
-    Private Shared Function ExportRun(name As String) As String
+    Friend Shared Function ExportRun(name As String, Optional flags As RunQueryParameters.RunQueryParametersFlags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV Or RunQueryParameters.RunQueryParametersFlags.SaveGridToXlsx) As String
         Dim outDir = Path.Combine(JobsSetup.Root(), name)
-        Dim rp As New RunQueryParameters With {.OutputFolder = outDir, .OutputFileName = "sq",
-            .Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV Or RunQueryParameters.RunQueryParametersFlags.SaveGridToXlsx}
+        Dim rp As New RunQueryParameters With {.OutputFolder = outDir, .OutputFileName = "sq", .Flags = flags}
         RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 1 AS N, 'one' AS S UNION ALL SELECT 2, 'two'", rp)
         Return Path.Combine(outDir, "sq")
     End Function
@@ -73,6 +77,40 @@ Public Class JobsQueryTests
         Using x = IO.Compression.ZipFile.OpenRead(out & ".xlsx")
             Assert.Contains(x.Entries, Function(e) e.FullName = "xl/workbook.xml")
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub RunParametersExportReportAsHtmlXlsxAndChartImage()
+        Dim out = ExportRun("report", RunQueryParameters.RunQueryParametersFlags.SaveToHTML Or RunQueryParameters.RunQueryParametersFlags.SaveToXlsx Or RunQueryParameters.RunQueryParametersFlags.SaveChartImage)
+        ' The report: the document name, then the grid as a table.
+        Dim html = File.ReadAllText(out & ".html")
+        Assert.Contains("<p>New Query 1</p>", html)
+        Assert.Contains("<tr><th>N</th><th>S</th></tr>" & vbLf & "<tr><td>1</td><td>one</td></tr>" & vbLf & "<tr><td>2</td><td>two</td></tr>", html)
+        Using x = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(out & " Report.xlsx", False)
+            Dim cells = x.WorkbookPart.WorksheetParts.Single().Worksheet.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Cell)().Select(Function(c) c.InnerText)
+            Assert.Equal({"New Query 1", "Table", "N", "S", "1", "one", "2", "two"}, cells)
+        End Using
+        Using img = Drawing.Image.FromFile(out & " Chart.jpg")
+            Assert.Equal(Drawing.Imaging.ImageFormat.Jpeg.Guid, img.RawFormat.Guid)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RunWithParametersDialogRunsAndSavesAsChosen()
+        Dim outDir = Path.Combine(JobsSetup.Root(), "rwp")
+        RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 5 AS N", withResults:=
+            Sub(w) JobsSetup.RunAnswering(Sub() JobsSetup.Invoke(w, "ExecuteCommand", "Run With Parameters"),
+                                          Function(d)
+                                              If TypeOf d IsNot frmRunQueryParameters Then Return DialogResult.Cancel
+                                              CType(JobsSetup.Field(d, "txtFolder"), Control).Text = outDir
+                                              CType(JobsSetup.Field(d, "txtOutputFileName"), Control).Text = "five"
+                                              CType(JobsSetup.Field(d, "flagsCommandFlags"), ucFlags).Value = RunQueryParameters.RunQueryParametersFlags.SaveToCSV
+                                              CType(JobsSetup.Field(d, "btnOk"), Button).PerformClick()
+                                              Return DialogResult.None
+                                          End Function))
+        Dim csv = Path.Combine(outDir, "five.csv")
+        Assert.True(JobsSetup.WaitFor(Function() File.Exists(csv), 30, answer:=False), "no output file")
+        Assert.Equal({"N", "5"}, File.ReadAllLines(csv).Where(Function(l) l.Trim() <> "").Select(Function(l) l.Trim(""""c)))
     End Sub
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports AlreLor.LogParserLizard
 
-''' <summary>Issue 8: the main ribbon's tool windows open.</summary>
+''' <summary>Issue 8: the main ribbon's and the query window's tool windows open.</summary>
 <Collection("Jobs")>
 Public Class JobsToolWindowTests
 
@@ -36,5 +36,25 @@ Public Class JobsToolWindowTests
             JobsSetup.CloseForm(main)
         End Try
         Assert.Equal({"frmOptions", "frmConstants", "frmCodeSnippets", "frmNotesWindow", "frmSnapReportEdit", "frmDashboardView", "frmRegexBuilder", "frmMultilineHighlightTextBox", "frmWebServer"}, opened)
+    End Sub
+
+    <Fact>
+    Public Sub QueryRibbonOpensToolWindowsOverResults()
+        Dim opened As New List(Of String)
+        JobsQueryTests.RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 1 AS N, 'one' AS S", withResults:=
+            Sub(w)
+                For Each cmd In {"LIST_OF_COLUMNS", "Run With Parameters", "Open Pivot Grid", "TreeMap", "PrintGrid"}
+                    Dim before = Application.OpenForms.Cast(Of Form)().ToList()
+                    w.BeginInvoke(Sub() JobsSetup.Invoke(w, "ExecuteCommand", cmd))
+                    Dim f As Form = Nothing
+                    Assert.True(JobsSetup.WaitFor(Function()
+                                                      f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) Not before.Contains(o))
+                                                      Return f IsNot Nothing
+                                                  End Function, 30, answer:=False), cmd & " opened no window; " & JobsSetup.OpenFormsText())
+                    opened.Add(f.GetType().Name)
+                    f.Invoke(Sub() If f.Modal Then f.DialogResult = DialogResult.Cancel Else f.Close())
+                Next
+            End Sub)
+        Assert.Equal({"frmListOfColumns", "frmRunQueryParameters", "frmPivotGrid", "frmTreeMapView", "frmPrintPreview"}, opened)
     End Sub
 End Class

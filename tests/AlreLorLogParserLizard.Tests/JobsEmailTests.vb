@@ -1,0 +1,59 @@
+Imports System.Net
+Imports AlreLor.LogParserLizard
+
+''' <summary>
+''' Issue 8: a run's saved file is e-mailed with the default e-mail options through the SMTP server the options
+''' name: Python's debugging SMTP server (Debian's python3.11) that the test starts on 127.0.0.1.
+''' </summary>
+<Collection("Jobs")>
+Public Class JobsEmailTests
+
+    <Fact>
+    Public Sub SavedReportIsEmailedThroughLocalSmtpServer()
+        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
+        free.Stop()
+        Dim received As New Text.StringBuilder()
+        Dim server = Process.Start(New ProcessStartInfo("python3", $"-W ignore -u -m smtpd -n -c DebuggingServer 127.0.0.1:{port}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler server.OutputDataReceived, Sub(s, e)
+                                                  SyncLock received
+                                                      received.AppendLine(e.Data)
+                                                  End SyncLock
+                                              End Sub
+        server.BeginOutputReadLine()
+        Dim options = MyAppSettings.OtherOptions
+        Try
+            Assert.True(JobsSetup.WaitFor(Function()
+                                              Using c As New Sockets.TcpClient()
+                                                  Try
+                                                      c.Connect(IPAddress.Loopback, port)
+                                                      Return True
+                                                  Catch ex As Sockets.SocketException
+                                                      Return False
+                                                  End Try
+                                              End Using
+                                          End Function, 30, answer:=False), "SMTP server did not start")
+            options.SMTP.Host = "127.0.0.1"
+            options.SMTP.Port = port
+            ' Mono has no default (Windows) credentials.
+            options.SMTP.UseDefaultCredentials = False
+            options.DefaultEmailOptions.EmailAddressFrom = "lpl@localhost"
+            options.DefaultEmailOptions.EmailAddressTo = {"ops@localhost"}
+            JobsQueryTests.ExportRun("mail", RunQueryParameters.RunQueryParametersFlags.SaveToCSV Or RunQueryParameters.RunQueryParametersFlags.SendEmail)
+            Dim text = Function() As String
+                           SyncLock received
+                               Return received.ToString()
+                           End SyncLock
+                       End Function
+            Assert.True(JobsSetup.WaitFor(Function() text().Contains("END MESSAGE"), 30, answer:=False), "no message received: " & text())
+            Assert.Contains("To: ops@localhost", text())
+            Assert.Contains("Subject: LPL Auto Email: New Query 1", text())
+            Assert.Contains("filename=sq.csv", text())
+        Finally
+            options.SMTP.Host = ""
+            server.Kill()
+            server.WaitForExit()
+        End Try
+    End Sub
+End Class
