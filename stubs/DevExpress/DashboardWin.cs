@@ -176,10 +176,12 @@ namespace DevExpress.DashboardWin.Native
 namespace DevExpress.DashboardWin.Bars
 {
     /// <summary>Holds the dashboard designer's bar items.</summary>
-    public partial class DashboardBarController : Component
+    public partial class DashboardBarController : Component, ISupportInitialize
     {
         public DashboardBarController() { }
         public DashboardBarController(IContainer container) { container?.Add(this); }
+        public void BeginInit() { }
+        public void EndInit() { }
         public DevExpress.XtraBars.BarItems BarItems { get; } = new DevExpress.XtraBars.BarItems();
         public object Control { get; set; }
     }

@@ -22,6 +22,7 @@ Public Class JobsEmailTests
                                                   End SyncLock
                                               End Sub
         server.BeginOutputReadLine()
+        JobsSetup.Root() ' the program's settings are those of the test's user folder from here on
         Dim options = MyAppSettings.OtherOptions
         Try
             Assert.True(JobsSetup.WaitFor(Function()

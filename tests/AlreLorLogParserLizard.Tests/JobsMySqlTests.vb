@@ -3,7 +3,8 @@ Imports AlreLor.LogParserLizard
 
 ''' <summary>
 ''' Issue 8: a MySQL query against a MariaDB server (Debian's mariadb-server) that the test starts on 127.0.0.1,
-''' with the connection string the options hold for new database queries.
+''' with the connection string the options hold for new database queries; SQL Server and OLE DB queries reach
+''' their connection (no such host here) and report its failure.
 ''' </summary>
 <Collection("Jobs")>
 Public Class JobsMySqlTests
@@ -40,6 +41,31 @@ Public Class JobsMySqlTests
             options.OLEDBConnectionString = saved
             server.Kill()
             server.WaitForExit()
+        End Try
+    End Sub
+
+    <Theory>
+    <InlineData(DataFactory.InputTypes.TSQL)>
+    <InlineData(DataFactory.InputTypes.OLEDB)>
+    Public Sub SqlServerAndOleDbQueriesReportTheFailedConnection(queryType As DataFactory.InputTypes)
+        JobsSetup.Root()
+        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
+        free.Stop()
+        Dim options = MyAppSettings.OtherOptions
+        Dim saved = {options.SqlServerConnectionString, options.OLEDBConnectionString}
+        options.SqlServerConnectionString = $"Data Source=127.0.0.1,{port};User ID=sa;Password=pw;Connect Timeout=5"
+        options.OLEDBConnectionString = $"Provider=SQLOLEDB;Data Source=127.0.0.1,{port};User ID=sa;Password=pw"
+        JobsSetup.Dialogs.Clear()
+        Try
+            Dim t = JobsQueryTests.RunInNewQueryWindow(queryType, "SELECT 1 AS N").Tables(0)
+            Assert.StartsWith("COMMAND EXECUTION ERROR", t.TableName)
+            Assert.Contains(JobsSetup.Dialogs, Function(d) d.Contains("There were errors while executing the script"))
+            If queryType = DataFactory.InputTypes.TSQL Then Assert.StartsWith("System.Data.SqlClient.SqlException", t.Rows(0)("Exception").ToString())
+        Finally
+            options.SqlServerConnectionString = saved(0)
+            options.OLEDBConnectionString = saved(1)
         End Try
     End Sub
 End Class

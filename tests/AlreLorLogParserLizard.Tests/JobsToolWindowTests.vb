@@ -43,7 +43,7 @@ Public Class JobsToolWindowTests
         Dim opened As New List(Of String)
         JobsQueryTests.RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 1 AS N, 'one' AS S", withResults:=
             Sub(w)
-                For Each cmd In {"LIST_OF_COLUMNS", "Run With Parameters", "Open Pivot Grid", "TreeMap", "PrintGrid"}
+                For Each cmd In {"LIST_OF_COLUMNS", "Run With Parameters", "Open Pivot Grid", "TreeMap", "PrintGrid", "Dashboard Designer"}
                     Dim before = Application.OpenForms.Cast(Of Form)().ToList()
                     w.BeginInvoke(Sub() JobsSetup.Invoke(w, "ExecuteCommand", cmd))
                     Dim f As Form = Nothing
@@ -52,9 +52,11 @@ Public Class JobsToolWindowTests
                                                       Return f IsNot Nothing
                                                   End Function, 30, answer:=False), cmd & " opened no window; " & JobsSetup.OpenFormsText())
                     opened.Add(f.GetType().Name)
-                    f.Invoke(Sub() If f.Modal Then f.DialogResult = DialogResult.Cancel Else f.Close())
+                    ' The dashboard designer asks whether to keep its changes as it closes: answered No.
+                    f.BeginInvoke(Sub() If f.Modal Then f.DialogResult = DialogResult.Cancel Else f.Close())
+                    Assert.True(JobsSetup.WaitFor(Function() Not Application.OpenForms.Cast(Of Form)().Contains(f), 30, reply:=DialogResult.No), cmd & " did not close")
                 Next
             End Sub)
-        Assert.Equal({"frmListOfColumns", "frmRunQueryParameters", "frmPivotGrid", "frmTreeMapView", "frmPrintPreview"}, opened)
+        Assert.Equal({"frmListOfColumns", "frmRunQueryParameters", "frmPivotGrid", "frmTreeMapView", "frmPrintPreview", "frmDashboardEdit"}, opened)
     End Sub
 End Class
