@@ -15,7 +15,10 @@ Public Class JobsEmailTests
         Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
         free.Stop()
         Dim received As New Text.StringBuilder()
-        Dim server = Process.Start(New ProcessStartInfo("python3", $"-W ignore -u -m smtpd -n -c DebuggingServer 127.0.0.1:{port}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim start As New ProcessStartInfo("python3", $"-W ignore -u -m smtpd -n -c DebuggingServer 127.0.0.1:{port}") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        ' CI sets PYTHONHOME for the agents' embedded Python; Debian's python3 finds its own modules without it.
+        start.EnvironmentVariables.Remove("PYTHONHOME")
+        Dim server = Process.Start(start)
         AddHandler server.OutputDataReceived, Sub(s, e)
                                                   SyncLock received
                                                       received.AppendLine(e.Data)
