@@ -28,16 +28,7 @@ Public Class JobsEmailTests
         JobsSetup.Root() ' the program's settings are those of the test's user folder from here on
         Dim options = MyAppSettings.OtherOptions
         Try
-            Assert.True(JobsSetup.WaitFor(Function()
-                                              Using c As New Sockets.TcpClient()
-                                                  Try
-                                                      c.Connect(IPAddress.Loopback, port)
-                                                      Return True
-                                                  Catch ex As Sockets.SocketException
-                                                      Return False
-                                                  End Try
-                                              End Using
-                                          End Function, 30, answer:=False), "SMTP server did not start")
+            Assert.True(JobsSetup.WaitFor(Function() JobsSetup.Listening(port), 30, answer:=False), "SMTP server did not start")
             options.SMTP.Host = "127.0.0.1"
             options.SMTP.Port = port
             ' Mono has no default (Windows) credentials.

@@ -21,16 +21,7 @@ Public Class JobsMySqlTests
         Dim options = MyAppSettings.OtherOptions
         Dim saved = options.OLEDBConnectionString
         Try
-            Assert.True(JobsSetup.WaitFor(Function()
-                                              Using c As New Sockets.TcpClient()
-                                                  Try
-                                                      c.Connect(IPAddress.Loopback, port)
-                                                      Return True
-                                                  Catch ex As Sockets.SocketException
-                                                      Return False
-                                                  End Try
-                                              End Using
-                                          End Function, 30, answer:=False), "MariaDB did not start")
+            Assert.True(JobsSetup.WaitFor(Function() JobsSetup.Listening(port), 30, answer:=False), "MariaDB did not start")
             options.OLEDBConnectionString = $"Server=127.0.0.1;Port={port};Uid=root;Database=mysql;SslMode=None"
             Dim ds = JobsQueryTests.RunInNewQueryWindow(DataFactory.InputTypes.MySQL,
                 "CREATE TABLE hits (page VARCHAR(20), n INT); INSERT INTO hits VALUES ('/a', 2), ('/b', 4), ('/a', 3); SELECT page, SUM(n) AS total FROM hits GROUP BY page ORDER BY total DESC")

@@ -208,6 +208,18 @@ Friend Module JobsSetup
         Assert.True(WaitFor(Function() done.IsSet, pick:=pick), "command did not return; " & OpenFormsText())
     End Sub
 
+    ''' <summary>True once something accepts connections on the port of 127.0.0.1.</summary>
+    Public Function Listening(port As Integer) As Boolean
+        Using c As New Net.Sockets.TcpClient()
+            Try
+                c.Connect(Net.IPAddress.Loopback, port)
+                Return True
+            Catch ex As Net.Sockets.SocketException
+                Return False
+            End Try
+        End Using
+    End Function
+
     Public Function WaitFor(cond As Func(Of Boolean), Optional seconds As Integer = 60, Optional answer As Boolean = True, Optional reply As DialogResult = DialogResult.Cancel, Optional pick As Func(Of Form, DialogResult) = Nothing) As Boolean
         Dim deadline = Date.Now.AddSeconds(seconds)
         Do Until cond()
