@@ -100,9 +100,9 @@ namespace AlreLor.UniversalLogParser.Common
             {
                 if (whereClauseBuilder.Length > 0) whereClauseBuilder.Append(" AND ");
                 // Only a lower bound is applied, so LastWeek, LastMonth and PreviousQuarter also
-                // match everything up to now. The date is written as text, so the comparison
-                // depends on TimeCreated sorting as text in the same format.
-                whereClauseBuilder.Append($"TimeCreated >= '{GetFilterDate(options.FilterDate):yyyy-MM-dd HH:mm:ss}'");
+                // match everything up to now. The date is written as text in the ISO form the
+                // ParsingModule gives DateTime columns (2024-01-02T03:04:05...), so it sorts with them.
+                whereClauseBuilder.Append($"TimeCreated >= '{GetFilterDate(options.FilterDate):yyyy-MM-ddTHH:mm:ss}'");
             }
 
             // Add HTTP Status Code filter

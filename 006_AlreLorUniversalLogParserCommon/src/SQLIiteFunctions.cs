@@ -64,9 +64,8 @@ namespace AlreLor.UniversalLogParser.Common
                     break;
                 case FieldType.DateTime:
                     // DateTime values are returned as ISO 8601 "o" text such as
-                    // 2024-01-02T03:04:05.0000000, which has a 'T' and fractional seconds and so
-                    // differs from the "yyyy-MM-dd HH:mm:ss" format used by the QueryBuilder date
-                    // filter.
+                    // 2024-01-02T03:04:05.0000000; the QueryBuilder date filter writes its bound
+                    // in the same form.
                     context.SetString(((DateTime)obj).ToString("o"));
                     break;
                 default:

@@ -52,7 +52,7 @@ namespace ZalbeBex.Integradores.ObjectProTecnologia
         /// When set, every network is reached at this address instead of its own host (app setting
         /// "ObjectProTec.Url", e.g. a stand-in on http://127.0.0.1:PORT).
         /// </summary>
-        public static string UrlServidor { get; set; } = System.Configuration.ConfigurationManager.AppSettings["ObjectProTec.Url"];
+        public static string UrlServidor { get; } = System.Configuration.ConfigurationManager.AppSettings["ObjectProTec.Url"];
 
         public static RedeAssociativaOPT GetRedeAssociada(RedeAssociativa redeAssociativa)
         {

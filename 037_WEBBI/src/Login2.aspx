@@ -3,7 +3,7 @@
 <html>
 <head runat="server"><title>Login2</title></head>
 <body>
-    <form id="form1" runat="server">
+    <form runat="server">
         <asp:Label ID="Label3" runat="server" />
         <asp:DropDownList ID="Cmbusuario" runat="server" />
         <asp:Label ID="Label4" runat="server" />

@@ -3,7 +3,7 @@
 <html>
 <head runat="server"><title>menuresponsive</title></head>
 <body>
-    <form id="form1" runat="server">
+    <form id="form2" runat="server">
 
     </form>
 </body>

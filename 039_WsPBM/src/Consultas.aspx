@@ -9,7 +9,6 @@
         <asp:UpdatePanel ID="UpdatePanel1" runat="server"><ContentTemplate></ContentTemplate></asp:UpdatePanel>
         <asp:TextBox ID="TextBox1" runat="server" OnTextChanged="TextBox1_TextChanged" AutoPostBack="true" />
         <asp:GridView ID="GridView1" runat="server" OnSelectedIndexChanged="GridView1_SelectedIndexChanged" OnPreRender="GridView1_PreRender" AutoGenerateSelectButton="true" />
-        <asp:LinkButton ID="LinkButton1" runat="server" OnClick="LinkButton1_Click" Text="Cancelar" />
     </form>
 </body>
 </html>

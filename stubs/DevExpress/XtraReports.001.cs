@@ -1,6 +1,6 @@
 // Stand-in for DevExpress.XtraReports (report layouts and export): only the members MeldeVo uses. No
-// renderer: a layout (.repx XML) gives only its parameters, and every export writes the parameters
-// as "Name=Value" lines to the output file.
+// renderer: a layout (.repx XML) gives only its parameters, and every export writes its format's name
+// and then the parameters as "Name=Value" lines to the output file.
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
@@ -26,19 +26,19 @@ namespace DevExpress.XtraReports.UI
         }
 
         public void CreateDocument() { }
-        public void ExportToCsv(string path) { Export(path); }
-        public void ExportToDocx(string path) { Export(path); }
-        public void ExportToHtml(string path) { Export(path); }
-        public void ExportToImage(string path) { Export(path); }
-        public void ExportToPdf(string path) { Export(path); }
-        public void ExportToRtf(string path) { Export(path); }
-        public void ExportToText(string path) { Export(path); }
-        public void ExportToXls(string path) { Export(path); }
-        public void ExportToXlsx(string path) { Export(path); }
+        public void ExportToCsv(string path) { Export(path, "csv"); }
+        public void ExportToDocx(string path) { Export(path, "docx"); }
+        public void ExportToHtml(string path) { Export(path, "html"); }
+        public void ExportToImage(string path) { Export(path, "image"); }
+        public void ExportToPdf(string path) { Export(path, "pdf"); }
+        public void ExportToRtf(string path) { Export(path, "rtf"); }
+        public void ExportToText(string path) { Export(path, "text"); }
+        public void ExportToXls(string path) { Export(path, "xls"); }
+        public void ExportToXlsx(string path) { Export(path, "xlsx"); }
 
-        private void Export(string path)
+        private void Export(string path, string format)
         {
-            File.WriteAllLines(path, Parameters.Select(p => p.Name + "=" + p.Value));
+            File.WriteAllLines(path, new[] { format }.Concat(Parameters.Select(p => p.Name + "=" + p.Value)));
         }
     }
 }

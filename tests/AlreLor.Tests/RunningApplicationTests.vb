@@ -36,10 +36,11 @@ Public Class RunningApplicationTests
     <Fact>
     Public Sub FreshConfigurationIsUnregisteredAndCountsTrialFromFirstRun()
         Dim license As New LicenseHelpersService(ILicenseHelpersService.LicenseTypeEnum.Dev)
-        Dim dates As New DatesFirstRunDefault()
+        Dim firstRun = New DatesFirstRunDefault().DateFirstRunLastMajorVersion
         Assert.False(license.IsRegisteredProduct)
         Assert.Equal(ILicenseHelpersService.LicenseTypeEnum.NotLicensed, license.LicenseType)
-        Assert.True((Date.Now - dates.DateFirstRunLastMajorVersion).TotalDays < 1)
+        Assert.True(Math.Abs((Date.Now - firstRun).TotalMinutes) < 1)
+        Assert.Equal(firstRun, New DatesFirstRunDefault().DateFirstRunLastMajorVersion)
     End Sub
 
     <Fact>
@@ -47,6 +48,11 @@ Public Class RunningApplicationTests
         CommonServiceProviders.Configuration.SetConfig("RRLKH", "bm90LWEtY29kZQ==", True)
         Try
             Assert.False(New LicenseHelpersService().IsRegisteredProduct)
+            ' A stored value that does not decrypt reads as empty, not as an error inside the check.
+            For Each tampered In {"zz", "00"}
+                CommonServiceProviders.Configuration.SetConfig("RRLKH_enc", tampered)
+                Assert.False(New LicenseHelpersService().IsRegisteredProduct)
+            Next
         Finally
             CommonServiceProviders.Configuration.SetConfig("RRLKH", "", True)
         End Try

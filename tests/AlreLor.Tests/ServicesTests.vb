@@ -43,7 +43,7 @@ Public Class ServicesTests
     <Fact>
     Public Sub ValidatorsTellValidFromInvalid()
         Assert.True(StringValidators.IsValidJSON("{""a"": [1, 2]}"))
-        Assert.False(StringValidators.IsValidJSON("{a: "))
+        Assert.False(StringValidators.IsValidJSON("{""a"": }"))
         Assert.True(StringValidators.IsValidXML("<a><b/></a>"))
         Assert.False(StringValidators.IsValidXML("<a>"))
     End Sub

@@ -58,9 +58,9 @@ Public Class UtilitiesTests
 
     <Fact>
     Public Sub CSharpCompilesWithDefaultParameters()
-        Dim results = New Microsoft.CSharp.CSharpCodeProvider().CompileAssemblyFromSource(VBEvalProvider.GetDefaultCompilerParameters(), "public class E { public object Run() { return 6 * 7; } }")
+        Dim results = New Microsoft.CSharp.CSharpCodeProvider().CompileAssemblyFromSource(VBEvalProvider.GetDefaultCompilerParameters(), "public class E { public object Run() { return new AlreLor.RunningApplication.CommandLineArguments(""-n:42"")[""n""]; } }")
         Assert.False(results.Errors.HasErrors)
         Dim e = results.CompiledAssembly.CreateInstance("E")
-        Assert.Equal(42, e.GetType().GetMethod("Run").Invoke(e, Nothing))
+        Assert.Equal("42", e.GetType().GetMethod("Run").Invoke(e, Nothing))
     End Sub
 End Class

@@ -16,7 +16,7 @@ Public Class FormsTests
                                                p.LoadData(pivotData)
                                                Return p
                                            End Function, Function() New frmProperties() With {.SelectedObject = New Drawing.Size(3, 4)},
-                                           Function() New frmGridFiltersHistory(),
+                                           Function() New frmGridFiltersHistory(), Function() New InputBoxDialog("Please enter the password.", "Password required"),
                                            Function()
                                                Dim w As New frmFileSharingWizard()
                                                w.Files.Add(New frmFileSharingWizard.FileExportDelegate With {.FilePath = TempFile(".txt")})
@@ -29,6 +29,12 @@ Public Class FormsTests
                 Assert.True(frm.Visible, frm.GetType().Name)
             End Using
         Next
+        ' The question form is modal: answered Yes once it shows.
+        Using answer As New Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub() Application.OpenForms.OfType(Of frmQuestionHtmlForm)().ToList().ForEach(Sub(q) q.DialogResult = DialogResult.Yes)
+            answer.Start()
+            Assert.Equal(DialogResult.Yes, frmQuestionHtmlForm.ShowQuestionDialog(Nothing, "Install it from <href=x>here</href>?", "Question"))
+        End Using
     End Sub
 
     <Fact>

@@ -26,6 +26,7 @@ Public Class OutputWindowTests
         OnShownForm(output, Sub()
                                 output.AppendLine("user login; password=hunter2")
                                 Assert.DoesNotContain("hunter2", output.RichEditCtl.Text)
+                                Assert.Contains("THE LINE IS REMOVED", output.RichEditCtl.Text)
                             End Sub)
     End Sub
 

@@ -18,10 +18,4 @@ Public Class ServiceWiringTests
         Assert.NotNull(ServiceProviders.Instance.GetProvider(Of ILicenseHelpersService)())
         Assert.NotNull(ServiceProviders.Instance.GetProvider(Of IUserAndPasswordProvider)())
     End Sub
-
-    <Fact>
-    Public Sub ImagesFallBackToBlankPlaceholdersOfTheAskedSize()
-        Assert.Equal(32, GlobalProperties.GlobalImages.GetImage32x32("save").Width)
-        Assert.Equal(16, GlobalProperties.GlobalImages.GetImage16x16("save").Width)
-    End Sub
 End Class

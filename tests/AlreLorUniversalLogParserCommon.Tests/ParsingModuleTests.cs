@@ -43,9 +43,9 @@ namespace AlreLorUniversalLogParserCommon.Tests
         [Fact]
         public void CsvFileQueriedWithWhereAndAggregate()
         {
-            var csv = WriteFile("access.csv", "Host,Status,Bytes\nweb1,200,100\nweb2,404,50\nweb1,200,300\n");
+            var csv = WriteFile("access.csv", "Host,Status__INT,Bytes__REAL\nweb1,200,100\nweb2,404,50\nweb1,200,300.5\n");
             Scalar($"CREATE VIRTUAL TABLE t USING ParsingModule('{csv}', '-i:CSV')");
-            Assert.Equal(400L, Convert.ToInt64(Scalar("SELECT SUM(Bytes) FROM t WHERE Host = 'web1' AND Status = 200")));
+            Assert.Equal(400.5, Scalar("SELECT SUM(Bytes) FROM t WHERE Host = 'web1' AND Status = 200"));
             Assert.Equal(3L, Scalar("SELECT COUNT(*) FROM t"));
         }
 
@@ -115,8 +115,9 @@ namespace AlreLorUniversalLogParserCommon.Tests
         [Fact]
         public void QueryBuilderQueryRunsOverTheLog()
         {
-            var csv = WriteFile("web.csv", "Url,HTTPStatus\n/a,200\n/b,404\n/c,503\n/d,201\n");
-            var options = new QueryBuilderOptions { Select = "COUNT(*)", From = "datasource", Where = "Url <> '/d'", HttpStatusCodeFilter = QueryBuilder.HttpStatusCodeFilterEnum.Success | QueryBuilder.HttpStatusCodeFilterEnum.ServerError };
+            string ago(int minutes) => DateTime.Now.AddMinutes(-minutes).ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture);
+            var csv = WriteFile("web.csv", $"Url,HTTPStatus__INT,TimeCreated__DATETIME\n/a,200,{ago(5)}\n/b,404,{ago(5)}\n/c,503,{ago(5)}\n/d,201,{ago(5)}\n/e,200,{ago(40)}\n");
+            var options = new QueryBuilderOptions { Select = "COUNT(*)", From = "datasource", Where = "Url <> '/d'", FilterDate = QueryBuilder.FilterByDateEnum.Last30Minutes, HttpStatusCodeFilter = QueryBuilder.HttpStatusCodeFilterEnum.Success | QueryBuilder.HttpStatusCodeFilterEnum.ServerError };
             var sql = new QueryBuilder().GetQuery(csv, "CSV", "", options);
             Assert.Equal(2L, Scalar(sql));
         }

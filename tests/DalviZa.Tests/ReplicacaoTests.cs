@@ -1,5 +1,7 @@
 using System.Data.SqlClient;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
 using DalviZa;
 using DalviZa.Db;
 using Xunit;
@@ -14,11 +16,11 @@ namespace DalviZaTests
         // A port nothing listens on: every connection attempt is refused at once.
         private const string SemServidor = "Data Source=127.0.0.1,1;Initial Catalog=soldarenNEW;User Id=u;Password=p;Connect Timeout=2";
 
-        private static string Amostra(string pasta)
+        private static string Amostra(string pasta, string conexao = SemServidor)
         {
             Directory.CreateDirectory(pasta);
             var arquivo = Path.Combine(pasta, "Conexoes.xml");
-            File.WriteAllText(arquivo, "<XMLConexoes><Conexao><Loja>2</Loja><UrlConexao>" + Cripto.Encrypt(SemServidor) +
+            File.WriteAllText(arquivo, "<XMLConexoes><Conexao><Loja>2</Loja><UrlConexao>" + Cripto.Encrypt(conexao) +
                                        "</UrlConexao></Conexao><Conexao><Loja>3</Loja><UrlConexao /></Conexao></XMLConexoes>");
             return arquivo;
         }
@@ -41,11 +43,19 @@ namespace DalviZaTests
         public void CheckSync_chega_a_conexao_de_cada_loja()
         {
             // The code opens C:\SOLDAREN\Replic\Conexoes.xml; under MONO_IOMAP=all that is
-            // C:/SOLDAREN/Replic/Conexoes.xml below the working directory.
-            Amostra(Path.GetDirectoryName(ConexaoReplicacao.Arquivo));
-            DataBaseHelper.UrlBanco = SemServidor;
-            CheckSync.ObtemQuantidadesComandosLojas(1);
-            Assert.Equal(2, DataBaseHelper._conexoesReplicacoes.Count);
+            // C:/SOLDAREN/Replic/Conexoes.xml below the working directory. Store 2's server is a
+            // port that takes the connection and never answers.
+            var loja = new TcpListener(IPAddress.Loopback, 0);
+            loja.Start();
+            try
+            {
+                Amostra(Path.GetDirectoryName(ConexaoReplicacao.Arquivo), $"Data Source=127.0.0.1,{((IPEndPoint)loja.LocalEndpoint).Port};User Id=u;Password=p;Connect Timeout=2");
+                DataBaseHelper.UrlBanco = SemServidor;
+                CheckSync.ObtemQuantidadesComandosLojas(1);
+                Assert.Equal(2, DataBaseHelper._conexoesReplicacoes.Count);
+                Assert.True(loja.Pending());
+            }
+            finally { loja.Stop(); }
         }
 
         [Fact]

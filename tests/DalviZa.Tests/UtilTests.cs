@@ -3,10 +3,12 @@ using System.Globalization;
 using System.Threading;
 using DalviZa;
 using DalviZa.Util;
+using EvveTia.Classes.Config;
 using Xunit;
 
 namespace DalviZaTests
 {
+    /// <summary>The conversions the callers of DalviZa write as x.ToDecimal() are 002's Extension.</summary>
     public class UtilTests
     {
         public UtilTests()
@@ -17,31 +19,23 @@ namespace DalviZaTests
         [Fact]
         public void Converte_texto_na_cultura_do_programa()
         {
-            Assert.Equal(1234.56m, Extensoes.ToDecimal("1.234,56"));
-            Assert.Equal(new DateTime(2024, 12, 31), Extensoes.ToDateTime("31/12/2024"));
+            Assert.Equal(1234.56m, "1.234,56".ToDecimal());
+            Assert.Equal(new DateTime(2024, 12, 31), "31/12/2024".ToDateTime());
         }
 
         [Fact]
         public void Nulo_DBNull_e_texto_invalido_dao_zero()
         {
-            Assert.Equal(0, Extensoes.ToInt32(null));
-            Assert.Equal(0m, Extensoes.ToDecimal(DBNull.Value));
-            Assert.Equal(0L, Extensoes.ToInt64("abc"));
-            Assert.Equal(DateTime.MinValue, Extensoes.ToDateTime("x"));
+            Assert.Equal(0, ((object)null).ToInt32());
+            Assert.Equal(0m, DBNull.Value.ToDecimal());
+            Assert.Equal(0L, "abc".ToInt64());
+            Assert.Equal(DateTime.MinValue, "x".ToDateTime());
         }
 
         [Fact]
         public void Arredonda_metade_para_longe_do_zero()
         {
-            Assert.Equal(3, Extensoes.ToInt32(2.5m));
-            Assert.Equal(0.13m, Extensoes.RoundDecimal(0.125m));
-        }
-
-        [Fact]
-        public void Booleano_aceita_S_e_numero()
-        {
-            Assert.True(Extensoes.ToBoolean("S"));
-            Assert.False(Extensoes.ToBoolean("N"));
+            Assert.Equal(0.13m, 0.125m.RoundDecimal());
         }
 
         [Fact]

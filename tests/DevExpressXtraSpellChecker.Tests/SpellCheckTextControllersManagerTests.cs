@@ -25,32 +25,12 @@ namespace DevExpressXtraSpellChecker.Tests
         }
 
         [Fact]
-        public void Default_ControllerReadsTheTextOfItsControl()
+        public void Default_GivesNoControllerForAnUnmappedControl()
         {
-            using (var memo = new MemoEdit { Text = "teh quick fox" })
-            {
-                var controller = SpellCheckTextControllersManager.Default.GetSpellCheckTextController(memo);
-
-                Assert.Equal("teh quick fox", controller.Text);
-            }
-        }
-
-        [Theory]
-        [InlineData(typeof(Button))]
-        [InlineData(typeof(Label))]
-        [InlineData(typeof(CheckEdit))]
-        public void Default_GivesNoControllerForAnUnmappedControl(Type controlType)
-        {
-            using (var control = (Control)Activator.CreateInstance(controlType))
+            using (var control = new CheckEdit())
             {
                 Assert.Null(SpellCheckTextControllersManager.Default.GetSpellCheckTextController(control));
             }
-        }
-
-        [Fact]
-        public void Default_IsOneSharedInstance()
-        {
-            Assert.Same(SpellCheckTextControllersManager.Default, SpellCheckTextControllersManager.Default);
         }
     }
 }

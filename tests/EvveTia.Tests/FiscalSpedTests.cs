@@ -1,7 +1,9 @@
 using System;
 using System.Data.SqlClient;
+using System.Linq;
 using EvveTia.Classes.Cat52;
 using EvveTia.Classes.Geral;
+using EvveTia.Classes.Historico;
 using EvveTia.Classes.Notas;
 using EvveTia.Classes.SpedFiscal;
 using EvveTia.Classes.Sngpc;
@@ -58,7 +60,24 @@ namespace EvveTia.Tests
         }
 
         [Fact]
-        public void SpedContribuicoes_WritesOpeningEstablishmentInvoiceAndClosingRecords()
+        public void SpedFiscal_WritesTheIcmsAssessmentAndTheInventoryBlocks()
+        {
+            var be = new Fiscal.BlocoEGerarTxt();
+            var bh = new Fiscal.BlocoHGerarTxt();
+            var apuracao = Enumerable.Range(2, 14).ToDictionary(i => $"E110-{i:00}", i => i + ",00");
+            var produto = new ProdEstoqueMes { CodProduto = 789, UniComer = "CX", Quantidade = 3, Valor = 12.5m, Total = 37.5m, ValorIcms = 6.75m, CstIcms = "60" };
+
+            Assert.Equal("|E001|0||E100|01032024|31032024|", be.GerarRegE001().Append(be.GerarRegE100("01032024", "31032024")).ToString());
+            Assert.Equal("|E110|2,00|3,00|4,00|5,00|6,00|7,00|8,00|9,00|10,00|11,00|12,00|13,00|14,00|15,00|", be.GerarRegE110(apuracao).ToString());
+            Assert.Equal("|E990|4|", be.GerarRegE990().ToString());
+            Assert.Equal("|H001|0||H005|31122023|37,50|01|", bh.GerarRegH001().Append(bh.GerarRegH005("31122023", 37.5m)).ToString());
+            Assert.Equal("|H010|789|CX|3|12,50|37,50|0|||1.1.3|37,50|", bh.GerarRegH010(produto, "1.1.3").ToString());
+            Assert.Equal("|H020|060|37,50|6,75|", bh.GerarRegH020(produto).ToString());
+            Assert.Equal("|H990|5|", bh.GerarRegH990().ToString());
+        }
+
+        [Fact]
+        public void SpedContribuicoes_WritesOpeningEstablishmentInvoiceClosingAndOtherOperationRecords()
         {
             var b0 = new Contrib.Bloco0GerarTxt();
             var bc = new Contrib.BlocoCGerarTxt();
@@ -69,6 +88,9 @@ namespace EvveTia.Tests
             Assert.Equal("|C100|0|1|11222333000181|55|00|1|000001234|" + Chave + "|15032024|18032024|150,50|1|0,00|0,00|150,50|9|0,00|0,00|0,00|100,00|18,00|0,00|0,00|5,00|1,65|7,60|0,00|0,00|",
                 bc.GerarRegC100(Nota("00")).ToString());
             Assert.Equal("|C990|3|", bc.GerarRegC990().ToString());
+            var bf = new Contrib.BlocoFGerarTxt();
+            Assert.Equal("|F010|99888777000166||F100|0|7|1AL|15032024|1000,00|50|1000,00|1,65|16,50|50|1000,00|7,60|76,00|05|0||||",
+                bf.GerarRegF010("99888777000166").Append(bf.GerarRegF100(7, new DateTime(2024, 3, 15), 1000m, 1.65m, 7.6m)).ToString());
         }
 
         [Fact]

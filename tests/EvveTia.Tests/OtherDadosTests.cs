@@ -12,11 +12,11 @@ using Xunit;
 
 namespace EvveTia.Tests
 {
-    /// <summary>Entity CRUD and the convênio data layer, against a SQL Server port where nothing listens.</summary>
     /// <summary>These tests set the data layers' static connection strings (and one the working folder): they run on their own.</summary>
     [CollectionDefinition("Other", DisableParallelization = true)]
     public class OtherColecao { }
 
+    /// <summary>Entity CRUD and the convênio data layer, against a SQL Server port where nothing listens.</summary>
     [Collection("Other")]
     public class OtherDadosTests
     {

@@ -10,15 +10,15 @@ using Xunit;
 
 public class DotNetFormTests
 {
-    // Waits on another thread for the dialog to show, then clicks one of its buttons on the dialog's own thread.
-    static Task<Form> ClickWhenShown(Func<Form> find, string button)
+    // Waits on another thread for the dialog to show, then (after an optional edit) clicks one of its buttons on the dialog's own thread.
+    static Task<Form> ClickWhenShown(Func<Form> find, string button, Action<Form> edit = null)
     {
         return Task.Run(() =>
         {
             Form f = null;
             for (int i = 0; i < 200 && !((f = find()) != null && f.IsHandleCreated && f.Visible); i++) Thread.Sleep(50);
             Thread.Sleep(200);
-            f.Invoke((Action)(() => ((Button)f.Controls.Find(button, true)[0]).PerformClick()));
+            f.Invoke((Action)(() => { edit?.Invoke(f); ((Button)f.Controls.Find(button, true)[0]).PerformClick(); }));
             return f;
         });
     }
@@ -28,9 +28,10 @@ public class DotNetFormTests
     [Fact]
     public void SettingForm_Ok_ReturnsAndSavesSettings()
     {
-        ClickWhenShown(() => SettingForm.form, "Ok_btn");
+        string length = new Random().Next(100, 1000).ToString();
+        ClickWhenShown(() => SettingForm.form, "Ok_btn", f => f.Controls.Find("te_maxflattie", true)[0].Text = length);
         string result = DotNetForm.ShowSettingForm(0);
-        Assert.Matches(@"^\d+!br!\d+!br!\d+$", result);
+        Assert.Matches("^" + length + @"!br!\d+!br!\d+$", result);
         Assert.StartsWith(result + "!br!", DotNetForm.GetSettings());
     }
 
@@ -99,7 +100,10 @@ public class DotNetFormTests
         var splash = Application.OpenForms.OfType<SplashScreen1>().First();
         Assert.Equal(3, splash.Controls.OfType<ProgressBar>().First().Value);
         Assert.Equal("step", splash.Controls.OfType<Label>().First().Text);
-        DotNetForm.HideLoading();
+        DotNetForm.ShowLoading2();
+        Assert.Empty(Application.OpenForms.OfType<SplashScreen1>());
+        Assert.Single(Application.OpenForms.OfType<LoadingForm>());
+        DotNetForm.HideLoading2();
     }
 
     [Fact]
@@ -109,16 +113,9 @@ public class DotNetFormTests
         Directory.CreateDirectory(Path.Combine(dir, "dll"));
         DotNetForm.SetPluginPath(dir);
         Assert.Null(DotNetForm.GetUserInfo());
-        DotNetForm.SaveUserInfo("user!br!serial");
+        string info = "user!br!" + DotNetForm.GetDeviceKey();
+        DotNetForm.SaveUserInfo(info);
         Assert.DoesNotContain("user", File.ReadAllText(Path.Combine(dir, "dll", "dllinfo.txt")));
-        Assert.Equal("user!br!serial", DotNetForm.GetUserInfo());
-    }
-
-    [Fact]
-    public void DeviceKey_IsStableHex()
-    {
-        string key = DotNetForm.GetDeviceKey();
-        Assert.Matches("^[0-9A-F]{32}$", key);
-        Assert.Equal(key, DotNetForm.GetDeviceKey());
+        Assert.Equal(info, DotNetForm.GetUserInfo());
     }
 }

@@ -76,7 +76,7 @@ public class MeldeVoTests
         string message = new Report().GenerateReport(new[] { Layout("a", "b", "c"), output, "1", "2" }, ref codigoErro);
         Assert.Equal(" ", message);
         Assert.Equal(" ", codigoErro);
-        Assert.Equal(new[] { "a=1", "b=2", "c=" }, File.ReadAllLines(output));
+        Assert.Equal(new[] { "pdf", "a=1", "b=2", "c=" }, File.ReadAllLines(output));
     }
 
     [Fact]

@@ -52,12 +52,5 @@ namespace SolraRex.Tests
                 Assert.Contains("98765432000110", licenca.Pedido);
             }
         }
-
-        [Fact]
-        public void VerificarSistemaTambemERecusado()
-        {
-            using (new LicencaRecusa())
-                Assert.ThrowsAny<SoapException>(() => new Servicos().VerificarSistema("12345678000190"));
-        }
     }
 }

@@ -1,8 +1,10 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Net;
 using System.Net.Http;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Threading;
 using Xunit;
 
@@ -38,6 +40,21 @@ namespace WsPBM.Tests
             return answer.Content.ReadAsStringAsync().Result;
         }
 
+        /// <summary>Loads the page, then posts it back (multipart) with its hidden fields and the given fields (names inside
+        /// the master's content); FileUpload1's value is sent as a file of that name and content.</summary>
+        public string PostBack(string page, params string[] fields)
+        {
+            string form = Http.GetStringAsync(Url + page).Result;
+            string prefix = form.Contains("ctl00$ContentPlaceHolder1$") ? "ctl00$ContentPlaceHolder1$" : "";
+            var data = new MultipartFormDataContent();
+            foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
+                data.Add(new StringContent(WebUtility.HtmlDecode(m.Groups[2].Value)), m.Groups[1].Value);
+            for (int i = 0; i < fields.Length; i += 2)
+                if (fields[i] == "FileUpload1") data.Add(new StringContent(fields[i + 1]), prefix + fields[i], fields[i + 1]);
+                else data.Add(new StringContent(fields[i + 1]), prefix + fields[i]);
+            return Http.PostAsync(Url + page, data).Result.Content.ReadAsStringAsync().Result;
+        }
+
         public void Dispose()
         {
             Process.Start("kill", "-TERM " + server.Id).WaitForExit();
@@ -57,14 +74,22 @@ namespace WsPBM.Tests
             Assert.Contains("ExecultScalar", site.Http.GetStringAsync(Site.Url + "Ws/WsIntegrador.asmx?wsdl").Result);
         }
 
-        [Fact]
-        public void AuthorisationGoesToTheProgrammesAuthoriserAndAnswersItsRefusal()
+        const string Aut = "<Aut><Numero>0</Numero><NumCartao>123</NumCartao></Aut>";
+
+        [Theory]
+        [InlineData("ConsultaAutorizacao", "<Convenio>2</Convenio>" + Aut, "<Mensagem>Autorizador indisponível</Mensagem>")]
+        [InlineData("SolicitaAutorizacao", "<Convenio>1</Convenio>" + Aut, "<Mensagem>Autorizador indisponível</Mensagem>")]
+        [InlineData("CancelaAutorizacao", "<Convenio>9</Convenio>" + Aut, "<Mensagem>Autorizador indisponível</Mensagem>")]
+        [InlineData("Inicializa", "<Convenio>6</Convenio>", "<InicializaResult>false</InicializaResult>")]
+        [InlineData("FechaDia", "<Convenio>7</Convenio>", "<FechaDiaResult>false</FechaDiaResult>")]
+        [InlineData("ListaConvenios", "<Convenio>8</Convenio>", "<ListaConveniosResult />")]
+        [InlineData("HouveAtualizacao", "<DtProd>2026-01-01T00:00:00</DtProd>", "<HouveAtualizacaoResult>true</HouveAtualizacaoResult>")]
+        public void MethodsOutsideTheDatabaseAnswerWhatTheCodeAnswersForARefusal(string method, string body, string expected)
         {
             bool ok;
-            string answer = site.Soap("Service1.asmx", "SolicitaAutorizacao", "<Convenio>1</Convenio><Aut><Numero>0</Numero><NumCartao>123</NumCartao></Aut>", out ok);
+            string answer = site.Soap("Service1.asmx", method, body, out ok);
             Assert.True(ok, answer);
-            Assert.Contains("<Mensagem>Autorizador indisponível</Mensagem>", answer);
-            Assert.Contains("<Autorizada>false</Autorizada>", answer);
+            Assert.Contains(expected, answer);
         }
 
         [Fact]
@@ -76,22 +101,69 @@ namespace WsPBM.Tests
             Assert.Contains("NullReferenceException", answer);
         }
 
-        [Fact]
-        public void DatabaseMethodsReachTheConnection()
+        [Theory]
+        [InlineData("Service1", "ListaProdutos", "")]
+        [InlineData("Service1", "BuscaProduto", "")]
+        [InlineData("Service1", "BuscaAutorizacao", "")]
+        [InlineData("Service1", "ValidaUsuario", "<Login>A</Login><Senha>B</Senha>")]
+        [InlineData("Service1", "RetornaUsuarios", "")]
+        [InlineData("Service1", "PesquisaPreVendas", "")]
+        [InlineData("Service1", "PesquisaVendas", "")]
+        [InlineData("Service1", "ListaPreVendas", "")]
+        [InlineData("Service1", "GravaPreVendas", "")]
+        [InlineData("Service1", "GravaEntrega", "")]
+        [InlineData("Service1", "GravaDevolucao", "")]
+        [InlineData("Service1", "GravaProdPreVenda", "")]
+        [InlineData("Service1", "GravaFechamento", "")]
+        [InlineData("Service1", "GetProxTrans", "")]
+        [InlineData("Service1", "SetarGerente", "")]
+        [InlineData("Service1", "BuscaGerente", "")]
+        [InlineData("Service1", "ConnectionString", "")]
+        [InlineData("Service1", "ConfirmaAutorizacao", "<Convenio>3</Convenio>" + Aut)]
+        [InlineData("Service1", "ConfirmaImpAutorizacao", "<Convenio>4</Convenio>" + Aut)]
+        [InlineData("WsIntegrador", "ExecultReader", "<sql>select 1</sql>")]
+        [InlineData("WsIntegrador", "ExecultScalar", "<sql>select 1</sql>")]
+        [InlineData("WsIntegrador", "ExecultNoQuery", "<sql>select 1</sql>")]
+        public void DatabaseMethodsReachTheConnection(string service, string method, string body)
         {
             bool ok;
-            string answer = site.Soap("Service1.asmx", "ValidaUsuario", "<Login>A</Login><Senha>B</Senha>", out ok);
+            string answer = site.Soap(service + ".asmx", method, body, out ok);
             Assert.False(ok);
-            Assert.Contains("OleDb", answer);
+            Assert.Contains("OleDb is not implemented", answer);
+            Assert.Contains("at WsPBM.Ws." + service + "." + method + " (", answer);
+        }
+
+        [Theory]
+        [InlineData("Default.aspx", "id=\"ctl00_ContentPlaceHolder1_ImageButton6\"")]
+        [InlineData("WebProdFp.aspx", "id=\"ctl00_ContentPlaceHolder1_txtCodProd\"")]
+        [InlineData("WebCancelamento.aspx", "id=\"ctl00_ContentPlaceHolder1_cmdOK\"")]
+        [InlineData("WebCritica.aspx", "id=\"ctl00_ContentPlaceHolder1_FileUpload1\"")]
+        [InlineData("WebAdmBig.aspx", "id=\"txtLogin\"")]
+        [InlineData("WebPesqBIGConc.aspx", "id=\"txtFiltro\"")]
+        [InlineData("WebResultBig.aspx?NumCartao=77", "77<!DOCTYPE html>")]
+        [InlineData("Consultas.aspx", "SyntaxErrorException")]
+        [InlineData("WebCadLogin.aspx", "OleDb is not implemented")]
+        [InlineData("WebCadVend.aspx", "OleDb is not implemented")]
+        [InlineData("WebEmAberto.aspx", "OleDb is not implemented")]
+        [InlineData("ADM/WebLogin.aspx", "OleDb is not implemented")]
+        [InlineData("ADM/WebGerente.aspx", "OleDb is not implemented")]
+        public void EveryPageAnswers(string page, string expected)
+        {
+            Assert.Contains(expected, site.Http.GetAsync(Site.Url + page).Result.Content.ReadAsStringAsync().Result);
         }
 
         [Fact]
-        public void PagesRender()
+        public void CancellingByCouponGoesToTheFarmaciaPopularAuthoriser()
         {
-            Assert.Contains("id=\"txtLogin\"", site.Http.GetStringAsync(Site.Url + "WebAdmBig.aspx").Result);
-            Assert.Contains("id=\"ctl00_ContentPlaceHolder1_FileUpload1\"", site.Http.GetStringAsync(Site.Url + "WebCritica.aspx").Result);
-            HttpResponseMessage login = site.Http.GetAsync(Site.Url + "ADM/WebLogin.aspx").Result;
-            Assert.Contains("OleDb", login.Content.ReadAsStringAsync().Result);
+            Assert.Contains("id=\"ctl00_ContentPlaceHolder1_Label5\">Autorizador indisponível<", site.PostBack("WebCancelamento.aspx", "txtNumCupom", "5", "cmdOK.x", "1", "cmdOK.y", "1"));
+        }
+
+        [Fact]
+        public void TheCriticismTakesTheUploadedSheet()
+        {
+            // Mono's MapPath leaves "~\Arquivos" as "\Arquivos" (/Arquivos): the save or, where that folder exists, the import's connection fails.
+            Assert.Contains("at WsPBM.WebCritica.tolProcessa_Click (", site.PostBack("WebCritica.aspx", "dtDe", "01/12/2026", "dtAte", "14/12/2026",
+                "FileUpload1", "aut.xlsx", "tolProcessar.x", "1", "tolProcessar.y", "1"));
         }
     }
 }

@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 using System.Net;
-using System.Net.Sockets;
 using System.Threading.Tasks;
 using Newtonsoft.Json.Linq;
 using Xunit;
@@ -10,7 +9,7 @@ using ZalbeBex.Integradores.ObjectProTecnologia;
 namespace ZalbeBex.Tests
 {
     /// <summary>
-    /// A stand-in of the loyalty service on 127.0.0.1 that answers from the query it is sent;
+    /// A stand-in of the loyalty service at the app setting ObjectProTec.Url that answers from the query it is sent;
     /// numero/cpf "404" and "204" make it answer with that status.
     /// </summary>
     public sealed class StandIn : IDisposable
@@ -21,11 +20,6 @@ namespace ZalbeBex.Tests
 
         public StandIn()
         {
-            var tcp = new TcpListener(IPAddress.Loopback, 0);
-            tcp.Start();
-            var porta = ((IPEndPoint)tcp.LocalEndpoint).Port;
-            tcp.Stop();
-            RedeAssociativaOPT.UrlServidor = "http://127.0.0.1:" + porta;
             _listener.Prefixes.Add(RedeAssociativaOPT.UrlServidor + "/");
             _listener.Start();
             Task.Run(Atender);

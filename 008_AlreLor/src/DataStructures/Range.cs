@@ -10,8 +10,6 @@ namespace AlreLor.DataStructures
         public T From { get; set; }
         public T To { get; set; }
 
-        public bool Contains(T value) => From.CompareTo(value) <= 0 && To.CompareTo(value) >= 0;
-
         /// <summary>Orders by From, then by To.</summary>
         public int CompareTo(Range<T> other)
         {

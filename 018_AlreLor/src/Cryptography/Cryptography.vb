@@ -35,7 +35,8 @@ Namespace Cryptography
             Set(value As String)
                 Dim b(value.Length \ 2 - 1) As Byte
                 For i = 0 To b.Length - 1
-                    b(i) = Convert.ToByte(value.Substring(i * 2, 2), 16)
+                    ' Text that is not hex gives no bytes, as data that does not decrypt does.
+                    If Not Byte.TryParse(value.Substring(i * 2, 2), Globalization.NumberStyles.AllowHexSpecifier, Nothing, b(i)) Then b = {} : Exit For
                 Next
                 Bytes = b
             End Set
@@ -120,9 +121,15 @@ Namespace Cryptography
                 iv = c.Take(8).ToArray()
                 c = c.Skip(8).ToArray()
             End If
-            Using alg = CreateAlgorithm(iv), dec = alg.CreateDecryptor()
-                Return New Data(dec.TransformFinalBlock(c, 0, c.Length))
-            End Using
+            Try
+                Using alg = CreateAlgorithm(iv), dec = alg.CreateDecryptor()
+                    Return New Data(dec.TransformFinalBlock(c, 0, c.Length))
+                End Using
+            Catch ex As Exception
+                ' Data that this key did not encrypt gives no bytes, so a stored setting that does
+                ' not decrypt reads as empty instead of failing inside the caller's check.
+                Return New Data()
+            End Try
         End Function
 
         Private Const QuickKey As String = "AlreLor.Cryptography.Symmetric.Quick"
