@@ -250,6 +250,16 @@ Friend Module JobsSetup
         WaitFor(Function() f.IsDisposed OrElse Not f.IsHandleCreated, 30, reply:=DialogResult.No)
     End Sub
 
+    ''' <summary>Waits (30 s) for a window that was not open before the command; fails naming the command.</summary>
+    Public Function NewForm(before As List(Of Form), cmd As String) As Form
+        Dim f As Form = Nothing
+        Assert.True(WaitFor(Function()
+                                f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) Not before.Contains(o))
+                                Return f IsNot Nothing
+                            End Function, 30, answer:=False), cmd & " opened no window; " & OpenFormsText())
+        Return f
+    End Function
+
     Public Function OpenFormsText() As String
         Return String.Join(" || ", Application.OpenForms.Cast(Of Form)().Select(Function(o) o.GetType().Name & ":" & o.Text & ":" & String.Join("|", AllTexts(o).Where(Function(x) x <> ""))))
     End Function

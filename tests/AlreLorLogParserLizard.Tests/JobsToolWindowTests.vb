@@ -17,12 +17,9 @@ Public Class JobsToolWindowTests
             For Each cmd In {"Options", "Constants", "Code Snippets", "Notes", "WYSIWYG Report Designer", "DashboardViewer", "RegEx Builder", "TextEditor", "Local Web Server"}
                 Dim before = Application.OpenForms.Cast(Of Form)().ToList()
                 main.BeginInvoke(Sub() JobsSetup.Invoke(main, "ExecuteCommand", cmd))
-                Dim f As Form = Nothing
+                Dim f As Form
                 Do
-                    Assert.True(JobsSetup.WaitFor(Function()
-                                                      f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) Not before.Contains(o))
-                                                      Return f IsNot Nothing
-                                                  End Function, 30, answer:=False), cmd & " opened no window; " & JobsSetup.OpenFormsText())
+                    f = JobsSetup.NewForm(before, cmd)
                     If f.GetType().Name <> "DialogForm" Then Exit Do
                     ' The text editor first asks for the file to open.
                     before.Add(f)
@@ -46,11 +43,7 @@ Public Class JobsToolWindowTests
                 For Each cmd In {"LIST_OF_COLUMNS", "Run With Parameters", "Open Pivot Grid", "TreeMap", "PrintGrid", "Dashboard Designer"}
                     Dim before = Application.OpenForms.Cast(Of Form)().ToList()
                     w.BeginInvoke(Sub() JobsSetup.Invoke(w, "ExecuteCommand", cmd))
-                    Dim f As Form = Nothing
-                    Assert.True(JobsSetup.WaitFor(Function()
-                                                      f = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) Not before.Contains(o))
-                                                      Return f IsNot Nothing
-                                                  End Function, 30, answer:=False), cmd & " opened no window; " & JobsSetup.OpenFormsText())
+                    Dim f = JobsSetup.NewForm(before, cmd)
                     opened.Add(f.GetType().Name)
                     ' The dashboard designer asks whether to keep its changes as it closes: answered No.
                     f.BeginInvoke(Sub() If f.Modal Then f.DialogResult = DialogResult.Cancel Else f.Close())

@@ -37,6 +37,7 @@ Public Class StartWordTests
             Finally
                 If Not p.HasExited Then p.Kill()
                 p.WaitForExit()
+                Directory.Delete(home, True)
             End Try
         End Using
     End Sub
