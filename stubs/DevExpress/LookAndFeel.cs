@@ -22,9 +22,7 @@ namespace DevExpress.LookAndFeel
         public string SkinName { get; set; } = "DevExpress Style";
         public string ActiveSkinName { get { return ActiveLookAndFeel.SkinName; } }
         public LookAndFeelStyle Style { get; set; } = LookAndFeelStyle.Skin;
-        public LookAndFeelStyle ActiveStyle { get { return ActiveLookAndFeel.Style; } }
         public bool UseDefaultLookAndFeel { get; set; } = true;
-        public bool UseWindowsXPTheme { get; set; }
         public string ActiveSvgPaletteName { get; set; }
         public event EventHandler StyleChanged;
         public void SetSkinStyle(string skinName) { SkinName = skinName; Style = LookAndFeelStyle.Skin; UseDefaultLookAndFeel = false; StyleChanged?.Invoke(this, EventArgs.Empty); }

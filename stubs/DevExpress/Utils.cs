@@ -182,8 +182,6 @@ namespace DevExpress.Utils.Drawing
     public enum ImageLayoutMode { Default, Stretch, ZoomInside, ZoomOutside, MiddleCenter, TopLeft }
     public enum ObjectState { Normal = 0, Hot = 1, Pressed = 2, Disabled = 4, Selected = 8 }
 
-    public partial class ObjectInfoArgs { }
-
     public partial class GraphicsCache
     {
         public GraphicsCache(Graphics g) { Graphics = g; }

@@ -35,14 +35,12 @@ namespace DevExpress.Web
         public object Editor { get; set; }
         public object Value { get; set; }
     }
-    public delegate void ASPxGridViewEditorEventHandler(object sender, ASPxGridViewEditorEventArgs e);
 
     public partial class ASPxGridViewBeforeHeaderFilterFillItemsEventArgs : EventArgs
     {
         public object Column { get; set; }
         public bool Handled { get; set; }
     }
-    public delegate void ASPxGridViewBeforeHeaderFilterFillItemsEventHandler(object sender, ASPxGridViewBeforeHeaderFilterFillItemsEventArgs e);
 
     /// <summary>GridView with a selection check box in front of each data row; keeps each row's field values.</summary>
     public partial class ASPxGridView : GridView

@@ -83,16 +83,7 @@ namespace DevExpress.XtraBars.Docking
         public DockingOptions DockingOptions { get; } = new DockingOptions();
         public DockPanelCollection HiddenPanels { get; } = new DockPanelCollection();
         public DockPanelCollection Panels { get; } = new DockPanelCollection();
-        public DockPanelCollection RootPanels { get; } = new DockPanelCollection();
         public List<string> TopZIndexControls { get; } = new List<string>();
-        public DockPanel AddPanel(DockingStyle dock)
-        {
-            var p = new DockPanel { DockManager = this, Dock = dock };
-            p.Controls.Add(new ControlContainer { Dock = DockStyle.Fill });
-            Panels.Add(p); RootPanels.Add(p);
-            Form?.Controls.Add(p);
-            return p;
-        }
         public event DockPanelCancelEventHandler ClosingPanel;
         public event DockPanelEventHandler ClosedPanel;
     }
@@ -161,7 +152,6 @@ namespace DevExpress.XtraBars.Docking2010.Views
         public Control Control { get; set; }
         public Form Form { get { return Control as Form; } }
         public object Tag { get; set; }
-        public bool IsVisible { get { return Control != null && Control.Visible; } }
         public DevExpress.XtraEditors.ImageOptions ImageOptions { get; } = new DevExpress.XtraEditors.ImageOptions();
     }
 

@@ -40,7 +40,6 @@ namespace DevExpress.XtraBars.Ribbon
         public RibbonPageGroupEventArgs(RibbonPageGroup group) { PageGroup = group; }
         public RibbonPageGroup PageGroup { get; }
     }
-    public delegate void RibbonPageGroupEventHandler(object sender, RibbonPageGroupEventArgs e);
 
     public partial class RibbonPageGroupCollection : List<RibbonPageGroup>
     {
@@ -185,7 +184,6 @@ namespace DevExpress.XtraBars.Ribbon
         public object Images { get; set; }
         public object LargeImages { get; set; }
         public RibbonPageCollection MergedPages { get; } = new RibbonPageCollection((RibbonControl)null);
-        public RibbonControl MergedRibbon { get; private set; }
         public RibbonPage SelectedPage { get; set; }
         public event ItemClickEventHandler ItemClick { add { Manager.ItemClick += value; } remove { Manager.ItemClick -= value; } }
         public event RibbonCustomizationMenuEventHandler ShowCustomizationMenu;

@@ -40,7 +40,6 @@ namespace DevExpress.XtraBars
         public BarShortcut(Shortcut shortcut) { Key = (Keys)shortcut; }
         public Keys Key { get; set; }
         public Keys SecondKey { get; set; }
-        public bool IsExist { get { return Key != Keys.None; } }
         public static BarShortcut Empty { get; } = new BarShortcut();
     }
 
@@ -279,11 +278,6 @@ namespace DevExpress.XtraBars
         public BarItem FindById(int id) { return Find(i => i.Id == id); }
     }
 
-    public partial class BarOptions
-    {
-        public bool AllowQuickCustomization { get; set; } = true;
-    }
-
     public partial class Bar
     {
         public Bar() { }
@@ -337,7 +331,6 @@ namespace DevExpress.XtraBars
         public DevExpress.XtraBars.Docking.DockManager DockManager { get; set; }
         public Bar StatusBar { get; set; }
         public bool AllowCustomization { get; set; } = true;
-        public bool AllowQuickCustomization { get; set; } = true;
         public event ItemClickEventHandler ItemClick;
         internal void RaiseItemClick(ItemClickEventArgs e) { ItemClick?.Invoke(this, e); }
         public void BeginUpdate() { }

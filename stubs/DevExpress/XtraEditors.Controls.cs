@@ -58,7 +58,6 @@ namespace DevExpress.XtraEditors.Controls
         public object OldValue { get; }
         public object NewValue { get; set; }
     }
-    public delegate void ChangingEventHandler(object sender, ChangingEventArgs e);
 
     public partial class CustomDisplayTextEventArgs : EventArgs
     {

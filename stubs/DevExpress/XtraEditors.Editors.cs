@@ -45,7 +45,6 @@ namespace DevExpress.XtraEditors
         protected void RaiseButtonClick(EditorButton button) { ButtonClick?.Invoke(this, new ButtonPressedEventArgs(button)); }
         public virtual void SelectAll() { }
         public virtual void Reset() { EditValue = null; }
-        public virtual string EditorTypeName { get { return GetType().Name; } }
 
         /// <summary>Adds the hosted WinForms control, filling the editor.</summary>
         protected T Host<T>(T inner) where T : Control

@@ -16,7 +16,6 @@ namespace DevExpress.XtraEditors
     public enum ImageAlignToText { None, LeftTop, LeftCenter, LeftBottom, RightTop, RightCenter, RightBottom, TopLeft, TopCenter, TopRight, BottomLeft, BottomCenter, BottomRight }
     public enum LabelAutoSizeMode { Default, None, Horizontal, Vertical }
     public enum SplitFixedPanel { None, Panel1, Panel2 }
-    public enum SplitPanelVisibility { Both, Panel1, Panel2 }
     public enum ScrollUIMode { Default, Desktop, Touch, Fluent }
     public enum ColumnFilterPopupMode { Default, Classic, Excel }
     public enum FilterEditorViewMode { Visual, Text, VisualAndText, TextAndVisual }
@@ -31,15 +30,6 @@ namespace DevExpress.XtraEditors
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
         public DefaultBoolean AllowFormGlass { get; set; }
         public bool AllowHtmlText { get; set; }
-    }
-    public enum FormShowMode { Default, AfterInitialization }
-
-    public partial class FormIconOptions
-    {
-        public Icon Icon { get; set; }
-        public Image Image { get; set; }
-        public DevExpress.Utils.Svg.SvgImage SvgImage { get; set; }
-        public bool ShowIcon { get; set; } = true;
     }
 
     public partial class XtraBaseForm : XtraForm { }
@@ -132,7 +122,6 @@ namespace DevExpress.XtraEditors
         public ImageAlignToText ImageAlignToText { get; set; }
         public event HyperlinkClickEventHandler HyperlinkClick;
     }
-    public enum LabelLineOrientation { Default, Horizontal, Vertical }
     public delegate void HyperlinkClickEventHandler(object sender, HyperlinkClickEventArgs e);
 
     public partial class HyperlinkLabelControl : LabelControl
@@ -166,11 +155,6 @@ namespace DevExpress.XtraEditors
         public new SplitFixedPanel FixedPanel { get { return (SplitFixedPanel)(int)base.FixedPanel; } set { base.FixedPanel = (System.Windows.Forms.FixedPanel)(int)value; } }
         public bool Horizontal { get { return Orientation == Orientation.Vertical; } set { Orientation = value ? Orientation.Vertical : Orientation.Horizontal; } }
         public int SplitterPosition { get { return SplitterDistance; } set { if (value > 0) try { SplitterDistance = value; } catch (Exception) { } } }
-        public SplitPanelVisibility PanelVisibility
-        {
-            get { return Panel1Collapsed ? SplitPanelVisibility.Panel2 : Panel2Collapsed ? SplitPanelVisibility.Panel1 : SplitPanelVisibility.Both; }
-            set { Panel1Collapsed = value == SplitPanelVisibility.Panel2; Panel2Collapsed = value == SplitPanelVisibility.Panel1; }
-        }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
     }

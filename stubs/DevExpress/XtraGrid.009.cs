@@ -36,7 +36,6 @@ namespace DevExpress.XtraGrid.Views.Base
     public partial class ViewFocusEventArgs : EventArgs
     {
         public BaseView View { get; set; }
-        public BaseView PrevView { get; set; }
     }
     public delegate void ViewFocusEventHandler(object sender, ViewFocusEventArgs e);
 

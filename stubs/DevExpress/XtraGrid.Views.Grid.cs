@@ -206,7 +206,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public object CellValue { get; set; }
     }
-    public delegate void RowCellStyleEventHandler(object sender, RowCellStyleEventArgs e);
 
     public partial class RowStyleEventArgs : EventArgs
     {
@@ -222,7 +221,6 @@ namespace DevExpress.XtraGrid.Views.Grid
         public int RowHandle { get; }
         public bool Handled { get; set; }
     }
-    public delegate void RowClickEventHandler(object sender, RowClickEventArgs e);
 
     public partial class CustomMasterRowEventArgs : EventArgs
     {
@@ -235,23 +233,19 @@ namespace DevExpress.XtraGrid.Views.Grid
         public MasterRowEmptyEventArgs(int rowHandle, int relationIndex) : base(rowHandle, relationIndex) { }
         public bool IsEmpty { get; set; }
     }
-    public delegate void MasterRowEmptyEventHandler(object sender, MasterRowEmptyEventArgs e);
     public partial class MasterRowGetChildListEventArgs : CustomMasterRowEventArgs
     {
         public MasterRowGetChildListEventArgs(int rowHandle, int relationIndex) : base(rowHandle, relationIndex) { }
     }
-    public delegate void MasterRowGetChildListEventHandler(object sender, MasterRowGetChildListEventArgs e);
     public partial class MasterRowGetRelationNameEventArgs : CustomMasterRowEventArgs
     {
         public MasterRowGetRelationNameEventArgs(int rowHandle, int relationIndex) : base(rowHandle, relationIndex) { }
         public string RelationName { get; set; }
     }
-    public delegate void MasterRowGetRelationNameEventHandler(object sender, MasterRowGetRelationNameEventArgs e);
     public partial class MasterRowGetRelationCountEventArgs : CustomMasterRowEventArgs
     {
         public MasterRowGetRelationCountEventArgs(int rowHandle) : base(rowHandle, 0) { }
     }
-    public delegate void MasterRowGetRelationCountEventHandler(object sender, MasterRowGetRelationCountEventArgs e);
     public delegate void CustomMasterRowEventHandler(object sender, CustomMasterRowEventArgs e);
 
     public partial class GridScrollAnnotationInfo
@@ -324,7 +318,6 @@ namespace DevExpress.XtraGrid.Views.Grid.ViewInfo
         public bool InRow { get; set; }
         public bool InRowCell { get; set; }
         public bool InColumnPanel { get; set; }
-        public bool InColumn { get { return InColumnPanel; } }
         public bool IsValid { get { return true; } }
     }
 }

@@ -204,7 +204,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public GridColumn PrevFocusedColumn { get; }
         public GridColumn FocusedColumn { get; }
     }
-    public delegate void FocusedColumnChangedEventHandler(object sender, FocusedColumnChangedEventArgs e);
 
     public partial class CellValueChangedEventArgs : EventArgs
     {
@@ -221,7 +220,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public object Value { get; set; }
         public string DisplayText { get; set; }
     }
-    public delegate void CustomColumnDisplayTextEventHandler(object sender, CustomColumnDisplayTextEventArgs e);
 
     public partial class RowCellCustomDrawEventArgs : EventArgs
     {
@@ -234,7 +232,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public Graphics Graphics { get; set; }
         public bool Handled { get; set; }
     }
-    public delegate void RowCellCustomDrawEventHandler(object sender, RowCellCustomDrawEventArgs e);
 
     public partial class SelectionChangedEventArgs : EventArgs
     {
@@ -250,8 +247,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public string Name { get; set; }
         public string ViewCaption { get; set; }
         public object Tag { get; set; }
-        public bool IsDetailView { get { return false; } }
-        public BaseView ParentView { get { return null; } }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public virtual int RowCount { get { return GridControl?.Rows.Count ?? 0; } }
         public object DataSource { get { return GridControl?.DataSource; } }
@@ -343,7 +338,6 @@ namespace DevExpress.XtraGrid.Views.Base
         public void ClearSelection() { GridControl?.ClearSelection(); }
         public void MoveFirst() { FocusedRowHandle = 0; }
         public void MoveNext() { FocusedRowHandle = FocusedRowHandle + 1; }
-        public void DeleteRow(int rowHandle) { var r = GetRow(rowHandle); if (r is DataRowView drv) drv.Delete(); }
         public void HideEditor() { }
         public void ClearColumnsFilter() { ActiveFilterString = null; }
         public void ClearSorting() { }

@@ -31,7 +31,6 @@ namespace DevExpress.XtraLayout
 {
     public enum ItemDragDropMode { Default, Allow, Disable }
     public enum SizeConstraintsType { Default, SupportHorzAlignment, Custom }
-    public enum TextAlignModeItem { UseParentOptions, AutoSize, CustomSize }
 
     public partial class OptionsItemText
     {

@@ -23,7 +23,6 @@ namespace DevExpress.XtraRichEdit
     {
         public partial class ScrollbarOptions { public RichEditScrollbarVisibility Visibility { get; set; } }
         public ScrollbarOptions HorizontalScrollbar { get; } = new ScrollbarOptions();
-        public ScrollbarOptions VerticalScrollbar { get; } = new ScrollbarOptions();
         public partial class HyperlinkOptions { public bool ShowToolTip { get; set; } = true; }
     }
 

@@ -13,13 +13,10 @@ namespace DevExpress.XtraSplashScreen
     public partial class WaitForm : DevExpress.XtraEditors.XtraForm
     {
         public WaitForm() { FormBorderStyle = FormBorderStyle.None; StartPosition = FormStartPosition.CenterParent; ShowInTaskbar = false; }
-        public virtual void SetCaption(string caption) { }
-        public virtual void SetDescription(string description) { }
         public virtual void ProcessCommand(Enum cmd, object arg) { }
     }
 
     public enum ParentFormState { Locked, Unlocked }
-    public enum SplashFormStartPosition { Default, Manual }
 
     public partial class SplashScreenManager : System.ComponentModel.Component
     {
@@ -31,7 +28,6 @@ namespace DevExpress.XtraSplashScreen
         public static SplashScreenManager Default { get; private set; }
         public Form ParentForm { get; set; }
         public bool IsSplashFormVisible { get { return form != null && !form.IsDisposed && form.Visible; } }
-        public Type ActiveSplashFormTypeInfo { get { return form?.GetType(); } }
         public static void ShowForm(Type type) { ShowForm(null, type); }
         public static void ShowForm(Type type, bool useFadeIn, bool useFadeOut) { ShowForm(null, type); }
         public static void ShowForm(Form parent, Type type) { CloseForm(false); Default = new SplashScreenManager(parent, type, false, false); Default.Show(); }

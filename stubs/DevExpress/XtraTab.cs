@@ -8,7 +8,6 @@ namespace DevExpress.XtraTab
 {
     public enum ClosePageButtonShowMode { Default, InActiveTabPageHeader, InAllTabPageHeaders, InTabControlHeader, InActiveTabPageAndTabControlHeader, InActiveTabPageHeaderAndOnMouseHover, InAllTabPagesAndTabControlHeader }
     public enum TabHeaderLocation { Top, Bottom, Left, Right }
-    public enum TabPageImagePosition { Near, Center, Far }
 
     public partial class XtraTabPage : TabPage
     {
@@ -52,7 +51,6 @@ namespace DevExpress.XtraTab
         public TabPageCancelEventArgs(XtraTabPage page) { Page = page; }
         public XtraTabPage Page { get; }
     }
-    public delegate void TabPageCancelEventHandler(object sender, TabPageCancelEventArgs e);
 
     public partial class XtraTabControl : TabControl, System.ComponentModel.ISupportInitialize
     {

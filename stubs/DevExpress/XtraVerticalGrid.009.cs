@@ -42,7 +42,6 @@ namespace DevExpress.XtraVerticalGrid
         public PropertyGridOptionsView OptionsView { get; } = new PropertyGridOptionsView();
         public event EventHandler DataSourceChanged;
         public event DevExpress.XtraVerticalGrid.Events.PopupMenuShowingEventHandler PopupMenuShowing;
-        public void UpdateRows() { Refresh(); }
     }
     public partial class PropertyDescriptionControl : Panel { public PropertyGridControl PropertyGrid { get; set; } }
 }

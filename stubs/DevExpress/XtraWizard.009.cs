@@ -12,7 +12,6 @@ namespace DevExpress.XtraWizard
     public partial class BaseWizardPage : Panel
     {
         public bool AllowBack { get; set; } = true;
-        public bool AllowNext { get; set; } = true;
         public bool AllowCancel { get; set; } = true;
     }
     public partial class WizardPage : BaseWizardPage { public string DescriptionText { get; set; } = ""; }

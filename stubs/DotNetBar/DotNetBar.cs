@@ -103,7 +103,6 @@ namespace DevComponents.DotNetBar
             }
             return ToolItem;
         }
-        public void RaiseClick() => Click?.Invoke(this, EventArgs.Empty);
     }
 
     public class ButtonItem : BaseItem

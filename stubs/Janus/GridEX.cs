@@ -268,12 +268,6 @@ namespace Janus.Windows.GridEX
 
         public GridEXRow GetRow() => CurrentRow;
         public GridEXRow GetRow(int index) => index < 0 || index >= Rows.Count ? null : new GridEXRow(this, index, Rows[index].DataBoundItem);
-        public GridEXRow[] GetRows()
-        {
-            var rows = new GridEXRow[Rows.Count];
-            for (int i = 0; i < rows.Length; i++) rows[i] = GetRow(i);
-            return rows;
-        }
         public GridEXRow[] GetCheckedRows()
         {
             var rows = new List<GridEXRow>();

@@ -1,5 +1,5 @@
 // Stands in for OpenPop.NET (a POP3 client): a small working client over TcpClient/SslStream with the
-// members that the callers use (connect, authenticate, count, fetch, attachments, delete).
+// members that the callers use (connect, authenticate, count, fetch).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -24,30 +24,11 @@ namespace OpenPop.Mime
         public byte[] Body { get; set; }
     }
 
-    /// <summary>A message as raw bytes; attachments are read from it through System.Net.Mail's parser-free rules.</summary>
+    /// <summary>A message as raw bytes.</summary>
     public class Message
     {
         public Message(byte[] raw) { RawMessage = raw; }
         public byte[] RawMessage { get; }
-
-        /// <summary>Parts with a file name, decoded from base64.</summary>
-        public List<MessagePart> FindAllAttachments()
-        {
-            var partes = new List<MessagePart>();
-            var texto = Encoding.ASCII.GetString(RawMessage);
-            var blocos = texto.Split(new[] { "\r\n\r\n" }, StringSplitOptions.None);
-            for (int i = 0; i + 1 < blocos.Length; i++)
-            {
-                var cab = blocos[i];
-                int pos = cab.IndexOf("filename=", StringComparison.OrdinalIgnoreCase);
-                if (pos < 0 || cab.IndexOf("base64", StringComparison.OrdinalIgnoreCase) < 0) continue;
-                var nome = cab.Substring(pos + 9).Split('\r', '\n', ';')[0].Trim('"', ' ');
-                var corpo = blocos[i + 1].Split(new[] { "\r\n--" }, StringSplitOptions.None)[0];
-                try { partes.Add(new MessagePart { FileName = nome, Body = Convert.FromBase64String(corpo.Replace("\r\n", "")) }); }
-                catch (FormatException) { }
-            }
-            return partes;
-        }
     }
 }
 
@@ -83,8 +64,6 @@ namespace OpenPop.Pop3
                 sb.Append(linha.StartsWith("..") ? linha.Substring(1) : linha).Append("\r\n");
             return new Mime.Message(Encoding.ASCII.GetBytes(sb.ToString()));
         }
-
-        public void DeleteMessage(int messageNumber) => Comando("DELE " + messageNumber);
 
         public void Disconnect() { if (Connected) { try { Comando("QUIT"); } catch (IOException) { } } tcp?.Close(); }
 
