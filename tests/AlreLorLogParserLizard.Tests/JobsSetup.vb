@@ -38,6 +38,8 @@ Friend Module JobsSetup
             If m_Root Is Nothing Then
                 m_Root = Path.Combine(Path.GetTempPath(), "lplj_" & Guid.NewGuid().ToString("N"))
                 Directory.CreateDirectory(m_Root)
+                ' Mono's file dialogs open at the desktop folder unless they remember another; a fresh user has none.
+                Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop, Environment.SpecialFolderOption.DoNotVerify))
                 Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(m_Root, "data"))
                 ' Mono's VBCodeProvider runs "vbnc" from PATH; the build writes one beside the tests.
                 Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))

@@ -70,7 +70,7 @@ namespace Max.Tests
         public void ComConexao_PassosDoSqlServerChegamAConexao()
         {
             Parametrizar(Ambiente.Certificado(DateTime.Now.AddDays(-1), DateTime.Now.AddYears(1)));
-            InitConfig.SerializarInitConfig(new InitConfig { NumeroLoja = 1, NumeroTerminal = 1, QtdRequisicao = 19, DuranteMinutos = 60, StringConexao = Ambiente.Conexao });
+            Max.Desktop.Utils.InitConfig.SerializarInitConfig(new Max.Desktop.Utils.InitConfig { NumeroLoja = 1, NumeroTerminal = 1, QtdRequisicao = 19, DuranteMinutos = 60, StringConexao = Ambiente.Conexao });
             var modais = Ambiente.ComModais(() => new ConfigGeral());
             Assert.Equal(Ambiente.Conexao, EvveTia.Classes.AcessoDados.DAL.StringConnection);
             Assert.Contains(modais, m => m.Contains("Erro: "));
