@@ -34,7 +34,8 @@ namespace AgentHost
         public IEnumerable<XMIoT.Framework.Attribute> ParentOutputs =>
             (job["ParentOutputs"] ?? new JArray()).Select(a => new XMIoT.Framework.Attribute((string)a["Name"], (Types)Enum.Parse(typeof(Types), (string)a["Type"])));
 
-        public void Start()
+        /// <summary>Starts the agent; an agent whose validation reports a message is not created (false).</summary>
+        public bool Start()
         {
             agent = (IAgent)Activator.CreateInstance(Type.GetType((string)job["Agent"], true));
             agent.UniqueId = (long?)job["UniqueId"] ?? 1;
@@ -48,11 +49,14 @@ namespace AgentHost
 
             Parameters = new Dictionary<string, string>();
             ReadValues((JArray)job["Template"], Parameters);
-            ValidationMessages = agent.Validate(Parameters);
+            ValidationMessages = agent.Validate(Parameters) ?? new string[0];
+            foreach (var message in ValidationMessages) Console.Error.WriteLine("validation: " + message);
+            if (ValidationMessages.Length > 0) return false;
             var configuration = new Configuration { Parameters = Parameters };
             if (agent is IReceivingAgent) configuration.InputEndpoints.Add(new Endpoint("Input"));
             agent.Create(configuration);
             agent.Start();
+            return true;
         }
 
         /// <summary>The template's setting values as the parameters the host stores.</summary>
@@ -86,10 +90,10 @@ namespace AgentHost
 
         public void Stop() => agent?.Destroy();
 
-        /// <summary>Runs the whole job and returns when it is done.</summary>
-        public void Run()
+        /// <summary>Runs the whole job and returns when it is done; false when the agent was not started.</summary>
+        public bool Run()
         {
-            Start();
+            if (!Start()) return false;
             foreach (JArray batch in job["Batches"] ?? new JArray()) Receive(batch);
             for (int i = 0; i < ((int?)job["Polls"] ?? 0); i++)
             {
@@ -98,6 +102,7 @@ namespace AgentHost
             }
             Thread.Sleep((int?)job["WaitMs"] ?? 0);
             Stop();
+            return true;
         }
 
         /// <summary>AgentHost job.json: prints each publish as "endpoint&lt;TAB&gt;events" and each error on stderr.</summary>
@@ -110,8 +115,7 @@ namespace AgentHost
             }
             var run = new AgentRun(JObject.Parse(File.ReadAllText(args[0])));
             run.OnPublish += e => Console.WriteLine(e.Endpoint + "\t" + e.Events.ToString(Formatting.None));
-            run.Run();
-            foreach (var message in run.ValidationMessages ?? new string[0]) Console.Error.WriteLine("validation: " + message);
+            if (!run.Run()) return 1;
             foreach (var error in run.Errors) Console.Error.WriteLine("error: " + error.Source + ": " + error.Message + " " + error.Detail);
             return 0;
         }

@@ -80,7 +80,7 @@ namespace RalvaVik.Tests
             using (var mlflow = MLflow())
             {
                 var run = new AgentRun(Wine(mlflow.Url, "Alc:String,Acid:Double"));
-                Assert.Throws<Exception>(() => run.Start());
+                Assert.False(run.Start());
 
                 Assert.Equal(new[] { "Error 1: Model does not have input Alc (String)" }, run.ValidationMessages);
             }

@@ -50,6 +50,18 @@ namespace RalvaVik.Tests
         }
 
         [Fact]
+        public void The_host_prints_what_validation_reports_and_starts_no_agent()
+        {
+            var (output, errors) = RunHost(Job("RalvaVik.XMQ.Listener, RalvaVikXMQ", new JArray(
+                Setting("TextBox", "zMQIdentity", ""),
+                Setting("TextBox", "zMQAddress", "tcp://127.0.0.1:" + FreePort()))));
+
+            Assert.Contains("validation: Error 1: Identity must not be empty.", errors);
+            Assert.DoesNotContain("Exception", errors);
+            Assert.Empty(output);
+        }
+
+        [Fact]
         public void Validate_rejects_a_server_key_that_is_no_curve_key_pair()
         {
             var agent = new RalvaVik.XMQ.Listener();

@@ -101,6 +101,14 @@ namespace WebConvenio.Tests
         }
 
         [Fact]
+        public void LeavingTheLoginPageGoesToTheHomePage()
+        {
+            string page = site.PostBack("Telas/WebCadLogin.aspx", "BtnSair", "");
+            Assert.Contains("id=\"ctl00_form1\"", page);
+            Assert.DoesNotContain("BtnGravar", page);
+        }
+
+        [Fact]
         public void AMembersOpenPurchasesAreQueried()
         {
             Assert.Contains("SqlException", site.PostBack("Loja/PagConveniado.aspx", "txtCodConv", "7", "ImageButton1.x", "1", "ImageButton1.y", "1"));

@@ -352,7 +352,7 @@ namespace WebConvenio.Adm
 
         protected void BtnSair_Click(object sender, EventArgs e)
         {
-            Response.Redirect("WebDefault.aspx");
+            Response.Redirect("~/Default.aspx");
         }
     }
 }

@@ -72,7 +72,7 @@ namespace WebConvenio.Telas
 
         protected void BtnSair_Click(object sender, EventArgs e)
         {
-            Response.Redirect("WebDefault.aspx");
+            Response.Redirect("~/Default.aspx");
         }
               
     }
