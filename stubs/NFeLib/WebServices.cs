@@ -129,9 +129,12 @@ namespace NFeLib.NFE.WebServices
         internal static XmlDocument Postar(ConfigWsUrls config, X509Certificate2 certificado, int timeout, XmlDocument conteudo)
         {
             if (string.IsNullOrEmpty(config?.Url)) throw new InvalidOperationException("Endereço do serviço " + config?.Servico + " não configurado.");
+            // The distribution service takes nfeDadosMsg inside nfeDistDFeInteresse; the 4.00 services take it in their own namespace.
+            var dist = config.Servico == TipoServico.DistribuicaoDFe;
             var envelope = "<soap12:Envelope xmlns:soap12=\"http://www.w3.org/2003/05/soap-envelope\"><soap12:Body>" +
-                "<nfeDadosMsg xmlns=\"http://www.portalfiscal.inf.br/nfe/wsdl/" + config.Servico + "4\">" + conteudo.DocumentElement.OuterXml +
-                "</nfeDadosMsg></soap12:Body></soap12:Envelope>";
+                (dist ? "<nfeDistDFeInteresse xmlns=\"http://www.portalfiscal.inf.br/nfe/wsdl/NFeDistribuicaoDFe\"><nfeDadosMsg>"
+                    : "<nfeDadosMsg xmlns=\"http://www.portalfiscal.inf.br/nfe/wsdl/" + config.Servico + "4\">") + conteudo.DocumentElement.OuterXml +
+                "</nfeDadosMsg>" + (dist ? "</nfeDistDFeInteresse>" : "") + "</soap12:Body></soap12:Envelope>";
             var req = (HttpWebRequest)WebRequest.Create(config.Url);
             req.Method = "POST";
             req.ContentType = "application/soap+xml; charset=utf-8";
@@ -141,10 +144,10 @@ namespace NFeLib.NFE.WebServices
             using (var s = req.GetRequestStream()) s.Write(corpo, 0, corpo.Length);
             var resposta = new XmlDocument();
             using (var r = req.GetResponse()) resposta.Load(r.GetResponseStream());
-            // The answer is the first element inside the SOAP body's result element.
+            // The answer is the first element in the NF-e namespace inside the SOAP body.
             var retorno = new XmlDocument();
             var corpoResposta = resposta.GetElementsByTagName("Body", "http://www.w3.org/2003/05/soap-envelope");
-            var no = corpoResposta.Count > 0 ? corpoResposta[0].FirstChild?.FirstChild : resposta.DocumentElement;
+            var no = corpoResposta.Count > 0 ? ((XmlElement)corpoResposta[0]).GetElementsByTagName("*", "http://www.portalfiscal.inf.br/nfe")[0] : resposta.DocumentElement;
             retorno.LoadXml(no?.OuterXml ?? resposta.OuterXml);
             return retorno;
         }

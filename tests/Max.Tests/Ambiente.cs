@@ -19,7 +19,7 @@ namespace Max.Tests
     public static class Ambiente
     {
         public const string Conexao = "Data Source=127.0.0.1,1;Initial Catalog=SoldarenNew;User ID=sa;Password=x;Connect Timeout=1";
-        public const string SefazUrl = "http://127.0.0.1:18121/ws/";
+        public static readonly string SefazUrl = "http://127.0.0.1:" + PortaLivre() + "/ws/";
         public static readonly string Pasta = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pasta-teste");
 
         static Ambiente()
@@ -35,6 +35,13 @@ namespace Max.Tests
             typeof(System.Collections.Specialized.NameObjectCollectionBase).GetProperty("IsReadOnly", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(ajustes, false);
             foreach (var servico in new[] { "DistribuicaoDFe", "RecepcaoEvento" })
                 ajustes["NFe.AN.2.55." + servico] = SefazUrl;
+        }
+
+        private static int PortaLivre()
+        {
+            var l = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            l.Start();
+            try { return ((System.Net.IPEndPoint)l.LocalEndpoint).Port; } finally { l.Stop(); }
         }
 
         /// <summary>The program formats and parses dates as dd/MM/yyyy: it runs in pt-BR.</summary>

@@ -8,7 +8,8 @@ namespace Max.Tests
 {
     /// <summary>
     /// Stand-in of the tax authority's SOAP services on 127.0.0.1: records each request and answers
-    /// with the XML that resposta gives for it, inside a SOAP 1.2 envelope.
+    /// with the XML that resposta gives for it, inside a SOAP 1.2 envelope in the shape of its service:
+    /// the distribution service's nfeDistDFeInteresseResponse/nfeDistDFeInteresseResult, else the 4.00 nfeResultMsg.
     /// </summary>
     public sealed class SefazLocal : IDisposable
     {
@@ -31,8 +32,11 @@ namespace Max.Tests
             ouvinte.BeginGetContext(Atender, ar.AsyncState);
             var pedido = new StreamReader(ctx.Request.InputStream).ReadToEnd();
             lock (Pedidos) Pedidos.Add(pedido);
-            var corpo = Encoding.UTF8.GetBytes("<soap12:Envelope xmlns:soap12=\"http://www.w3.org/2003/05/soap-envelope\"><soap12:Body><nfeResultMsg>" +
-                ((Func<string, string>)ar.AsyncState)(pedido) + "</nfeResultMsg></soap12:Body></soap12:Envelope>");
+            var ret = ((Func<string, string>)ar.AsyncState)(pedido);
+            var (abre, fecha) = ret.StartsWith("<retDistDFeInt")
+                ? ("<nfeDistDFeInteresseResponse xmlns=\"http://www.portalfiscal.inf.br/nfe/wsdl/NFeDistribuicaoDFe\"><nfeDistDFeInteresseResult>", "</nfeDistDFeInteresseResult></nfeDistDFeInteresseResponse>")
+                : ("<nfeResultMsg>", "</nfeResultMsg>");
+            var corpo = Encoding.UTF8.GetBytes("<soap12:Envelope xmlns:soap12=\"http://www.w3.org/2003/05/soap-envelope\"><soap12:Body>" + abre + ret + fecha + "</soap12:Body></soap12:Envelope>");
             ctx.Response.ContentType = "application/soap+xml; charset=utf-8";
             ctx.Response.OutputStream.Write(corpo, 0, corpo.Length);
             ctx.Response.Close();

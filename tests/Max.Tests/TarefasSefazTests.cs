@@ -61,6 +61,7 @@ namespace Max.Tests
 
                 Assert.Equal("", importar.GetErros);
                 Assert.Equal(2, sefaz.Pedidos.Count);
+                Assert.Contains("<nfeDistDFeInteresse xmlns=\"http://www.portalfiscal.inf.br/nfe/wsdl/NFeDistribuicaoDFe\"><nfeDadosMsg><distDFeInt", sefaz.Pedidos[0]);
                 Assert.Contains("<ultNSU>000000000000002</ultNSU>", sefaz.Pedidos[1]);
                 Assert.Equal(new[] { Chave1, Chave2 }, importar.ListaNFeDest.ConvertAll(n => n.chNFe));
                 Assert.Equal(10.50m, importar.ListaNFeDest[1].vNF);
