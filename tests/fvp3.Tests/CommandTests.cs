@@ -16,7 +16,7 @@ namespace fvp3.Tests
 {
     public class CommandTests
     {
-        private static string AllText(Control c)
+        internal static string AllText(Control c)
         {
             return c.Text + " " + string.Join(" ", c.Controls.Cast<Control>().Select(AllText));
         }

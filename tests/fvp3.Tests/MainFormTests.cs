@@ -61,6 +61,21 @@ namespace fvp3.Tests
             }
         }
 
+        [Fact]
+        public void UnknownFile_ShowsItsNameSizeAndTypeInTheTab()
+        {
+            UseDefaults();
+            using (var form = new MainForm())
+            {
+                Show(form);
+                form.DoOpenFile(RoutingTests.MakeFile(".zzz"));
+                var panel = Assert.IsType<UnknownFileForm>(CommandTests.View(form).ActiveDocument.Control).Controls.Find("FileInfoControl", true).Single();
+                Assert.True(panel.Visible);
+                string shown = CommandTests.AllText(panel);
+                foreach (string s in new[] { "sample.zzz", "21 bytes", "ZZZ" }) Assert.Contains(s, shown);
+            }
+        }
+
         [Theory]
         [InlineData(".txt", typeof(RegisterToViewForm))]
         [InlineData(".zzz", typeof(UnknownFileForm))]

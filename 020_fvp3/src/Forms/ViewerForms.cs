@@ -337,6 +337,12 @@ namespace fvp3.Forms
         }
     }
 
-    /// <summary>Files no viewer can show: only their information.</summary>
-    public class UnknownFileForm : FileViewerForm { }
+    /// <summary>Files no viewer can show: only their information, so the file-info panel is shown whatever the setting.</summary>
+    public class UnknownFileForm : FileViewerForm
+    {
+        public UnknownFileForm()
+        {
+            if (Globals.LocalSettings != null && !Globals.LocalSettings.ShowFileInfoPanel) ToggleFileInfoView();
+        }
+    }
 }
