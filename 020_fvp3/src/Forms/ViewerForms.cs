@@ -291,8 +291,8 @@ namespace fvp3.Forms
         }
     }
 
-    /// <summary>Project plans.</summary>
-    public class MsProjectForm : FileViewerForm { }
+    /// <summary>Project plans: no library here draws them, so only their information, as for unknown files.</summary>
+    public class MsProjectForm : UnknownFileForm { }
 
     /// <summary>Diagram stencils: one picture per master, drawn by the diagram library.</summary>
     public class VisioStencilsForm : FileViewerForm
