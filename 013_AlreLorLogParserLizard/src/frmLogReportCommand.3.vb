@@ -355,12 +355,12 @@ Partial Public Class frmLogReportCommand
         End Try
     End Sub
     ''' <summary>
-    ''' Commands are dispatched on the bar item's Name, so renaming an item in the designer silently
-    ''' disconnects its command. Nothing is awaited, so the handler runs synchronously.
+    ''' Commands are dispatched on the bar item's Tag, which holds each command's key.
+    ''' Nothing is awaited, so the handler runs synchronously.
     ''' </summary>
     Private Async Sub RibbonControl1_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles RibbonControl1.ItemClick
 
-        ExecuteCommand(e.Item.Name)
+        ExecuteCommand(CStr(e.Item.Tag))
 
     End Sub
     ''' <summary>

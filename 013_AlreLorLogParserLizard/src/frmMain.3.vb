@@ -227,7 +227,13 @@ Partial Public Class frmMain
     End Sub
 
     Private Async Sub RibbonControl1_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles RibbonControl1.ItemClick
-
+        Try
+            ' The command key is the item's Tag, or its Caption when the Tag is empty, as the Case
+            ' labels in ExecuteCommand expect.
+            Await WorkingIndicator.Current.Execute(Me, True, Sub() ExecuteCommand(If(String.IsNullOrEmpty(e.Item.Tag?.ToString()), e.Item.Caption, e.Item.Tag.ToString())), True)
+        Catch ex As Exception
+            GlobalAppProperties.ExceptionHandler.HandleAppException(ex)
+        End Try
     End Sub
 
 

@@ -1,5 +1,5 @@
 // Stand-in for DevExpress.XtraBars.Ribbon (ribbon, pages, groups, status bar, galleries, backstage view):
-// the ribbon is a plain MenuStrip with one menu per page whose entries raise the items' ItemClick.
+// the ribbon is a plain MenuStrip with one menu per page whose entries raise the items' ItemClick; galleries show as submenus.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -369,6 +369,7 @@ namespace DevExpress.XtraBars.Ribbon
         public OptionsMultiColumn OptionsMultiColumn { get; } = new OptionsMultiColumn();
         public event GalleryItemClickEventHandler GalleryItemClick { add { Gallery.ItemClick += value; } remove { Gallery.ItemClick -= value; } }
         public event GalleryItemEventHandler GalleryItemCheckedChanged { add { Gallery.ItemCheckedChanged += value; } remove { Gallery.ItemCheckedChanged -= value; } }
+        internal override void FillToolStrip(ToolStripItemCollection items) { Gallery.FillToolStrip(items); base.FillToolStrip(items); }
     }
 }
 
@@ -407,6 +408,23 @@ namespace DevExpress.XtraBars.Ribbon.Gallery
             return l;
         }
         public GalleryItem GetItemByValue(object value) { return GetAllItems().Find(i => Equals(i.Value, value)); }
+
+        /// <summary>Shows the visible items as menu items (a submenu per group when there are several) that raise ItemClick.</summary>
+        internal void FillToolStrip(ToolStripItemCollection items)
+        {
+            var groups = Groups.FindAll(g => g.Visible);
+            foreach (var g in groups)
+            {
+                var into = items;
+                if (groups.Count > 1) { var sub = new ToolStripMenuItem(g.Caption); items.Add(sub); into = sub.DropDownItems; }
+                foreach (var i in g.Items)
+                {
+                    if (!i.Visible) continue;
+                    var item = i;
+                    into.Add(new ToolStripMenuItem(i.Caption, i.Image, (s, e) => ItemClick?.Invoke(this, new GalleryItemClickEventArgs(this, item))) { Checked = i.Checked, Enabled = i.Enabled, ToolTipText = i.Hint });
+                }
+            }
+        }
         public void SetItemCheck(GalleryItem item, bool check)
         {
             if (check && (ItemCheckMode == ItemCheckMode.SingleCheck || ItemCheckMode == ItemCheckMode.SingleRadio))
@@ -427,5 +445,12 @@ namespace DevExpress.XtraBars
         public DevExpress.XtraBars.Ribbon.Gallery.InRibbonGallery Gallery { get; } = new DevExpress.XtraBars.Ribbon.Gallery.InRibbonGallery();
         public DevExpress.XtraBars.Ribbon.GalleryDropDown GalleryDropDown { get; set; }
         public event DevExpress.XtraBars.Ribbon.GalleryItemClickEventHandler GalleryItemClick { add { Gallery.ItemClick += value; } remove { Gallery.ItemClick -= value; } }
+        /// <summary>The gallery's items show as the menu item's submenu.</summary>
+        internal override ToolStripItem CreateToolStripItem(BarItemLink link)
+        {
+            var t = (ToolStripMenuItem)base.CreateToolStripItem(link);
+            FillOnOpening(t, Gallery.FillToolStrip);
+            return t;
+        }
     }
 }

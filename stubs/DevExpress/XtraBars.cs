@@ -103,6 +103,13 @@ namespace DevExpress.XtraBars
             shownIn.Add(t);
             return t;
         }
+
+        /// <summary>Gives a menu item a submenu that is filled anew each time it opens.</summary>
+        internal static void FillOnOpening(ToolStripMenuItem t, Action<ToolStripItemCollection> fill)
+        {
+            t.DropDownItems.Add(new ToolStripSeparator());
+            t.DropDownOpening += (s, e) => { t.DropDownItems.Clear(); fill(t.DropDownItems); };
+        }
     }
 
     public partial class BarButtonItem : BarItem
@@ -118,6 +125,13 @@ namespace DevExpress.XtraBars
         public bool Down { get { return down; } set { if (down == value) return; down = value; DownChanged?.Invoke(this, new ItemClickEventArgs(this, null)); } }
         public event ItemClickEventHandler DownChanged;
         protected override void OnClick(BarItemLink link) { if (ButtonStyle == BarButtonStyle.Check || ButtonStyle == BarButtonStyle.CheckDropDown) Down = !Down; }
+        /// <summary>A drop-down (popup menu or gallery) shows as the menu item's submenu.</summary>
+        internal override ToolStripItem CreateToolStripItem(BarItemLink link)
+        {
+            var t = (ToolStripMenuItem)base.CreateToolStripItem(link);
+            if (DropDownControl is PopupMenuBase p) FillOnOpening(t, p.FillToolStrip);
+            return t;
+        }
     }
 
     public partial class BarBaseButtonItem : BarButtonItem { }
@@ -191,8 +205,7 @@ namespace DevExpress.XtraBars
         internal override ToolStripItem CreateToolStripItem(BarItemLink link)
         {
             var t = (ToolStripMenuItem)base.CreateToolStripItem(link);
-            t.DropDownOpening += (s, e) => { Popup?.Invoke(this, EventArgs.Empty); t.DropDownItems.Clear(); ItemLinks.FillToolStrip(t.DropDownItems); };
-            t.DropDownItems.Add(new ToolStripSeparator());
+            FillOnOpening(t, items => { Popup?.Invoke(this, EventArgs.Empty); ItemLinks.FillToolStrip(items); });
             return t;
         }
     }
@@ -394,6 +407,7 @@ namespace DevExpress.XtraBars
         public BarItemLink AddItem(BarItem item) { return ItemLinks.Add(item); }
         public void AddItems(BarItem[] items) { foreach (var i in items) ItemLinks.Add(i); }
         public void HidePopup() { Visible = false; }
+        internal virtual void FillToolStrip(ToolStripItemCollection items) { ItemLinks.FillToolStrip(items); }
         /// <summary>Shows the links as a plain context menu at a screen point.</summary>
         public virtual void ShowPopup(Point screenPoint)
         {
@@ -401,7 +415,7 @@ namespace DevExpress.XtraBars
             BeforePopup?.Invoke(this, c);
             if (c.Cancel) return;
             var menu = new ContextMenuStrip();
-            ItemLinks.FillToolStrip(menu.Items);
+            FillToolStrip(menu.Items);
             menu.Closed += (s, e) => { Visible = false; CloseUp?.Invoke(this, EventArgs.Empty); };
             Visible = true;
             Popup?.Invoke(this, EventArgs.Empty);

@@ -6,7 +6,7 @@ Imports AlreLor.LogParserLizard.DataLayer
 Public Class JobsQuerySetTests
 
     Private Shared Sub Command(target As Form, name As String, Optional pick As Func(Of Form, DialogResult) = Nothing)
-        JobsSetup.RunAnswering(Sub() JobsSetup.Invoke(target, "ExecuteCommand", name), pick)
+        JobsSetup.RunAnswering(Sub() JobsSetup.ClickItem(target, name), pick)
     End Sub
 
     <Fact>

@@ -99,7 +99,7 @@ Public Class JobsQueryTests
     Public Sub RunWithParametersDialogRunsAndSavesAsChosen()
         Dim outDir = Path.Combine(JobsSetup.Root(), "rwp")
         RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 5 AS N", withResults:=
-            Sub(w) JobsSetup.RunAnswering(Sub() JobsSetup.Invoke(w, "ExecuteCommand", "Run With Parameters"),
+            Sub(w) JobsSetup.RunAnswering(Sub() JobsSetup.ClickItem(w, "Run With Parameters"),
                                           Function(d)
                                               If TypeOf d IsNot frmRunQueryParameters Then Return DialogResult.Cancel
                                               CType(JobsSetup.Field(d, "txtFolder"), Control).Text = outDir

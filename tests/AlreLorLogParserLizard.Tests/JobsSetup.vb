@@ -164,6 +164,11 @@ Friend Module JobsSetup
         Return Nothing
     End Function
 
+    ''' <summary>Clicks the window's ribbon item for a command (its Tag, or its Caption where the Tag is empty), as a user does.</summary>
+    Public Sub ClickItem(f As Form, cmd As String)
+        CType(Field(f, "RibbonControl1"), DevExpress.XtraBars.Ribbon.RibbonControl).Items.First(Function(i) If(String.IsNullOrEmpty(CStr(i.Tag)), i.Caption, CStr(i.Tag)) = cmd).PerformClick()
+    End Sub
+
     Public Function Invoke(target As Object, name As String, ParamArray args As Object()) As Object
         Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(target, args)
     End Function

@@ -16,7 +16,7 @@ Public Class JobsToolWindowTests
         Try
             For Each cmd In {"Options", "Constants", "Code Snippets", "Notes", "WYSIWYG Report Designer", "DashboardViewer", "RegEx Builder", "TextEditor", "Local Web Server"}
                 Dim before = Application.OpenForms.Cast(Of Form)().ToList()
-                main.BeginInvoke(Sub() JobsSetup.Invoke(main, "ExecuteCommand", cmd))
+                main.BeginInvoke(Sub() JobsSetup.ClickItem(main, cmd))
                 Dim f As Form
                 Do
                     f = JobsSetup.NewForm(before, cmd)
@@ -42,7 +42,7 @@ Public Class JobsToolWindowTests
             Sub(w)
                 For Each cmd In {"LIST_OF_COLUMNS", "Run With Parameters", "Open Pivot Grid", "TreeMap", "PrintGrid", "Dashboard Designer"}
                     Dim before = Application.OpenForms.Cast(Of Form)().ToList()
-                    w.BeginInvoke(Sub() JobsSetup.Invoke(w, "ExecuteCommand", cmd))
+                    w.BeginInvoke(Sub() JobsSetup.ClickItem(w, cmd))
                     Dim f = JobsSetup.NewForm(before, cmd)
                     opened.Add(f.GetType().Name)
                     ' The dashboard designer asks whether to keep its changes as it closes: answered No.
