@@ -177,7 +177,17 @@ namespace DevExpress.XtraLayout
     {
         LayoutControlGroup root;
         public void BeginInit() { }
-        public void EndInit() { }
+        public void EndInit() { SelectedTabsToFront(Root); }
+
+        /// <summary>A tabbed group's pages share one place: the selected page's controls are shown on top.</summary>
+        static void SelectedTabsToFront(LayoutControlGroup g)
+        {
+            foreach (var i in g.Items)
+            {
+                if (i is TabbedControlGroup tabs && tabs.SelectedTabPage != null) foreach (var s in tabs.SelectedTabPage.Items) (s as LayoutControlItem)?.Control?.BringToFront();
+                if (i is LayoutControlGroup sub) SelectedTabsToFront(sub);
+            }
+        }
         public LayoutControlGroup Root { get { return root ?? (root = new LayoutControlGroup { Name = "Root" }); } set { root = value; } }
         public List<BaseLayoutItem> HiddenItems { get; } = new List<BaseLayoutItem>();
         public object Images { get; set; }
