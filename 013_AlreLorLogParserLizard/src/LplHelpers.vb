@@ -524,18 +524,16 @@ Public Class LplHelpers
     End Sub
 
     ''' <summary>
-    ''' The walk clears the message on every descendant control. provider must not be Nothing.
+    ''' Clears every message the provider shows (callers pass their form and its own provider), not
+    ''' through SetError on each control: under Mono that adds the provider's icon window to the
+    ''' parent's controls, so a walk over them never ends, and fails for a TabControl's pages.
+    ''' provider must not be Nothing.
     ''' </summary>
     Public Shared Sub ClearAllErrors(ctrl As Control, provider As ErrorProvider)
         If ctrl Is Nothing Then
             Return
         End If
-        provider.SetError(ctrl, "")
-        If ctrl.Controls IsNot Nothing Then
-            For Each cChild As Control In ctrl.Controls
-                ClearAllErrors(cChild, provider)
-            Next
-        End If
+        provider.Clear()
     End Sub
 
     Public Shared Sub CloseForm(form As Form)

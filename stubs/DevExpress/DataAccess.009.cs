@@ -1,6 +1,7 @@
 // Stand-in for DevExpress.DataAccess (SQL data source, its connections, storage service and wizard UI):
-// the members 009 uses. The data source keeps its name and connection parameters and round-trips them
-// through XML; the connection wizard is not rebuilt and reports that the user cancelled.
+// the members 009 and 013 use. The data source keeps its name, connection parameters and SQL queries and
+// round-trips them through XML; in place of the wizards, one plain dialog asks for the connection's name and
+// connection string, or for the query's name and SQL (its Fill is in Misc.013.cs).
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -32,6 +33,12 @@ namespace DevExpress.DataAccess.Sql
         public DataConnectionParametersBase CreateDataConnectionParameters() { return ConnectionParameters; }
     }
     public partial class SqlQuery { public string Name { get; set; } }
+    /// <summary>A query given as SQL text.</summary>
+    public partial class CustomSqlQuery : SqlQuery
+    {
+        public CustomSqlQuery(string name, string sql) { Name = name; Sql = sql; }
+        public string Sql { get; set; }
+    }
 
     public partial class SqlDataSource : Component
     {
@@ -39,18 +46,21 @@ namespace DevExpress.DataAccess.Sql
         public SqlDataSource(string connectionName, DataConnectionParametersBase parameters) { ConnectionName = connectionName; Connection = new SqlDataConnection(connectionName, parameters); }
         public string Name { get; set; }
         public string ConnectionName { get; set; }
-        public SqlDataConnection Connection { get; private set; } = new SqlDataConnection();
+        public SqlDataConnection Connection { get; internal set; } = new SqlDataConnection();
         public List<SqlQuery> Queries { get; } = new List<SqlQuery>();
         public XElement SaveToXml()
         {
             var cs = (Connection.ConnectionParameters as CustomStringConnectionParameters)?.ConnectionString;
-            return new XElement("SqlDataSource", new XAttribute("Name", Name ?? ""), new XElement("Connection", new XAttribute("Name", ConnectionName ?? ""), new XAttribute("ConnectionString", cs ?? "")));
+            return new XElement("SqlDataSource", new XAttribute("Name", Name ?? ""), new XElement("Connection", new XAttribute("Name", ConnectionName ?? ""), new XAttribute("ConnectionString", cs ?? "")),
+                Queries.ConvertAll(q => new XElement("Query", new XAttribute("Name", q.Name ?? ""), (q as CustomSqlQuery)?.Sql)));
         }
         public void LoadFromXml(XElement element)
         {
+            foreach (var q in element.Elements("Query")) Queries.Add(new CustomSqlQuery((string)q.Attribute("Name"), q.Value));
             var c = element.Element("Connection");
             if (c == null) return;
-            Connection = new SqlDataConnection(ConnectionName ?? (string)c.Attribute("Name"), new CustomStringConnectionParameters((string)c.Attribute("ConnectionString")));
+            ConnectionName = ConnectionName ?? (string)c.Attribute("Name");
+            Connection = new SqlDataConnection(ConnectionName, new CustomStringConnectionParameters((string)c.Attribute("ConnectionString")));
         }
     }
 }
@@ -93,11 +103,54 @@ namespace DevExpress.DataAccess.UI.Sql
         public DevExpress.DataAccess.Wizard.Services.IConnectionStorageService ConnectionStorageService { get; set; }
         public DevExpress.DataAccess.Wizard.SensitiveInfoSavingBehavior DatabaseCredentialsSavingBehavior { get; set; }
     }
-    /// <summary>The connection and query wizards are not rebuilt: they return as if cancelled.</summary>
+    /// <summary>In place of the wizards: a plain dialog each; false when the user cancels it.</summary>
     public static partial class SqlDataSourceUIHelper
     {
-        public static bool ConfigureConnection(DevExpress.DataAccess.Sql.SqlDataSource dataSource, ConfigureConnectionContext context) { return false; }
-        public static bool AddQuery(DevExpress.DataAccess.Sql.SqlDataSource dataSource, EditQueryContext context) { return false; }
+        public static bool ConfigureConnection(DevExpress.DataAccess.Sql.SqlDataSource dataSource, ConfigureConnectionContext context)
+        {
+            var cs = (dataSource.Connection.ConnectionParameters as CustomStringConnectionParameters)?.ConnectionString;
+            var v = Ask(context.Owner, "Data Connection", "Name", dataSource.ConnectionName ?? "Connection", "ConnectionString", cs ?? "XpoProvider=SQLite;Data Source=");
+            if (v == null) return false;
+            dataSource.ConnectionName = v[0];
+            dataSource.Connection = new DevExpress.DataAccess.Sql.SqlDataConnection(v[0], new CustomStringConnectionParameters(v[1]));
+            return true;
+        }
+        public static bool AddQuery(DevExpress.DataAccess.Sql.SqlDataSource dataSource, EditQueryContext context)
+        {
+            var v = Ask(context.Owner, "Query", "Name", "Query", "Sql", "SELECT ");
+            if (v == null) return false;
+            dataSource.Queries.Add(new DevExpress.DataAccess.Sql.CustomSqlQuery(v[0], v[1]));
+            return true;
+        }
+
+        /// <summary>A dialog of labelled text boxes (name, text pairs); their texts on OK, else null.</summary>
+        static string[] Ask(IWin32Window owner, string title, params string[] fields)
+        {
+            using (var f = new Form { Text = title, Width = 640, Height = 300, StartPosition = owner == null ? FormStartPosition.CenterScreen : FormStartPosition.CenterParent, MinimizeBox = false, MaximizeBox = false })
+            {
+                var boxes = new List<TextBox>();
+                var table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 2 };
+                table.ColumnStyles.Add(new ColumnStyle(SizeType.AutoSize));
+                table.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 100));
+                for (int i = 0; i < fields.Length; i += 2)
+                {
+                    var last = i == fields.Length - 2;
+                    var box = new TextBox { Name = fields[i], Text = fields[i + 1], Dock = DockStyle.Fill, Multiline = last, AcceptsReturn = last, ScrollBars = last ? ScrollBars.Both : ScrollBars.None };
+                    table.RowStyles.Add(last ? new RowStyle(SizeType.Percent, 100) : new RowStyle(SizeType.AutoSize));
+                    table.Controls.Add(new Label { Text = fields[i], AutoSize = true, Anchor = AnchorStyles.Left });
+                    table.Controls.Add(box);
+                    boxes.Add(box);
+                }
+                var ok = new Button { Text = "OK", DialogResult = DialogResult.OK };
+                var buttons = new FlowLayoutPanel { Dock = DockStyle.Bottom, FlowDirection = FlowDirection.RightToLeft, Height = 36 };
+                buttons.Controls.Add(new Button { Text = "Cancel", DialogResult = DialogResult.Cancel });
+                buttons.Controls.Add(ok);
+                f.Controls.Add(table);
+                f.Controls.Add(buttons);
+                f.AcceptButton = ok;
+                return f.ShowDialog(owner) == DialogResult.OK ? boxes.ConvertAll(b => b.Text).ToArray() : null;
+            }
+        }
     }
 }
 

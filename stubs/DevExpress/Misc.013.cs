@@ -1,8 +1,12 @@
 // Stand-in additions used by 013: layout hit testing and focus, tooltip hints, chart cache, the chart
-// wizard/designer windows, SQL data source filling, repository-item options, dashboard viewer options
-// and the backup zip archive. Plain: no designer UI or renderer is rebuilt.
+// wizard/designer windows, SQL data source filling (through the ADO.NET provider that its connection string
+// names), the editor's popup menu, repository-item options, dashboard viewer options and the backup zip
+// archive. Plain: no designer UI or renderer is rebuilt.
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Data.Common;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
@@ -59,10 +63,59 @@ namespace DevExpress.XtraCharts.Designer
 
 namespace DevExpress.DataAccess.Sql
 {
-    public partial class SqlDataSource
+    /// <summary>Filled, the data source lists one table of rows per query, named as the query (as a DataSet does).</summary>
+    public partial class SqlDataSource : IListSource
     {
-        public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get; set; }
-        public void Fill() { }
+        readonly DataSet result = new DataSet();
+        public DevExpress.DataAccess.ConnectionParameters.DataConnectionParametersBase ConnectionParameters { get { return Connection.ConnectionParameters; } set { Connection.ConnectionParameters = value; } }
+
+        /// <summary>ADO.NET connection classes for the XpoProvider that a connection string names (SQL Server when it names none).</summary>
+        static readonly Dictionary<string, string> Providers = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
+        {
+            { "SQLite", "System.Data.SQLite.SQLiteConnection, System.Data.SQLite" },
+            { "MySql", "MySql.Data.MySqlClient.MySqlConnection, MySql.Data" },
+            { "MSSqlServer", typeof(System.Data.SqlClient.SqlConnection).AssemblyQualifiedName },
+        };
+
+        /// <summary>Runs each SQL query on the connection that the connection string names and keeps its rows.</summary>
+        public void Fill()
+        {
+            var cs = new DbConnectionStringBuilder { ConnectionString = (ConnectionParameters as DevExpress.DataAccess.ConnectionParameters.CustomStringConnectionParameters)?.ConnectionString };
+            var provider = cs.TryGetValue("XpoProvider", out var p) ? (string)p : "MSSqlServer";
+            cs.Remove("XpoProvider");
+            if (!Providers.TryGetValue(provider, out var typeName)) throw new NotSupportedException("Unknown XpoProvider: " + provider);
+            using (var con = (DbConnection)Activator.CreateInstance(Type.GetType(typeName, true)))
+            {
+                con.ConnectionString = cs.ConnectionString;
+                con.Open();
+                result.Tables.Clear();
+                foreach (var q in Queries)
+                    using (var cmd = con.CreateCommand())
+                    {
+                        cmd.CommandText = (q as CustomSqlQuery)?.Sql;
+                        using (var r = cmd.ExecuteReader()) result.Tables.Add(q.Name).Load(r);
+                    }
+            }
+        }
+        bool IListSource.ContainsListCollection { get { return true; } }
+        System.Collections.IList IListSource.GetList() { return ((IListSource)result).GetList(); }
+    }
+}
+
+namespace DevExpress.XtraBars
+{
+    public partial class BarManager
+    {
+        /// <summary>A right-click in the control shows the menu's items in place of the control's own menu.</summary>
+        public void SetPopupContextMenu(Control control, PopupMenuBase menu)
+        {
+            var strip = new ContextMenuStrip();
+            strip.Opening += (s, e) => { strip.Items.Clear(); menu.ItemLinks.FillToolStrip(strip.Items); e.Cancel = strip.Items.Count == 0; };
+            control.ContextMenuStrip = strip;
+            // Mono's text box shows a menu of its own in place of the strip: a blank one stands there, and the click shows the strip.
+            control.ContextMenu = new ContextMenu();
+            control.MouseUp += (s, e) => { if (e.Button == MouseButtons.Right) strip.Show(control, e.Location); };
+        }
     }
 }
 

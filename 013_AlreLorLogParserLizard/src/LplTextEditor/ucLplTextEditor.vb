@@ -36,6 +36,7 @@ Namespace Global.AlreLor.LplTextEditor.SyntaxEditor
 
         Public Sub New()
             Controls.Add(m_Editor)
+            m_BarManager.SetPopupContextMenu(m_Editor, m_Menu)
             m_InsertMenu = New BarSubItem(m_BarManager, "Insert") With {.Name = "Insert"}
             m_Menu.AddItem(m_InsertMenu)
             AddHandler m_Editor.TextChanged, Sub(s, e) RaiseEvent DocumentModifiedChanged(Me, e)
