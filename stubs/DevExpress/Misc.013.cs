@@ -110,7 +110,7 @@ namespace DevExpress.XtraBars
         public void SetPopupContextMenu(Control control, PopupMenuBase menu)
         {
             var strip = new ContextMenuStrip();
-            strip.Opening += (s, e) => { strip.Items.Clear(); menu.ItemLinks.FillToolStrip(strip.Items); e.Cancel = strip.Items.Count == 0; };
+            strip.Opening += (s, e) => { strip.Items.Clear(); menu.FillToolStrip(strip.Items); e.Cancel = strip.Items.Count == 0; };
             control.ContextMenuStrip = strip;
             // Mono's text box shows a menu of its own in place of the strip: a blank one stands there, and the click shows the strip.
             control.ContextMenu = new ContextMenu();

@@ -26,10 +26,10 @@ Public Class JobsWindowsTests
         Return CType(main.Invoke(Function() Application.OpenForms.Cast(Of Form)().Concat(main.MdiChildren).ToList()), List(Of Form))
     End Function
 
-    ''' <summary>Runs a main window command, answering its dialogs; returns the window it opened, if any.</summary>
+    ''' <summary>Clicks a main window command, answering its dialogs; returns the window it opened, if any.</summary>
     Private Shared Function RunMainCommand(main As frmMain, cmd As String, pick As Func(Of Form, DialogResult)) As Form
         Dim before = OpenWindows(main)
-        JobsSetup.RunAnswering(Sub() JobsSetup.Invoke(main, "ExecuteCommand", cmd), pick)
+        JobsSetup.RunAnswering(Sub() JobsSetup.ClickItem(main, cmd), pick)
         Return OpenWindows(main).FirstOrDefault(Function(o) Not before.Contains(o))
     End Function
 
@@ -65,14 +65,13 @@ Public Class JobsWindowsTests
         Dim saved = Path.Combine(JobsSetup.Root(), "wrong.lpldsqry")
         Dim main = JobsSetup.MainWindow()
         Dim wrong = $"XpoProvider=SQLite;Data Source={JobsSetup.Root()}/no/such.db;FailIfMissing=True"
-        ' The query is saved before it runs; the run's failure goes to the command's caller (the start word's Main reports it).
-        Dim err As Exception = Nothing
-        JobsSetup.RunAnswering(Sub() err = Record.Exception(Sub() JobsSetup.Invoke(main, "ExecuteCommand", "QueryDatabases")), DataSourceAnswer(wrong, "SELECT 1", saved))
-        Assert.Contains("unable to open database file", err.InnerException.Message)
-        Assert.True(File.Exists(saved))
-        JobsSetup.Dialogs.Clear()
-        Assert.Null(RunMainCommand(main, "OpenQueryFile", JobsSetup.FileAnswer(saved)))
-        Assert.Contains(JobsSetup.Dialogs, Function(d) d.Contains("unable to open database file"))
+        ' The query is saved before it runs; the run's failure is reported, and again when the saved file opens.
+        For Each run As Action In {Sub() RunMainCommand(main, "QueryDatabases", DataSourceAnswer(wrong, "SELECT 1", saved)), Sub() RunMainCommand(main, "OpenQueryFile", JobsSetup.FileAnswer(saved))}
+            JobsSetup.Dialogs.Clear()
+            run()
+            Assert.True(File.Exists(saved))
+            Assert.Contains(JobsSetup.Dialogs, Function(d) d.Contains("unable to open database file"))
+        Next
     End Sub
 
     ''' <summary>Shows a tool window (the main window's ribbon opens each: issue 8), makes the edit, presses OK and answers Yes to saving.</summary>
