@@ -75,10 +75,14 @@ Partial Public Class frmLogReportCommand
 				End If
 				grdReport.Dispose()
 				' The second collection reclaims the objects whose finalizers ran in between,
-				' which frees large result sets sooner.
-				GC.Collect()
-				GC.WaitForPendingFinalizers()
-				GC.Collect()
+				' which frees large result sets sooner. An application exit frees them anyway, and
+				' there the wait would never end: Mono's Application.Exit holds its list of forms,
+				' which the finalizer of a form needs.
+				If e.CloseReason <> CloseReason.ApplicationExitCall Then
+					GC.Collect()
+					GC.WaitForPendingFinalizers()
+					GC.Collect()
+				End If
 			Catch ex As Exception
 
 			End Try

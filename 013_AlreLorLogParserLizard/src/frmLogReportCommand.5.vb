@@ -49,6 +49,15 @@ Partial Public Class frmLogReportCommand
             End If
         Else
             m_RunQueryParameters = rp
+            ' Parameters with auto-run (the command line's or Run with Parameters') start the timer
+            ' once; its ticks run again with the parameters kept in the metadata. The setting is in
+            ' seconds and the timer uses milliseconds, for example 30 becomes 30000.
+            If rp IsNot Nothing AndAlso rp.AutoRun AndAlso Not tmrAutoRun.Enabled Then
+                m_AutoRunCounter = 1
+                tmrAutoRun.Interval = rp.AutoRunIntervalInSec * 1000
+                tmrAutoRun.Enabled = True
+                Query.MetaData.RunParameters = LplHelpers.DumpObject(rp)
+            End If
             ' Suppression is decided on every run and reset at the end of OnFinished.
             If rp IsNot Nothing AndAlso rp.CheckRunFlags(RunQueryParameters.RunQueryParametersFlags.SuppressMessageBoxes) Then
                 GlobalAppProperties.MessageBoxes.SuppressMessageBoxes = True 'suppress error messages
@@ -122,13 +131,6 @@ Partial Public Class frmLogReportCommand
                 ' The timer is stopped first, so a previously configured auto-run does not fire
                 ' while the new settings are applied.
                 tmrAutoRun.Enabled = False
-                If prms.AutoRun Then
-                    m_AutoRunCounter = 1
-                    ' The setting is in seconds and the timer uses milliseconds, for example 30
-                    ' becomes 30000.
-                    tmrAutoRun.Interval = prms.AutoRunIntervalInSec * 1000
-                    tmrAutoRun.Enabled = True
-                End If
 
                 Query.MetaData.RunParameters = LplHelpers.DumpObject(prms)
                 Query.SaveMetaData()

@@ -479,9 +479,9 @@ Partial Public Class frmLogReportCommand
             End If
             oDS.WriteXml(fname, IIf(bWriteSchema, XmlWriteMode.WriteSchema, XmlWriteMode.WriteSchema))
         ElseIf fname.ToLower.EndsWith(".dt.xml") Then
-            ' This branch casts Results.Data to DataTable, so the cast fails if the results are a
-            ' DataSet.
-            CType(Results.Data, DataTable).WriteXml(fname, IIf(bWriteSchema, XmlWriteMode.WriteSchema, XmlWriteMode.WriteSchema))
+            ' A DataSet's results (as SQLite gives) are written from their first table, as the csv is.
+            Dim oDT As DataTable = If(TypeOf Results.Data Is DataSet, CType(Results.Data, DataSet).Tables(0), CType(Results.Data, DataTable))
+            oDT.WriteXml(fname, IIf(bWriteSchema, XmlWriteMode.WriteSchema, XmlWriteMode.WriteSchema))
         ElseIf fname.ToLower.EndsWith(".csv") Then
             DataTableHelpers.DataTable2CSV(Results.Data, fname)
         Else

@@ -383,8 +383,8 @@ Partial Class frmLogReportCommand
         Dim strOutputfolder = If(rp.OutputFolder = "", MyAppSettings.OtherOptions.DefaultOutputFolder, rp.OutputFolder.Trim)
         strOutputfolder = strOutputfolder.ReplaceAll(IO.Path.GetInvalidPathChars, " ")
 
-        ' The date is added to the folder before the trailing backslash is appended, so it
-        ' extends the last folder name, not the path.
+        ' The date is added to the folder's text, so it extends the last folder name, not the
+        ' path.
         If rp.CheckRunFlags(RunQueryParameters.RunQueryParametersFlags.AppendDateTimeToFolderName) Then
             strOutputfolder += DateTime.Today.ToString(" yyyy-MM-dd")
         ElseIf rp.CheckRunFlags(RunQueryParameters.RunQueryParametersFlags.AppendDateToFolderName) Then
@@ -400,16 +400,14 @@ Partial Class frmLogReportCommand
             strFileName = DateTime.Now.ToString("yyyy-MM-dd ") + strFileName
         End If
 
-        ' The trailing backslash lets the folder and file name be joined by plain
-        ' concatenation, and a missing folder is created first.
-        If Not strOutputfolder.EndsWith("\") Then strOutputfolder += "\"
+        ' A missing folder is created first.
         If Not IO.Directory.Exists(strOutputfolder) Then CreateFolderRecursive(strOutputfolder)
 
         strOutputfolder = strOutputfolder.ReplaceAll(IO.Path.GetInvalidPathChars, " ")
         ' strFileName is now the full path without an extension. Each export adds its own
         ' suffix, so " Report.xlsx" from the view and ".xlsx" from the grid can both be chosen
         ' without overwriting each other.
-        strFileName = strOutputfolder + strFileName
+        strFileName = IO.Path.Combine(strOutputfolder, strFileName)
 
         ' Exports are skipped only when the grid has no rows and DontSaveEmptyReports is set.
         ' The close flags further down are honoured either way.

@@ -25,9 +25,9 @@ Public Class JobsCommandLineTests
         Assert.True(JobsSetup.WaitFor(Function() File.Exists(csv), answer:=False), "no output file")
         Assert.True(LocalWebServer.WebServer.Instance.IsActive, "web server not started")
         LocalWebServer.WebServer.Instance.StopServer()
-        ' CloseWindowOnFinish closes the query window; its offer to save the edited query is answered No.
+        ' The query window closes without an offer to save: opening and running a query edits nothing.
         Assert.True(JobsSetup.WaitFor(Function() main.IsDisposed OrElse Not CBool(main.Invoke(Function() main.MdiChildren.OfType(Of frmLogReportCommand)().Any(Function(w) w.Visible))), reply:=DialogResult.No), "query window stayed open")
-        Assert.Contains(JobsSetup.Dialogs, Function(d) d.Contains("Closing: Numbers"))
+        Assert.DoesNotContain(JobsSetup.Dialogs, Function(d) d.Contains("Closing: Numbers"))
         Dim lines = File.ReadAllLines(csv).Where(Function(l) l.Trim() <> "").Select(Function(l) l.Trim(""""c)).ToArray()
         Assert.Equal({"N", "1", "2", "3"}, lines)
         GlobalAppProperties.AppContext.CommandLine = New CommandLineArguments(New String() {})

@@ -39,7 +39,7 @@ Namespace Global.AlreLor.LplTextEditor.SyntaxEditor
             m_BarManager.SetPopupContextMenu(m_Editor, m_Menu)
             m_InsertMenu = New BarSubItem(m_BarManager, "Insert") With {.Name = "Insert"}
             m_Menu.AddItem(m_InsertMenu)
-            AddHandler m_Editor.TextChanged, Sub(s, e) RaiseEvent DocumentModifiedChanged(Me, e)
+            AddHandler m_Editor.TextChanged, Sub(s, e) If Not m_SettingText Then RaiseEvent DocumentModifiedChanged(Me, e)
             AddHandler m_Editor.KeyDown, AddressOf Editor_KeyDown
         End Sub
 
@@ -53,12 +53,17 @@ Namespace Global.AlreLor.LplTextEditor.SyntaxEditor
             End If
         End Sub
 
+        ' Text the window itself sets (a loaded query or file) is no edit of the document.
+        Private m_SettingText As Boolean
+
         Public Overrides Property Text As String
             Get
                 Return m_Editor.Text
             End Get
             Set(value As String)
+                m_SettingText = True
                 m_Editor.Text = value
+                m_SettingText = False
             End Set
         End Property
 
