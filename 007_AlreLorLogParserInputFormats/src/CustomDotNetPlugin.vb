@@ -57,7 +57,7 @@ Public Class CustomDotNetPlugin
     <ComponentModel.Description("Compile the source code on every run and show compile-time and runtime errors.")>
     Public Property DebugMode As Boolean = True
     <ComponentModel.Category("2. Advanced")>
-    Public Property Assemblies As String() = {"system.dll", "System.Core.dll", "system.xml.dll", "system.data.dll", "System.ServiceModel.dll", "System.xml.Linq.dll", "System.Data.Linq.dll"}
+    Public Property Assemblies As String() = {"system.dll", "System.Core.dll", "system.xml.dll", "system.data.dll", "System.ServiceModel.dll", "System.Xml.Linq.dll", "System.Data.Linq.dll"}
     <ComponentModel.Category("2. Advanced")>
     Public Property [Imports] As String() = {"System", "System.Xml", "System.Data", "System.Collections", "System.Collections.Generic", "System.Linq", "System.Data.Linq",
         "Microsoft.VisualBasic", "AlreLor", "AlreLor.LogParserLizard", "AlreLor.LogParser.InputFormats"}

@@ -316,7 +316,7 @@ Partial Public Class DashboardViewerEx
     Public Sub ExportDocument(Optional ByVal fname As String = "", Optional ByVal bShowFileDialog As Boolean = False)
         Dim bProvidedFname As Boolean = False
         If bShowFileDialog Then
-            If Environment.UserInteractive Then
+            If UserInteractive Then
 
                 Dim RetVal As String = ServiceProviders.Instance.GetProvider(Of Services.UI.ICommonDialogsService).ShowSaveFile(fname, "Portable Document Format (*.pdf)|*.pdf|Jpeg Image (*.jpg)|*.jpg|All files (*.*)|*.*", Nothing, 0)
 
@@ -362,7 +362,7 @@ Partial Public Class DashboardViewerEx
     Public Sub ExportImage(Optional ByVal fname As String = "", Optional ByVal bShowFileDialog As Boolean = False)
 
         If bShowFileDialog Then
-            If Environment.UserInteractive Then
+            If UserInteractive Then
                 Dim RetVal As String = ServiceProviders.Instance.GetProvider(Of Services.UI.ICommonDialogsService).ShowSaveFile(fname, "JPEG pictures (*.jpg)|*.jpg|WMF vector image (*.wmf)|*.wmf|EMF vector image (*.emf)|*.emf", My.Computer.FileSystem.SpecialDirectories.MyPictures, 0)
                 If Not (RetVal Is Nothing) Then
                     fname = RetVal

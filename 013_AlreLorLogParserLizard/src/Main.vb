@@ -17,6 +17,9 @@ Imports AlreLor.ApplicationBuildingBlocksCS
 
 Module Main
 
+    ''' <summary>Environment.UserInteractive, which Mono always answers False; a Windows Forms program there runs on a display.</summary>
+    Friend ReadOnly Property UserInteractive As Boolean = Environment.UserInteractive OrElse Type.GetType("Mono.Runtime") IsNot Nothing
+
     Private Sub OnApplicationExit(ByVal sender As Object, ByVal e As EventArgs)
         Try
             GlobalAppProperties.Logger.Info("Application exit.", Nothing)
@@ -105,9 +108,8 @@ Module Main
 
             If GlobalAppProperties.AppContext.Extensions.DateFirstRun.IsFirstRunLatestVersion Then
                 Dim frmAbout = New frmAbout
-                ' When the process is not interactive, every dialog here is skipped. An
-                ' unregistered copy past its trial then has no way to register and stops below.
-                If Environment.UserInteractive Then frmAbout.ShowDialog()
+                ' When the process is not interactive, every dialog here is skipped.
+                If UserInteractive Then frmAbout.ShowDialog()
             End If
 
             If Not GlobalAppProperties.LicenseHelpers.IsRegisteredProduct Then
@@ -122,10 +124,10 @@ Module Main
                         ' The forms service is registered only later in RunMainForm, so the owner
                         ' may still be Nothing here.
                         frmRegisterProduct.Owner = GlobalAppProperties.AppForms?.AppMainForm
-                        If Environment.UserInteractive Then frmRegisterProduct.ShowDialog()
+                        If UserInteractive Then frmRegisterProduct.ShowDialog()
                     Else
                         Dim frmAbout = New frmAbout
-                        If Environment.UserInteractive Then frmAbout.ShowDialog()
+                        If UserInteractive Then frmAbout.ShowDialog()
                     End If
 
                     ' Registration is checked again after the dialogs. Only a licence entered in

@@ -86,34 +86,14 @@ Public Class SQLiteDataSource
 
                     _cnn.CreateModule(defaultModules)
 
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_completion_init")
-
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_xml_init") 'enables xml support
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_json_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_re_init")
-
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_regexp_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_csv_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_decimal_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_eval_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_exec_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_explain_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_fileio_init") 'enables file read/write - for instance reading file contents into data.
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_ieee_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_nextchar_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_ora_init")
-
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_percentile_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_prefixes_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_series_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_spellfix_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_stats_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_text_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_totype_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_uuid_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_zipfile_init") 'enables zip/unzip functions
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_crypto_init")
-                    _cnn.LoadExtension("SQLite.Interop.dll", "sqlite3_fts5_init")
+                    ' By its full path beside the assembly: a bare name makes the Linux loader look for "SQLite.Interop.dll.so".
+                    ' Only the extensions the shipped native library exports.
+                    Dim interop = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SQLite.Interop.dll")
+                    _cnn.LoadExtension(interop, "sqlite3_regexp_init")
+                    _cnn.LoadExtension(interop, "sqlite3_percentile_init")
+                    _cnn.LoadExtension(interop, "sqlite3_totype_init")
+                    _cnn.LoadExtension(interop, "sqlite3_zipfile_init") 'enables zip/unzip functions
+                    _cnn.LoadExtension(interop, "sqlite3_fts5_init")
 
                 Catch ex As Exception
 

@@ -53,7 +53,7 @@ namespace AlreLor.Utilities
 
         public static string ReplaceNonAlphaNumericChars(string text, string replacement)
         {
-            return text == null ? null : Regex.Replace(text, "[^a-zA-Z0-9]", replacement ?? "");
+            return text == null ? null : Regex.Replace(text, "[^a-zA-Z0-9 -]", replacement ?? "");
         }
 
         /// <summary>Replaces each match of pattern whose group 1 is a key of values by that value; other matches stay.</summary>
