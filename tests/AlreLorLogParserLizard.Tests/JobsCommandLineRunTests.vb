@@ -17,7 +17,7 @@ Public Class JobsCommandLineRunTests
     Private m_Program As Process
 
     Public Sub New()
-        My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "User's Personal Data Folder", "Log Parser Lizard"), Path.Combine(m_Home, "Log Parser Lizard"))
+        JobsSetup.FreshUser(m_Home)
         Dim csv = Path.Combine(m_Home, "prices.csv")
         File.WriteAllLines(csv, {"Fruit,Price", "apple,3", "pear,5", "plum,2"})
         ' Saved as the query window saves a .lplquery file. The window's SQLite database lives on between its runs.

@@ -164,14 +164,20 @@ Friend Module JobsSetup
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' A fresh user's home for a program started in a process of its own: the starting files copied, as the program
+    ''' offers on a first start, and this version's first run recorded now (the first-run About box seen, the trial on).
+    ''' </summary>
+    Public Sub FreshUser(home As String)
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "User's Personal Data Folder", "Log Parser Lizard"), Path.Combine(home, "Log Parser Lizard"))
+        Dim ctx As New MyAppContext()
+        Call New AlreLor.Services.RunningApplication.ConfigurationManagerService(ctx.ApplicationName, Path.Combine(home, ".local", "share", "AlreLor", ctx.ApplicationName & ".config")).SetConfig("DFR_" & ctx.ApplicationVersionShort, Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), True)
+    End Sub
+
     ''' <summary>Clicks the window's ribbon item for a command (its Tag, or its Caption where the Tag is empty), as a user does.</summary>
     Public Sub ClickItem(f As Form, cmd As String)
         CType(Field(f, "RibbonControl1"), DevExpress.XtraBars.Ribbon.RibbonControl).Items.First(Function(i) If(String.IsNullOrEmpty(CStr(i.Tag)), i.Caption, CStr(i.Tag)) = cmd).PerformClick()
     End Sub
-
-    Public Function Invoke(target As Object, name As String, ParamArray args As Object()) As Object
-        Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).Invoke(target, args)
-    End Function
 
     ''' <summary>Texts of the modal dialogs answered (OK/Cancel) while waiting.</summary>
     Public ReadOnly Dialogs As New List(Of String)

@@ -2,7 +2,7 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Issue 7: each single-word start opens its window. Main reads the word from the process's own command line, so the
-''' program runs as a process of its own on the tests' display, for a fresh user (trial from its first run);
+''' program runs as a process of its own on the tests' display, for a fresh user (JobsSetup.FreshUser);
 ''' the new top-level window's title is read from the X server (xwininfo) and the process is then ended.
 ''' </summary>
 Public Class StartWordTests
@@ -23,9 +23,8 @@ Public Class StartWordTests
     <InlineData("regexbuilder", "Regular expression builder")>
     <InlineData("notes", "Notes")>
     Public Sub SingleWordStartOpensItsWindow(word As String, title As String)
-        ' A fresh user: the starting files copied into its documents folder, as the program offers on a first start.
         Dim home = Path.Combine(Path.GetTempPath(), "lplw_" & Guid.NewGuid().ToString("N"))
-        My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "User's Personal Data Folder", "Log Parser Lizard"), Path.Combine(home, "Log Parser Lizard"))
+        JobsSetup.FreshUser(home)
         Dim start As New ProcessStartInfo("mono", "LogParserLizard.exe " & word) With {.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False}
         start.EnvironmentVariables("HOME") = home
         start.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(home, ".local", "share")
