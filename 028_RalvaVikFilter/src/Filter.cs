@@ -207,9 +207,8 @@ namespace RalvaVik.Filter
 
                 foreach (string filterName in filterNames)
                 {
-                    // When some filter is set, a key set to "null" is still inspected, so its
-                    // parse result decides whether an error is reported.
-                    if (parameters.ContainsKey(filterName))
+                    // A blank value or "null" is an unset filter, as Create reads it: nothing to inspect.
+                    if (parameters.ContainsKey(filterName) && !string.IsNullOrWhiteSpace(parameters[filterName]) && parameters[filterName] != "null")
                     {
                         ExpressionReaderNode filterNode = null;
 

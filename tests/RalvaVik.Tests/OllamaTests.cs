@@ -46,6 +46,7 @@ namespace RalvaVik.Tests
             {
                 var run = Run(Job("RalvaVik.Ollama.ActionAgent, RalvaVikOllama", new JArray(
                         Setting("DropDown", "OllamaHostUrl", chat.Url), Setting("DropDown", "OllamaModel", "Model"),
+                        Setting("DropDown", "OllamaUsername", "u"), Setting("DropDown", "OllamaPassword", "p"),
                         Setting("DropDown", "SystemPrompt", "s"), Setting("DropDown", "UserPrompt", "u"), Setting("DropDown", "Temperature", "Heat")),
                     "Model:String,Heat:Double", new[] { new object[] { new { Model = "m1", Heat = 7.5 } } }));
 
@@ -62,6 +63,7 @@ namespace RalvaVik.Tests
                 var (output, errors) = RunHost(Job("RalvaVik.Ollama.ActionAgentPython, RalvaVikOllama", new JArray(
                         Setting("CheckBox", "UseEnvironmentVariables", true), Setting("DropDown", "Accelerator", "Cpu"),
                         Setting("DropDown", "OllamaHostUrl", chat.Url), Setting("DropDown", "OllamaModel", "llama3"),
+                        Upload("JsonStructureFile", "chat.json", "{\"messages\": {\"system\": {\"content\": \"\"}, \"user\": {\"content\": \"\"}}}"),
                         Setting("Grid", "InputGrid", "[{'Name': 'messages.system.content', 'Mapping': 'Sys'}, {'Name': 'messages.user.content', 'Mapping': 'Question'}]")),
                     "Sys:String,Question:String", new[] { new[] { new { Sys = "Be brief", Question = "It's 'quoted'?" } } }));
 
