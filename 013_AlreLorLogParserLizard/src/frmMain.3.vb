@@ -345,6 +345,11 @@ Partial Public Class frmMain
                 If bCheckedForUpdates And Debugger.IsAttached OrElse MyAppSettings.IsActivated = False Then
                     Dim formActivation As New frmActivationWizard
                     If formActivation.ShowDialog() <> DialogResult.OK Then
+                        ' An exit asked for while the wizard was open (a command-line run that closes the
+                        ' application on finish) has already closed this window. On Windows its quit
+                        ' message ends the program; Mono addresses it to the closed wizard and drops it,
+                        ' so the program ends here.
+                        If IsDisposed Then Environment.Exit(0)
                         GlobalProperties.MessageBoxes.ShowWarning("Failed to activate the license. Please activate the product to continue using it.", "")
                         Close()
                         Application.Exit()

@@ -1,4 +1,3 @@
-Imports System.Text.RegularExpressions
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
@@ -66,14 +65,12 @@ Public Class JobsCommandLineRunTests
     End Sub
 
     <Fact>
-    Public Sub CloseApplicationOnFinishClosesWindowsWithoutOfferToSave()
-        Dim before = Windows()
-        Dim titles = Function() Windows().Except(before).Select(Function(w) w.Split({" "c}, 2)(1))
+    Public Sub CloseApplicationOnFinishEndsProgramWithoutOfferToSave()
         Run("-SaveToCSV:true -CloseApplicationOnFinish:true")
         Assert.True(JobsSetup.WaitFor(Function() Lines(Path.Combine(m_Out, "fruit.csv")).Length = 4, answer:=False), "no output file")
-        ' Nothing was edited, so the query window closes without asking; the main window goes with it.
-        Assert.True(JobsSetup.WaitFor(Function() Not titles().Contains("Log Parser Lizard"), 30, answer:=False), "main window stayed open")
-        Assert.DoesNotContain("Confirm", titles())
+        ' Nothing was edited, so the query window closes without asking, and the program ends while the wizard waits.
+        Assert.True(m_Program.WaitForExit(30000), "the program did not end")
+        Assert.Equal(0, m_Program.ExitCode)
     End Sub
 
     <Fact>
@@ -92,13 +89,6 @@ Public Class JobsCommandLineRunTests
                              End Sub)
         Assert.Equal({"plum,2", "apple,3", "pear,5"}, shown.Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & "," & r(1).ToString()))
     End Sub
-
-    ''' <summary>The display's top-level windows as "id title".</summary>
-    Private Shared Function Windows() As String()
-        Using x = Process.Start(New ProcessStartInfo("xwininfo", "-root -children") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Return Regex.Matches(x.StandardOutput.ReadToEnd(), "^\s*(0x[0-9a-f]+) ""(.*)"":", RegexOptions.Multiline).Cast(Of Match)().Select(Function(m) m.Groups(1).Value & " " & m.Groups(2).Value).ToArray()
-        End Using
-    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If m_Program IsNot Nothing AndAlso Not m_Program.HasExited Then m_Program.Kill()
