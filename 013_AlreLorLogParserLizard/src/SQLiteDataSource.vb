@@ -60,6 +60,8 @@ Public Class SQLiteDataSource
     Private Shared AfterSucesfullConnectionOpen As Action(Of SQLiteConnection)
     Shared Sub New()
         AddHandler SQLiteConnection.Changed, Sub(s, e) If e.EventType = SQLiteConnectionEventType.Opened Then AfterSucesfullConnectionOpen?.Invoke(CType(s, SQLiteConnection))
+        ' The kept connections close before the process ends: left to the runtime's clean-up, they crash it now and then.
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() Array.ForEach(m_DbConnections.Values.ToArray(), Sub(c) c.Dispose())
     End Sub
 
 #End Region
