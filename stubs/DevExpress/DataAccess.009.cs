@@ -32,12 +32,11 @@ namespace DevExpress.DataAccess.Sql
         public DataConnectionParametersBase ConnectionParameters { get; set; }
         public DataConnectionParametersBase CreateDataConnectionParameters() { return ConnectionParameters; }
     }
-    public partial class SqlQuery { public string Name { get; set; } }
-    /// <summary>A query given as SQL text.</summary>
-    public partial class CustomSqlQuery : SqlQuery
+    public partial class SqlQuery
     {
-        public CustomSqlQuery(string name, string sql) { Name = name; Sql = sql; }
-        public string Sql { get; set; }
+        public string Name { get; set; }
+        /// <summary>The query's SQL text, as the stand-in's query dialog takes it.</summary>
+        internal string Sql { get; set; }
     }
 
     public partial class SqlDataSource : Component
@@ -52,11 +51,11 @@ namespace DevExpress.DataAccess.Sql
         {
             var cs = (Connection.ConnectionParameters as CustomStringConnectionParameters)?.ConnectionString;
             return new XElement("SqlDataSource", new XAttribute("Name", Name ?? ""), new XElement("Connection", new XAttribute("Name", ConnectionName ?? ""), new XAttribute("ConnectionString", cs ?? "")),
-                Queries.ConvertAll(q => new XElement("Query", new XAttribute("Name", q.Name ?? ""), (q as CustomSqlQuery)?.Sql)));
+                Queries.ConvertAll(q => new XElement("Query", new XAttribute("Name", q.Name ?? ""), q.Sql)));
         }
         public void LoadFromXml(XElement element)
         {
-            foreach (var q in element.Elements("Query")) Queries.Add(new CustomSqlQuery((string)q.Attribute("Name"), q.Value));
+            foreach (var q in element.Elements("Query")) Queries.Add(new SqlQuery { Name = (string)q.Attribute("Name"), Sql = q.Value });
             var c = element.Element("Connection");
             if (c == null) return;
             ConnectionName = ConnectionName ?? (string)c.Attribute("Name");
@@ -119,7 +118,7 @@ namespace DevExpress.DataAccess.UI.Sql
         {
             var v = Ask(context.Owner, "Query", "Name", "Query", "Sql", "SELECT ");
             if (v == null) return false;
-            dataSource.Queries.Add(new DevExpress.DataAccess.Sql.CustomSqlQuery(v[0], v[1]));
+            dataSource.Queries.Add(new DevExpress.DataAccess.Sql.SqlQuery { Name = v[0], Sql = v[1] });
             return true;
         }
 

@@ -92,7 +92,7 @@ namespace DevExpress.DataAccess.Sql
                 foreach (var q in Queries)
                     using (var cmd = con.CreateCommand())
                     {
-                        cmd.CommandText = (q as CustomSqlQuery)?.Sql;
+                        cmd.CommandText = q.Sql;
                         using (var r = cmd.ExecuteReader()) result.Tables.Add(q.Name).Load(r);
                     }
             }
