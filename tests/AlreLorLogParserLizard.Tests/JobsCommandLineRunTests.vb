@@ -29,7 +29,11 @@ Public Class JobsCommandLineRunTests
     End Sub
 
     Private Sub Run(switches As String)
-        Dim start As New ProcessStartInfo("mono", $"LogParserLizard.exe -file:{m_Query} -run:true -outdir:{m_Out} -outfname:fruit {switches}") With {.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False}
+        Start($"-file:{m_Query} -run:true -outdir:{m_Out} -outfname:fruit {switches}")
+    End Sub
+
+    Private Sub Start(arguments As String)
+        Dim start As New ProcessStartInfo("mono", "LogParserLizard.exe " & arguments) With {.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory, .UseShellExecute = False}
         start.EnvironmentVariables("HOME") = m_Home
         start.EnvironmentVariables("XDG_DATA_HOME") = Path.Combine(m_Home, ".local", "share")
         m_Program = Process.Start(start)
@@ -88,6 +92,29 @@ Public Class JobsCommandLineRunTests
                                  view.Close()
                              End Sub)
         Assert.Equal({"plum,2", "apple,3", "pear,5"}, shown.Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & "," & r(1).ToString()))
+    End Sub
+
+    ''' <summary>Issue 32: the command line that Run with Parameters copies for a saved query of the sample set runs it.</summary>
+    <Fact>
+    Public Sub RunWithParametersCommandLineRunsSavedQuery()
+        Dim copies = Directory.CreateDirectory(Path.Combine(m_Home, "copies")).FullName
+        JobsSetup.Root()
+        Dim w = JobsSetup.ShowOnUi(Function() New frmRunQueryParameters With {
+            .SelectedIDs = New List(Of Guid) From {New Guid("7b1d4f54-3a7c-4e2b-8b64-1e3d9f1f2b02")},
+            .Parameters = New RunQueryParameters With {.Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV, .OutputFolder = m_Out, .OutputFileName = "squares", .RunThisCommandAfterEachFileIsCreated = $"cp {{0}} {copies}"}})
+        Dim line As String = Nothing
+        JobsSetup.RunAnswering(Sub() CType(JobsSetup.Field(w, "btnCopyCommandLine"), IButtonControl).PerformClick(),
+                               Function(d)
+                                   line = Clipboard.GetText()
+                                   Return DialogResult.OK
+                               End Function)
+        JobsSetup.CloseForm(w)
+        Assert.EndsWith(" --SaveToCSV --run", line)
+        ' The line names the program that shows it (here the test host); the program's start is LogParserLizard.exe.
+        Start(line.Substring(line.IndexOf(""" ", 1) + 2))
+        Dim squares = {"Number,Square"}.Concat(Enumerable.Range(1, 10).Select(Function(x) $"{x},{x * x}"))
+        Assert.True(JobsSetup.WaitFor(Function() Lines(Path.Combine(copies, "squares.csv")).SequenceEqual(squares), answer:=False), "no copy")
+        Assert.Equal(squares, Lines(Path.Combine(m_Out, "squares.csv")))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

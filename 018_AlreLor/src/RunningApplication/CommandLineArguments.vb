@@ -3,12 +3,12 @@ Imports System.Text.RegularExpressions
 
 Namespace RunningApplication
     ''' <summary>
-    ''' Arguments of the form -name:value, -name=value or /name:value. A quoted value may hold spaces,
+    ''' Arguments of the form -name:value, -name=value, --name=value or /name:value. A quoted value may hold spaces,
     ''' with "" standing for one quote; a name with no value reads "true". Names are matched ignoring
     ''' case, and the first occurrence wins.
     ''' </summary>
     Public Class CommandLineArguments
-        Private Shared ReadOnly ArgPattern As New Regex("(?:^|\s)[-/](?<key>[^\s:=""]+)(?:[:=](?:""(?<qval>(?:[^""]|"""")*)""|(?<val>\S*)))?", RegexOptions.Compiled)
+        Private Shared ReadOnly ArgPattern As New Regex("(?:^|\s)(?:--|[-/])(?<key>[^\s:=""]+)(?:[:=](?:""(?<qval>(?:[^""]|"""")*)""|(?<val>\S*)))?", RegexOptions.Compiled)
 
         Public ReadOnly Property Arguments As New List(Of KeyValuePair(Of String, String))
 
@@ -31,11 +31,12 @@ Namespace RunningApplication
             If args Is Nothing Then Return
             For Each arg In args
                 If arg.StartsWith("-") OrElse arg.StartsWith("/") Then
+                    Dim start = If(arg.StartsWith("--"), 2, 1)
                     Dim sep = arg.IndexOfAny({":"c, "="c})
-                    If sep > 1 Then
-                        Arguments.Add(New KeyValuePair(Of String, String)(arg.Substring(1, sep - 1), arg.Substring(sep + 1)))
+                    If sep > start Then
+                        Arguments.Add(New KeyValuePair(Of String, String)(arg.Substring(start, sep - start), arg.Substring(sep + 1)))
                     Else
-                        Arguments.Add(New KeyValuePair(Of String, String)(arg.Substring(1), "true"))
+                        Arguments.Add(New KeyValuePair(Of String, String)(arg.Substring(start), "true"))
                     End If
                 Else
                     Arguments.Add(New KeyValuePair(Of String, String)("", arg))
