@@ -108,7 +108,8 @@ namespace DevExpress.DataAccess.UI.Sql
         public static bool ConfigureConnection(DevExpress.DataAccess.Sql.SqlDataSource dataSource, ConfigureConnectionContext context)
         {
             var cs = (dataSource.Connection.ConnectionParameters as CustomStringConnectionParameters)?.ConnectionString;
-            var v = Ask(context.Owner, "Data Connection", "Name", dataSource.ConnectionName ?? "Connection", "ConnectionString", cs ?? "XpoProvider=SQLite;Data Source=");
+            // As the wizard's connection page: the connection opens (a Fill with no query) before the dialog closes.
+            var v = Ask(context.Owner, "Data Connection", t => new DevExpress.DataAccess.Sql.SqlDataSource(t[0], new CustomStringConnectionParameters(t[1])).Fill(), "Name", dataSource.ConnectionName ?? "Connection", "ConnectionString", cs ?? "XpoProvider=SQLite;Data Source=");
             if (v == null) return false;
             dataSource.ConnectionName = v[0];
             dataSource.Connection = new DevExpress.DataAccess.Sql.SqlDataConnection(v[0], new CustomStringConnectionParameters(v[1]));
@@ -116,14 +117,14 @@ namespace DevExpress.DataAccess.UI.Sql
         }
         public static bool AddQuery(DevExpress.DataAccess.Sql.SqlDataSource dataSource, EditQueryContext context)
         {
-            var v = Ask(context.Owner, "Query", "Name", "Query", "Sql", "SELECT ");
+            var v = Ask(context.Owner, "Query", null, "Name", "Query", "Sql", "SELECT ");
             if (v == null) return false;
             dataSource.Queries.Add(new DevExpress.DataAccess.Sql.SqlQuery { Name = v[0], Sql = v[1] });
             return true;
         }
 
-        /// <summary>A dialog of labelled text boxes (name, text pairs); their texts on OK, else null.</summary>
-        static string[] Ask(IWin32Window owner, string title, params string[] fields)
+        /// <summary>A dialog of labelled text boxes (name, text pairs); their texts on OK, else null. What check throws on OK is shown and the dialog stays open.</summary>
+        static string[] Ask(IWin32Window owner, string title, Action<string[]> check, params string[] fields)
         {
             using (var f = new Form { Text = title, Width = 640, Height = 300, StartPosition = owner == null ? FormStartPosition.CenterScreen : FormStartPosition.CenterParent, MinimizeBox = false, MaximizeBox = false })
             {
@@ -147,6 +148,17 @@ namespace DevExpress.DataAccess.UI.Sql
                 f.Controls.Add(table);
                 f.Controls.Add(buttons);
                 f.AcceptButton = ok;
+                f.FormClosing += (s, e) =>
+                {
+                    if (check == null || f.DialogResult != DialogResult.OK) return;
+                    try { check(boxes.ConvertAll(b => b.Text).ToArray()); }
+                    catch (Exception ex)
+                    {
+                        DevExpress.XtraEditors.XtraMessageBox.Show(new DevExpress.XtraEditors.XtraMessageBoxArgs(f, ex.Message, title) { Icon = System.Drawing.SystemIcons.Error });
+                        e.Cancel = true;
+                        f.DialogResult = DialogResult.None;
+                    }
+                };
                 return f.ShowDialog(owner) == DialogResult.OK ? boxes.ConvertAll(b => b.Text).ToArray() : null;
             }
         }
