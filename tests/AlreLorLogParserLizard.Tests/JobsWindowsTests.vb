@@ -64,9 +64,17 @@ Public Class JobsWindowsTests
     Public Sub WrongConnectionStringIsReportedWhenTheSavedQueryOpens()
         Dim saved = Path.Combine(JobsSetup.Root(), "wrong.lpldsqry")
         Dim main = JobsSetup.MainWindow()
-        Dim wrong = $"XpoProvider=SQLite;Data Source={JobsSetup.Root()}/no/such.db;FailIfMissing=True"
-        ' The query is saved before it runs; the run's failure is reported, and again when the saved file opens.
-        For Each run As Action In {Sub() RunMainCommand(main, "QueryDatabases", DataSourceAnswer(wrong, "SELECT 1", saved)), Sub() RunMainCommand(main, "OpenQueryFile", JobsSetup.FileAnswer(saved))}
+        Dim db = Path.Combine(JobsSetup.Root(), "gone.db")
+        SQLiteConnection.CreateFile(db)
+        Dim wrong = $"XpoProvider=SQLite;Data Source={db};FailIfMissing=True"
+        ' The connection opens in its dialog and the database is gone once the query is saved, before it runs: the run's
+        ' failure is reported, and again when the saved file opens.
+        Dim answer = DataSourceAnswer(wrong, "SELECT 1", saved)
+        Dim gone = Function(d As Form)
+                       If d.GetType().Name = "DialogForm" Then File.Delete(db)
+                       Return answer(d)
+                   End Function
+        For Each run As Action In {Sub() RunMainCommand(main, "QueryDatabases", gone), Sub() RunMainCommand(main, "OpenQueryFile", JobsSetup.FileAnswer(saved))}
             JobsSetup.Dialogs.Clear()
             run()
             Assert.True(File.Exists(saved))
