@@ -69,6 +69,7 @@ namespace DevExpress.XtraEditors
         public TextEdit()
         {
             MaskBox = Host(CreateTextBox());
+            Properties.Box = MaskBox;
             MaskBox.TextChanged += (s, e) =>
             {
                 if (syncing) return;

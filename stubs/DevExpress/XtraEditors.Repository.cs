@@ -50,7 +50,10 @@ namespace DevExpress.XtraEditors.Repository
         public MaskProperties Mask { get; } = new MaskProperties();
         public int MaxLength { get; set; }
         public bool AllowNullInput { get; set; }
-        public bool UseSystemPasswordChar { get; set; }
+        bool useSystemPasswordChar;
+        public bool UseSystemPasswordChar { get { return useSystemPasswordChar; } set { useSystemPasswordChar = value; if (Box != null) Box.UseSystemPasswordChar = value; } }
+        /// <summary>The text box of the editor that owns these settings.</summary>
+        internal System.Windows.Forms.TextBox Box { get; set; }
         public System.Windows.Forms.CharacterCasing CharacterCasing { get; set; }
         public bool AutoComplete { get; set; }
         public object ContextMenuStrip { get; set; }

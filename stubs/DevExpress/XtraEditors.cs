@@ -154,7 +154,12 @@ namespace DevExpress.XtraEditors
     {
         public new SplitFixedPanel FixedPanel { get { return (SplitFixedPanel)(int)base.FixedPanel; } set { base.FixedPanel = (System.Windows.Forms.FixedPanel)(int)value; } }
         public bool Horizontal { get { return Orientation == Orientation.Vertical; } set { Orientation = value ? Orientation.Vertical : Orientation.Horizontal; } }
-        public int SplitterPosition { get { return SplitterDistance; } set { if (value > 0) try { SplitterDistance = value; } catch (Exception) { } } }
+        /// <summary>The fixed panel's size: Panel2's where it is fixed, else Panel1's.</summary>
+        public int SplitterPosition
+        {
+            get { return base.FixedPanel == System.Windows.Forms.FixedPanel.Panel2 ? (Horizontal ? Width : Height) - SplitterDistance - SplitterWidth : SplitterDistance; }
+            set { if (value > 0) try { SplitterDistance = base.FixedPanel == System.Windows.Forms.FixedPanel.Panel2 ? (Horizontal ? Width : Height) - value - SplitterWidth : value; } catch (Exception) { } }
+        }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
     }

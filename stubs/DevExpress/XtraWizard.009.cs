@@ -1,8 +1,10 @@
 // Stand-in for DevExpress.XtraWizard (wizard control and its pages): a panel that shows one page at a
-// time with Back/Next/Finish buttons and raises the page-changing and finish events.
+// time with Back/Next/Finish buttons, the page's texts as plain labels above it, and raises the page-changing
+// and finish events.
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Drawing;
 using System.Windows.Forms;
 
 namespace DevExpress.XtraWizard
@@ -13,10 +15,30 @@ namespace DevExpress.XtraWizard
     {
         public bool AllowBack { get; set; } = true;
         public bool AllowCancel { get; set; } = true;
+        /// <summary>The text shown under the page's title.</summary>
+        internal virtual string PageText { get { return ""; } }
+        protected void ShowTexts() { (Parent as WizardControl)?.ShowTexts(); }
+        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); ShowTexts(); }
     }
-    public partial class WizardPage : BaseWizardPage { public string DescriptionText { get; set; } = ""; }
-    public partial class WelcomeWizardPage : BaseWizardPage { public string IntroductionText { get; set; } = ""; }
-    public partial class CompletionWizardPage : BaseWizardPage { public string FinishText { get; set; } = ""; public string ProceedText { get; set; } = ""; }
+    public partial class WizardPage : BaseWizardPage
+    {
+        string description = "";
+        public string DescriptionText { get { return description; } set { description = value; ShowTexts(); } }
+        internal override string PageText { get { return description; } }
+    }
+    public partial class WelcomeWizardPage : BaseWizardPage
+    {
+        string introduction = "";
+        public string IntroductionText { get { return introduction; } set { introduction = value; ShowTexts(); } }
+        internal override string PageText { get { return introduction; } }
+    }
+    public partial class CompletionWizardPage : BaseWizardPage
+    {
+        string finish = "", proceed = "";
+        public string FinishText { get { return finish; } set { finish = value; ShowTexts(); } }
+        public string ProceedText { get { return proceed; } set { proceed = value; ShowTexts(); } }
+        internal override string PageText { get { return finish + Environment.NewLine + Environment.NewLine + proceed; } }
+    }
 
     public partial class WizardPageChangingEventArgs : CancelEventArgs
     {
@@ -36,12 +58,15 @@ namespace DevExpress.XtraWizard
     {
         readonly Button back = new Button { Text = "< Back", Dock = DockStyle.Right };
         readonly Button next = new Button { Text = "Next >", Dock = DockStyle.Right };
+        readonly Label title = new Label { Dock = DockStyle.Top, Height = 24, Padding = new Padding(8, 6, 8, 0), Font = new Font(SystemFonts.DefaultFont, FontStyle.Bold) };
+        readonly Label text = new Label { Dock = DockStyle.Top, Padding = new Padding(8, 4, 8, 4) };
         BaseWizardPage selected;
         public WizardControl()
         {
             var bar = new Panel { Dock = DockStyle.Bottom, Height = 30 };
             bar.Controls.Add(back); bar.Controls.Add(next);
             Controls.Add(bar);
+            Controls.Add(text); Controls.Add(title);
             back.Click += (s, e) => Move(Direction.Backward);
             next.Click += (s, e) => Move(Direction.Forward);
         }
@@ -51,7 +76,14 @@ namespace DevExpress.XtraWizard
         public BaseWizardPage SelectedPage
         {
             get { return selected; }
-            set { selected = value; foreach (var p in Pages) { p.Visible = p == value; if (p == value) p.Dock = DockStyle.Fill; } next.Text = value is CompletionWizardPage ? "Finish" : "Next >"; }
+            set { selected = value; foreach (var p in Pages) { p.Visible = p == value; if (p == value) { p.Dock = DockStyle.Fill; p.BringToFront(); } } next.Text = value is CompletionWizardPage ? "Finish" : "Next >"; ShowTexts(); }
+        }
+        /// <summary>Shows the selected page's title and text in the labels above it.</summary>
+        internal void ShowTexts()
+        {
+            title.Text = selected?.Text;
+            text.Text = selected?.PageText;
+            text.Height = TextRenderer.MeasureText(text.Text, text.Font, new Size(Width - 16, 0), TextFormatFlags.WordBreak).Height + 8;
         }
         public event WizardPageChangingEventHandler SelectedPageChanging;
         public event CancelEventHandler FinishClick;
