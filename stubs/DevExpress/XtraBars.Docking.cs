@@ -1,6 +1,7 @@
 // Stand-in for DevExpress.XtraBars.Docking, .Docking2010 (document manager, views) and .Navigation:
-// dock panels are plain docked Panels; the document manager keeps its views and documents (MDI children
-// of its MdiParent become documents; the active one is brought to the front).
+// dock panels are plain docked Panels (a caption with a close button over their container); one made visible
+// is placed on its manager's form at its side, before the Fill content; the document manager keeps its views
+// and documents (MDI children of its MdiParent become documents; the active one is brought to the front).
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -43,6 +44,29 @@ namespace DevExpress.XtraBars.Docking
     public partial class DockPanel : Panel
     {
         DockVisibility visibility;
+        readonly Label caption = new Label { Dock = DockStyle.Top, Height = 22, TextAlign = ContentAlignment.MiddleLeft, BackColor = SystemColors.ActiveCaption, ForeColor = SystemColors.ActiveCaptionText };
+        public DockPanel()
+        {
+            var close = new Button { Text = "\u00d7", Dock = DockStyle.Right, Width = 22, FlatStyle = FlatStyle.Flat };
+            close.Click += (s, e) => Close();
+            caption.Controls.Add(close);
+            Controls.Add(caption);
+        }
+        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); caption.Text = Text; }
+        /// <summary>The container fills the panel below the caption.</summary>
+        protected override void OnControlAdded(ControlEventArgs e) { base.OnControlAdded(e); if (e.Control is ControlContainer) { e.Control.Dock = DockStyle.Fill; e.Control.BringToFront(); } }
+        /// <summary>Shown the first time, the panel goes on its manager's form at its saved side with its original size, laid out before the Fill content.</summary>
+        void Place()
+        {
+            var form = DockManager?.Form;
+            if (visibility == DockVisibility.Hidden || form == null || Parent != null) return;
+            Dock = SavedDock != DockingStyle.Float ? SavedDock : Dock;
+            if (!OriginalSize.IsEmpty) Size = OriginalSize;
+            form.Controls.Add(this);
+            int fill = -1;
+            foreach (Control c in form.Controls) if (c != this && c.Dock == DockStyle.Fill) fill = Math.Max(fill, form.Controls.GetChildIndex(c));
+            if (fill >= 0) form.Controls.SetChildIndex(this, fill + 1);
+        }
         public Guid ID { get; set; }
         public Size OriginalSize { get; set; }
         public DockingStyle SavedDock { get; set; }
@@ -57,7 +81,7 @@ namespace DevExpress.XtraBars.Docking
             get { return base.Dock == DockStyle.Top ? DockingStyle.Top : base.Dock == DockStyle.Bottom ? DockingStyle.Bottom : base.Dock == DockStyle.Left ? DockingStyle.Left : base.Dock == DockStyle.Right ? DockingStyle.Right : base.Dock == DockStyle.Fill ? DockingStyle.Fill : DockingStyle.Float; }
             set { base.Dock = value == DockingStyle.Top ? DockStyle.Top : value == DockingStyle.Bottom ? DockStyle.Bottom : value == DockingStyle.Left ? DockStyle.Left : value == DockingStyle.Right ? DockStyle.Right : value == DockingStyle.Fill ? DockStyle.Fill : DockStyle.None; }
         }
-        public DockVisibility Visibility { get { return visibility; } set { visibility = value; Visible = value != DockVisibility.Hidden; } }
+        public DockVisibility Visibility { get { return visibility; } set { visibility = value; Visible = value != DockVisibility.Hidden; Place(); } }
         public void Close() { Visibility = DockVisibility.Hidden; }
         public new void Show() { Visibility = DockVisibility.Visible; }
         public new void Hide() { Visibility = DockVisibility.Hidden; }
@@ -67,22 +91,24 @@ namespace DevExpress.XtraBars.Docking
 
     public partial class DockPanelCollection : List<DockPanel>
     {
-        public void AddRange(params DockPanel[] panels) { base.AddRange(panels); }
+        readonly DockManager manager;
+        public DockPanelCollection(DockManager manager) { this.manager = manager; }
+        public void AddRange(params DockPanel[] panels) { base.AddRange(panels); foreach (var p in panels) p.DockManager = manager; }
         public DockPanel this[string name] { get { return Find(p => p.Name == name || p.Text == name); } }
     }
 
     public partial class DockManager : Component, ISupportInitialize
     {
-        public DockManager() { }
-        public DockManager(IContainer container) { container?.Add(this); }
+        public DockManager() { HiddenPanels = new DockPanelCollection(this); Panels = new DockPanelCollection(this); }
+        public DockManager(IContainer container) : this() { container?.Add(this); }
         public void BeginInit() { }
         public void EndInit() { }
         public ContainerControl Form { get; set; }
         public object MenuManager { get; set; }
         public BarAndDockingController Controller { get; set; }
         public DockingOptions DockingOptions { get; } = new DockingOptions();
-        public DockPanelCollection HiddenPanels { get; } = new DockPanelCollection();
-        public DockPanelCollection Panels { get; } = new DockPanelCollection();
+        public DockPanelCollection HiddenPanels { get; }
+        public DockPanelCollection Panels { get; }
         public List<string> TopZIndexControls { get; } = new List<string>();
         public event DockPanelCancelEventHandler ClosingPanel;
         public event DockPanelEventHandler ClosedPanel;
