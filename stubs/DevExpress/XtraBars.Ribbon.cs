@@ -140,6 +140,7 @@ namespace DevExpress.XtraBars.Ribbon
     {
         public RibbonControl()
         {
+            DockedFirst.Keep(this);
             Manager = new RibbonBarManager(this);
             Pages = new RibbonPageCollection(this);
             Items = new RibbonBarItems(this);
@@ -231,8 +232,29 @@ namespace DevExpress.XtraBars.Ribbon
         }
     }
 
+    /// <summary>
+    /// Keeps a bar docked before its parent's other docked controls, as the suite's ribbon (top) and status bar (bottom)
+    /// are, so a Fill control sits between them: docking lays out the parent's last control first, so the bar is moved
+    /// last when it is placed and whenever a control joins it.
+    /// </summary>
+    static class DockedFirst
+    {
+        internal static void Keep(Control bar)
+        {
+            Control parent = null;
+            ControlEventHandler added = (s, e) => parent.Controls.SetChildIndex(bar, parent.Controls.Count - 1);
+            bar.ParentChanged += (s, e) =>
+            {
+                if (parent != null) parent.ControlAdded -= added;
+                parent = bar.Parent;
+                if (parent != null) { parent.ControlAdded += added; added(parent, null); }
+            };
+        }
+    }
+
     public partial class RibbonStatusBar : StatusStrip
     {
+        public RibbonStatusBar() { DockedFirst.Keep(this); }
         public RibbonControl Ribbon { get; set; }
         public BarItemLinkCollection ItemLinks { get; } = new BarItemLinkCollection();
         public DefaultBoolean HideWhenMerging { get; set; }
