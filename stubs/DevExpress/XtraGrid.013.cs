@@ -19,7 +19,7 @@ namespace DevExpress.XtraGrid.Views.Grid
     public partial class GridView
     {
         public int DataRowCount { get { return RowCount; } }
-        public DevExpress.XtraGrid.Views.Base.BaseView GetDetailView(int rowHandle, int relationIndex) { return null; }
+        public DevExpress.XtraGrid.Views.Base.BaseView GetDetailView(int rowHandle, int relationIndex) { return detail?.MainView; }
         public DevExpress.XtraGrid.Columns.GridColumn AutoFillColumn { get; set; }
         public void ShowLoadingPanel() { }
         public void HideLoadingPanel() { }

@@ -19,6 +19,8 @@ namespace DevExpress.XtraGrid.Views.Grid
 
     public partial class GridOptionsView
     {
+        internal GridView View;
+        NewItemRowPosition newItemRowPosition;
         public bool ShowGroupPanel { get; set; } = true;
         public bool ShowIndicator { get; set; } = true;
         public bool ShowFooter { get; set; }
@@ -34,7 +36,7 @@ namespace DevExpress.XtraGrid.Views.Grid
         public bool RowAutoHeight { get; set; }
         public bool EnableAppearanceEvenRow { get; set; }
         public bool EnableAppearanceOddRow { get; set; }
-        public NewItemRowPosition NewItemRowPosition { get; set; }
+        public NewItemRowPosition NewItemRowPosition { get { return newItemRowPosition; } set { newItemRowPosition = value; View?.ApplyEditOptions(); } }
         public GroupFooterShowMode GroupFooterShowMode { get; set; }
         public DefaultBoolean ShowButtonMode { get; set; }
         public bool BestFitMaxRowCount { get; set; }
@@ -54,14 +56,17 @@ namespace DevExpress.XtraGrid.Views.Grid
     }
     public partial class GridOptionsBehavior
     {
-        public bool Editable { get; set; } = true;
-        public bool ReadOnly { get; set; }
+        internal GridView View;
+        bool editable = true, readOnly;
+        DefaultBoolean allowAddRows, allowDeleteRows;
+        public bool Editable { get { return editable; } set { editable = value; View?.ApplyEditOptions(); } }
+        public bool ReadOnly { get { return readOnly; } set { readOnly = value; View?.ApplyEditOptions(); } }
         public bool AutoPopulateColumns { get; set; } = true;
         public bool AllowIncrementalSearch { get; set; }
         public bool AutoExpandAllGroups { get; set; }
         public bool CopyToClipboardWithColumnHeaders { get; set; } = true;
-        public DefaultBoolean AllowAddRows { get; set; }
-        public DefaultBoolean AllowDeleteRows { get; set; }
+        public DefaultBoolean AllowAddRows { get { return allowAddRows; } set { allowAddRows = value; View?.ApplyEditOptions(); } }
+        public DefaultBoolean AllowDeleteRows { get { return allowDeleteRows; } set { allowDeleteRows = value; View?.ApplyEditOptions(); } }
         public bool AllowPixelScrolling { get; set; }
         public DevExpress.Data.CacheRowValuesMode CacheValuesOnRowUpdating { get; set; }
     }
@@ -260,8 +265,22 @@ namespace DevExpress.XtraGrid.Views.Grid
 
     public partial class GridView : ColumnView
     {
-        public GridView() { }
-        public GridView(GridControl grid) { GridControl = grid; }
+        /// <summary>The view's edit options reach its grid as they are set; the focused master row shows its details.</summary>
+        public GridView() { OptionsView.View = this; OptionsBehavior.View = this; FocusedRowChanged += (s, e) => ExpandMasterRow(e.FocusedRowHandle); }
+        public GridView(GridControl grid) : this() { GridControl = grid; }
+        /// <summary>
+        /// Edits, the new-item row (the grid's last row, wherever the view puts it) and deleting rows, as the
+        /// suite allows them: a grid whose view never sets these stays read-only.
+        /// </summary>
+        internal void ApplyEditOptions()
+        {
+            var g = GridControl;
+            if (g == null) return;
+            bool edit = OptionsBehavior.Editable && !OptionsBehavior.ReadOnly;
+            g.ReadOnly = !edit;
+            g.AddRows = edit && OptionsBehavior.AllowAddRows != DefaultBoolean.False && OptionsView.NewItemRowPosition != NewItemRowPosition.None;
+            g.AllowUserToDeleteRows = edit && OptionsBehavior.AllowDeleteRows == DefaultBoolean.True;
+        }
         public GridOptionsView OptionsView { get; } = new GridOptionsView();
         public GridOptionsSelection OptionsSelection { get; } = new GridOptionsSelection();
         public GridOptionsBehavior OptionsBehavior { get; } = new GridOptionsBehavior();
@@ -293,7 +312,30 @@ namespace DevExpress.XtraGrid.Views.Grid
         public ViewInfo.GridHitInfo CalcHitInfo(int x, int y) { return CalcHitInfo(new Point(x, y)); }
         public void ExpandAllGroups() { }
         public void CollapseAllGroups() { }
-        public void ExpandMasterRow(int rowHandle) { }
+        GridControl detail;
+        /// <summary>
+        /// Shows the row's child rows (its table's first relation) in a detail grid that takes the lower half of
+        /// the master grid's place, where the suite draws them under the expanded row; the detail edits as the
+        /// master does.
+        /// </summary>
+        public void ExpandMasterRow(int rowHandle)
+        {
+            var g = GridControl;
+            var row = GetRow(rowHandle) as System.Data.DataRowView;
+            if (row == null || row.IsNew || row.Row.Table.ChildRelations.Count == 0 || g.Parent == null || !OptionsDetail.EnableMasterViewMode) return;
+            var e = new MasterRowCanExpandEventArgs(rowHandle, 0);
+            MasterRowExpanding?.Invoke(this, e);
+            if (!e.Allow) return;
+            if (detail == null)
+            {
+                detail = new GridControl { MainView = new GridView(), ReadOnly = g.ReadOnly, AddRows = g.AddRows, AllowUserToDeleteRows = g.AllowUserToDeleteRows, Anchor = g.Anchor & ~AnchorStyles.Top };
+                detail.SetBounds(g.Left, g.Top + g.Height / 2, g.Width, g.Height - g.Height / 2);
+                if (g.Dock != DockStyle.None) detail.Dock = DockStyle.Bottom; else g.Height /= 2;
+                g.Parent.Controls.Add(detail);
+            }
+            detail.DataSource = row.CreateChildView(row.Row.Table.ChildRelations[0]);
+            MasterRowExpanded?.Invoke(this, new CustomMasterRowEventArgs(rowHandle, 0));
+        }
         public void CopyToClipboard() { var o = GridControl?.GetClipboardContent(); if (o != null) Clipboard.SetDataObject(o); }
         public void ShowCustomization() { }
         public void SetAutoFilterValue(GridColumn column, object value, DevExpress.XtraGrid.Columns.AutoFilterCondition condition) { }

@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Data;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 using DevExpress.Utils;
 using DevExpress.XtraGrid.Columns;
@@ -34,6 +35,7 @@ namespace DevExpress.XtraGrid
         public GridControl()
         {
             AllowUserToAddRows = false;
+            AllowUserToDeleteRows = false;
             ReadOnly = true;
             SelectionMode = DataGridViewSelectionMode.FullRowSelect;
             BackgroundColor = SystemColors.Window;
@@ -98,11 +100,80 @@ namespace DevExpress.XtraGrid
                 }
             }
             base.OnDataSourceChanged(e);
+            ShowNewItemRow();
             // As the grid does, a view without columns gets one for each field of the new data source.
             if (mainView is ColumnView cv && (cv.Columns.Count == 0 || cv.AutoPopulated)) { cv.PopulateColumns(); cv.AutoPopulated = true; }
         }
         protected override void OnCurrentCellChanged(EventArgs e) { base.OnCurrentCellChanged(e); (mainView as ColumnView)?.RaiseFocusedRowChanged(); }
         protected override void OnSelectionChanged(EventArgs e) { base.OnSelectionChanged(e); (mainView as ColumnView)?.RaiseSelectionChanged(); }
+
+        bool addRows;
+        DataRowView newItem;
+        object[] newItemBlank;
+        /// <summary>Whether the view shows the new-item row: the grid's add row at the bottom.</summary>
+        internal bool AddRows { get { return addRows; } set { if (addRows == value) return; addRows = value; ShowNewItemRow(); } }
+        CurrencyManager Manager { get { return DataSource == null || BindingContext == null ? null : BindingContext[DataSource, DataMember] as CurrencyManager; } }
+        bool NewItemBlank { get { return newItem.Row.ItemArray.SequenceEqual(newItemBlank); } }
+
+        /// <summary>
+        /// The add row, as the suite's new-item row: once entered, its row is one the data view adds and holds back
+        /// until the user leaves it, added then with values in it and dropped when blank.
+        /// </summary>
+        void ShowNewItemRow()
+        {
+            var item = newItem;
+            newItem = null;
+            if (item != null && item.IsNew) item.CancelEdit();
+            // Mono's grid keeps a stale row for one the view has just added.
+            if (addRows) Manager?.Refresh();
+            AllowUserToAddRows = addRows && (Manager?.List as DataView)?.AllowNew == true;
+            // Made current by the grid itself (as it binds), the add row would take edits with no row behind them.
+            if (CurrentRow?.IsNewRow == true) CurrentCell = null;
+        }
+        /// <summary>Entering the add row: the view adds the row here (Mono's grid adds it twice and commits the first blank).</summary>
+        protected override void OnUserAddedRow(DataGridViewRowEventArgs e)
+        {
+            int col = CurrentCell.ColumnIndex, row = NewRowIndex;
+            AllowUserToAddRows = false;
+            newItem = ((DataView)Manager.List).AddNew();
+            newItemBlank = newItem.Row.ItemArray;
+            CurrentCell = this[col, row];
+        }
+        /// <summary>Ends the edit of the new-item row: adds the row when it holds values, drops it when blank; a row the data refuses stays.</summary>
+        void EndNewItem()
+        {
+            EndEdit();
+            bool blank = NewItemBlank;
+            var item = newItem;
+            newItem = null;
+            if (blank) item.CancelEdit();
+            else try { item.EndEdit(); } catch { newItem = item; throw; }
+        }
+        protected override bool SetCurrentCellAddressCore(int columnIndex, int rowIndex, bool setAnchorCellAddress, bool validateCurrentCell, bool throughMouseClick)
+        {
+            bool leaving = newItem != null && CurrentRow?.DataBoundItem == newItem && (rowIndex < 0 || Rows[rowIndex].DataBoundItem != newItem);
+            if (leaving) EndNewItem();
+            bool done = base.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick);
+            if (!leaving) return done;
+            ShowNewItemRow();
+            if (rowIndex >= 0 && rowIndex < Rows.Count) CurrentCell = this[columnIndex, rowIndex];
+            return done;
+        }
+        /// <summary>Enter ends the edit and goes to the next row (Mono's grid leaves it to the form's accept button).</summary>
+        protected override bool ProcessDialogKey(Keys keyData)
+        {
+            if (keyData != Keys.Enter || CurrentCell == null || ReadOnly) return base.ProcessDialogKey(keyData);
+            int col = CurrentCell.ColumnIndex, row = CurrentCell.RowIndex;
+            if (newItem != null && CurrentRow.DataBoundItem == newItem)
+            {
+                if (EndEdit() && NewItemBlank) return true;
+                EndNewItem();
+                ShowNewItemRow();
+            }
+            else EndEdit();
+            CurrentCell = this[col, Math.Min(row + 1, Rows.Count - 1)];
+            return true;
+        }
     }
 
     public partial class StyleFormatCondition
@@ -126,8 +197,10 @@ namespace DevExpress.XtraGrid.Columns
 
     public partial class OptionsColumn
     {
-        public bool AllowEdit { get; set; } = true;
-        public bool ReadOnly { get; set; }
+        internal GridColumn Column;
+        bool allowEdit = true, readOnly;
+        public bool AllowEdit { get { return allowEdit; } set { allowEdit = value; Column?.ApplyToGrid(); } }
+        public bool ReadOnly { get { return readOnly; } set { readOnly = value; Column?.ApplyToGrid(); } }
         public bool AllowFocus { get; set; } = true;
         public bool AllowSort { get; set; } = true;
         public DefaultBoolean AllowGroup { get; set; }
@@ -138,10 +211,12 @@ namespace DevExpress.XtraGrid.Columns
 
     public partial class GridColumn
     {
+        public GridColumn() { OptionsColumn = new OptionsColumn { Column = this }; }
+        bool visible;
         public string Name { get; set; }
         public string Caption { get; set; }
         public string FieldName { get; set; }
-        public bool Visible { get; set; }
+        public bool Visible { get { return visible; } set { visible = value; ApplyToGrid(); } }
         public int VisibleIndex { get; set; } = -1;
         public int Width { get; set; } = 75;
         public int MinWidth { get; set; }
@@ -150,7 +225,7 @@ namespace DevExpress.XtraGrid.Columns
         public object Tag { get; set; }
         public string ToolTip { get; set; }
         public DevExpress.XtraEditors.Repository.RepositoryItem ColumnEdit { get; set; }
-        public OptionsColumn OptionsColumn { get; } = new OptionsColumn();
+        public OptionsColumn OptionsColumn { get; }
         public DevExpress.XtraEditors.Repository.FormatInfo DisplayFormat { get; } = new DevExpress.XtraEditors.Repository.FormatInfo();
         public AppearanceObject AppearanceCell { get; } = new AppearanceObject();
         public AppearanceObject AppearanceHeader { get; } = new AppearanceObject();
@@ -163,6 +238,19 @@ namespace DevExpress.XtraGrid.Columns
         public Type ColumnType { get; set; } = typeof(object);
         public BaseView View { get; internal set; }
         public void BestFit() { }
+
+        /// <summary>Shows or hides the grid's columns of this field, and makes them read-only where the column is not to be edited.</summary>
+        internal void ApplyToGrid()
+        {
+            var g = View?.GridControl;
+            if (g == null) return;
+            foreach (DataGridViewColumn c in g.Columns)
+                if (c.DataPropertyName == FieldName)
+                {
+                    c.Visible = visible;
+                    if (!OptionsColumn.AllowEdit || OptionsColumn.ReadOnly) c.ReadOnly = true;
+                }
+        }
     }
 
     public partial class GridColumnCollection : List<GridColumn>
