@@ -35,10 +35,7 @@ Public Class JobsAllQueriesTests
 
     <Fact>
     Public Sub AllQueriesShowsTheRowsBelowItsRibbonAndOpensTheSelectedQuery()
-        JobsSetup.Root()
-        Dim main = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmMain()))
-        ' Behind the licence check that the shown main window starts, left unanswered.
-        Assert.True(JobsSetup.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Modal), answer:=False))
+        Dim main = JobsSetup.MainWindowBehindLicenceCheck()
         Try
             MakeActive(main)
             main.BeginInvoke(Sub() JobsSetup.ClickItem(main, "All Queries"))

@@ -15,10 +15,7 @@ Public Class JobsCommandLineTests
         GlobalAppProperties.AppContext.CommandLine = New CommandLineArguments(
             {"-qset:" & setFile, "-qid:" & id.ToString(), "-run:true", "-const=LIMIT=3",
              "-outdir:" & outDir, "-outfname:numbers", "-SaveToCSV:true", "-CloseWindowOnFinish:true", "-RunWebServer:true"})
-        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        free.Start()
-        LocalWebServer.WebServer.Instance.ServerPortHTTP = CType(free.LocalEndpoint, Net.IPEndPoint).Port
-        free.Stop()
+        LocalWebServer.WebServer.Instance.ServerPortHTTP = JobsSetup.FreePort()
         Dim csv = Path.Combine(outDir, "numbers.csv")
         Dim main = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmMain()))
         ' The run finishes while the licence check that the shown main window starts waits unanswered.

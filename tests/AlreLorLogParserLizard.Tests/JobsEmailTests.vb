@@ -1,4 +1,3 @@
-Imports System.Net
 Imports AlreLor.LogParserLizard
 
 ''' <summary>
@@ -10,10 +9,7 @@ Public Class JobsEmailTests
 
     <Fact>
     Public Sub SavedReportIsEmailedThroughLocalSmtpServer()
-        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
-        free.Stop()
+        Dim port = JobsSetup.FreePort()
         Dim received As New Text.StringBuilder()
         Dim start As New ProcessStartInfo("python3", $"-W ignore -u -m smtpd -n -c DebuggingServer 127.0.0.1:{port}") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         ' CI sets PYTHONHOME for the agents' embedded Python; Debian's python3 finds its own modules without it.

@@ -1,4 +1,3 @@
-Imports System.Net
 Imports AlreLor.LogParserLizard
 
 ''' <summary>
@@ -12,10 +11,7 @@ Public Class JobsMySqlTests
     <Fact>
     Public Sub QueryRunsAgainstLocalMariaDb()
         Dim dir = Path.Combine(JobsSetup.Root(), "mariadb")
-        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
-        free.Stop()
+        Dim port = JobsSetup.FreePort()
         Process.Start("mariadb-install-db", $"--no-defaults --datadir={dir} --user=root --auth-root-authentication-method=normal --skip-test-db").WaitForExit()
         Dim server = Process.Start(New ProcessStartInfo("mariadbd", $"--no-defaults --datadir={dir} --user=root --bind-address=127.0.0.1 --port={port} --socket={dir}.sock --pid-file={dir}.pid --log-error={dir}.err") With {.UseShellExecute = False})
         Dim options = MyAppSettings.OtherOptions
@@ -40,10 +36,7 @@ Public Class JobsMySqlTests
     <InlineData(DataFactory.InputTypes.OLEDB)>
     Public Sub SqlServerAndOleDbQueriesReportTheFailedConnection(queryType As DataFactory.InputTypes)
         JobsSetup.Root()
-        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
-        free.Stop()
+        Dim port = JobsSetup.FreePort()
         Dim options = MyAppSettings.OtherOptions
         Dim saved = {options.SqlServerConnectionString, options.OLEDBConnectionString}
         options.SqlServerConnectionString = $"Data Source=127.0.0.1,{port};User ID=sa;Password=pw;Connect Timeout=5"

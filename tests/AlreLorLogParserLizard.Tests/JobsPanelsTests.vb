@@ -6,10 +6,7 @@ Public Class JobsPanelsTests
 
     <Fact>
     Public Sub ShowQueriesShowsTheQueriesPanel()
-        JobsSetup.Root()
-        Dim main = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmMain()))
-        ' Behind the licence check that the shown main window starts, left unanswered.
-        Assert.True(JobsSetup.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Modal), answer:=False))
+        Dim main = JobsSetup.MainWindowBehindLicenceCheck()
         Try
             Dim output = CType(JobsSetup.Field(main, "pnlOutputWindow"), Control)
             Dim panel = CType(JobsSetup.Field(main, "pnlQueries"), Control)

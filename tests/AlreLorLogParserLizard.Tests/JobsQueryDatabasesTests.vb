@@ -1,4 +1,3 @@
-Imports System.Net
 Imports AlreLor.LogParserLizard
 
 ''' <summary>Issue 31, gap 7: Query Databases opens the connection before its connection dialog closes.</summary>
@@ -7,10 +6,7 @@ Public Class JobsQueryDatabasesTests
 
     <Fact>
     Public Sub UnreachableServerIsReportedInTheConnectionDialog()
-        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        free.Start()
-        Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
-        free.Stop()
+        Dim port = JobsSetup.FreePort()
         Dim main = JobsSetup.MainWindow()
         Dim before = main.MdiChildren.Length
         Dim tries = 0

@@ -221,6 +221,23 @@ Friend Module JobsSetup
         Assert.True(WaitFor(Function() done.IsSet, pick:=pick), "command did not return; " & OpenFormsText())
     End Sub
 
+    ''' <summary>A port of 127.0.0.1 that nothing listens on now.</summary>
+    Public Function FreePort() As Integer
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim port = CType(free.LocalEndpoint, Net.IPEndPoint).Port
+        free.Stop()
+        Return port
+    End Function
+
+    ''' <summary>The main window shown, as Main runs it, with the licence check that it starts left unanswered.</summary>
+    Public Function MainWindowBehindLicenceCheck() As frmMain
+        Root()
+        Dim main = ShowOnUi(Function() AsAppForm(New frmMain()))
+        Assert.True(WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Modal), answer:=False))
+        Return main
+    End Function
+
     ''' <summary>True once something accepts connections on the port of 127.0.0.1.</summary>
     Public Function Listening(port As Integer) As Boolean
         Using c As New Net.Sockets.TcpClient()

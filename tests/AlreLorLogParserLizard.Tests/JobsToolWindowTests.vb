@@ -6,12 +6,9 @@ Public Class JobsToolWindowTests
 
     <Fact>
     Public Sub RibbonOpensToolWindows()
-        JobsSetup.Root()
         Dim text = Path.Combine(JobsSetup.Root(), "notes.txt")
         File.WriteAllText(text, "a note")
-        Dim main = JobsSetup.ShowOnUi(Function() JobsSetup.AsAppForm(New frmMain()))
-        ' The tools open while the licence check that the shown main window starts waits unanswered.
-        Assert.True(JobsSetup.WaitFor(Function() Application.OpenForms.Cast(Of Form)().Any(Function(o) o.Modal), answer:=False))
+        Dim main = JobsSetup.MainWindowBehindLicenceCheck()
         Dim opened As New List(Of String)
         Try
             For Each cmd In {"Options", "Constants", "Code Snippets", "Notes", "WYSIWYG Report Designer", "DashboardViewer", "RegEx Builder", "TextEditor", "Local Web Server"}

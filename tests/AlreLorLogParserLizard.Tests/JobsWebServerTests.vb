@@ -9,11 +9,8 @@ Public Class JobsWebServerTests
     <Fact>
     Public Sub ApiListsQueriesAndRunsOneBehindBasicAuth()
         Dim main = JobsSetup.MainWindow()
-        Dim free As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        free.Start()
         Dim server = WebServer.Instance
-        server.ServerPortHTTP = CType(free.LocalEndpoint, IPEndPoint).Port
-        free.Stop()
+        server.ServerPortHTTP = JobsSetup.FreePort()
         server.BasicAuthentication = True
         Assert.True(server.StartServer())
         Try
