@@ -94,14 +94,14 @@ Public Class JobsCommandLineRunTests
         Assert.Equal({"plum,2", "apple,3", "pear,5"}, shown.Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & "," & r(1).ToString()))
     End Sub
 
-    ''' <summary>Issue 32: the command line that Run with Parameters copies for a saved query of the sample set runs it.</summary>
+    ''' <summary>Issues 32 and 36: the command line that Run with Parameters copies for a saved query of the sample set, with the
+    ''' output folder it offers by default (ending in a backslash), runs it and saves into that folder.</summary>
     <Fact>
     Public Sub RunWithParametersCommandLineRunsSavedQuery()
-        Dim copies = Directory.CreateDirectory(Path.Combine(m_Home, "copies")).FullName
         JobsSetup.Root()
         Dim w = JobsSetup.ShowOnUi(Function() New frmRunQueryParameters With {
             .SelectedIDs = New List(Of Guid) From {New Guid("7b1d4f54-3a7c-4e2b-8b64-1e3d9f1f2b02")},
-            .Parameters = New RunQueryParameters With {.Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV, .OutputFolder = m_Out, .OutputFileName = "squares", .RunThisCommandAfterEachFileIsCreated = $"cp {{0}} {copies}"}})
+            .Parameters = New RunQueryParameters With {.Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV, .OutputFolder = MyAppSettings.OtherOptions.DefaultOutputFolder, .OutputFileName = "squares"}})
         Dim line As String = Nothing
         JobsSetup.RunAnswering(Sub() CType(JobsSetup.Field(w, "btnCopyCommandLine"), IButtonControl).PerformClick(),
                                Function(d)
@@ -113,8 +113,14 @@ Public Class JobsCommandLineRunTests
         ' The line names the program that shows it (here the test host); the program's start is LogParserLizard.exe.
         Start(line.Substring(line.IndexOf(""" ", 1) + 2))
         Dim squares = {"Number,Square"}.Concat(Enumerable.Range(1, 10).Select(Function(x) $"{x},{x * x}"))
-        Assert.True(JobsSetup.WaitFor(Function() Lines(Path.Combine(copies, "squares.csv")).SequenceEqual(squares), answer:=False), "no copy")
-        Assert.Equal(squares, Lines(Path.Combine(m_Out, "squares.csv")))
+        Dim csv = Path.Combine(MyAppSettings.OtherOptions.DefaultOutputFolder, "squares.csv")
+        Try
+            Assert.True(JobsSetup.WaitFor(Function() Lines(csv).SequenceEqual(squares), answer:=False), "no output file")
+            ' The program's arguments as Main receives them.
+            Assert.Contains("-outdir=" & MyAppSettings.OtherOptions.DefaultOutputFolder, File.ReadAllText($"/proc/{m_Program.Id}/cmdline").Split(ChrW(0)))
+        Finally
+            File.Delete(csv)
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -57,12 +57,13 @@ Namespace RunningApplication
         End Property
 
         ''' <summary>
-        ''' Quotes a value that holds spaces or quotes, so that the parser reads it back whole.
+        ''' Quotes a value that holds spaces or quotes, so that the parser reads it back whole. Backslashes that end a
+        ''' quoted value are doubled, as a shell and the Windows argument rules read \" as a quote inside the value.
         ''' </summary>
         Public Shared Function EncodeParameterArgument(value As String) As String
             If String.IsNullOrEmpty(value) Then Return """"""
             If value.IndexOfAny({" "c, ControlChars.Tab, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
-            Return """" & value.Replace("""", """""") & """"
+            Return """" & Regex.Replace(value.Replace("""", """"""), "\\+\z", "$0$0") & """"
         End Function
     End Class
 
