@@ -139,35 +139,55 @@ namespace DevExpress.XtraGrid
             newItemBlank = newItem.Row.ItemArray;
             CurrentCell = this[col, row];
         }
-        /// <summary>Ends the edit of the new-item row: adds the row when it holds values, drops it when blank; a row the data refuses stays.</summary>
-        void EndNewItem()
+        /// <summary>
+        /// Ends the edit of the new-item row: adds the row when it holds values, drops it when blank. A row the data refuses
+        /// (a missing or repeated key) stays, as the suite keeps it: the error is shown and the user corrects it or drops it with Esc.
+        /// </summary>
+        bool EndNewItem()
         {
             EndEdit();
             bool blank = NewItemBlank;
             var item = newItem;
             newItem = null;
-            if (blank) item.CancelEdit();
-            else try { item.EndEdit(); } catch { newItem = item; throw; }
+            if (blank) { item.CancelEdit(); return true; }
+            try { item.EndEdit(); return true; }
+            catch (DataException e)
+            {
+                newItem = item;
+                MessageBox.Show(this, e.Message + "\n\nCorrect the row, or press Esc to drop it.", "Invalid Row", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return false;
+            }
         }
         protected override bool SetCurrentCellAddressCore(int columnIndex, int rowIndex, bool setAnchorCellAddress, bool validateCurrentCell, bool throughMouseClick)
         {
             bool leaving = newItem != null && CurrentRow?.DataBoundItem == newItem && (rowIndex < 0 || Rows[rowIndex].DataBoundItem != newItem);
-            if (leaving) EndNewItem();
+            if (leaving && !EndNewItem()) return false;
             bool done = base.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick);
             if (!leaving) return done;
             ShowNewItemRow();
             if (rowIndex >= 0 && rowIndex < Rows.Count) CurrentCell = this[columnIndex, rowIndex];
             return done;
         }
-        /// <summary>Enter ends the edit and goes to the next row (Mono's grid leaves it to the form's accept button).</summary>
+        /// <summary>A click on another row that the refused new-item row holds back leaves that row selected (Mono's grid selects the clicked one).</summary>
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            if (newItem != null && CurrentRow?.DataBoundItem == newItem && !CurrentRow.Selected) { ClearSelection(); CurrentRow.Selected = true; }
+        }
+        /// <summary>
+        /// Enter ends the edit and goes to the next row (Mono's grid leaves it to the form's accept button); Esc, once the cell's
+        /// editor is closed, drops the new-item row (Mono's grid leaves it to the form's cancel button).
+        /// </summary>
         protected override bool ProcessDialogKey(Keys keyData)
         {
+            bool onNewItem = newItem != null && CurrentRow?.DataBoundItem == newItem;
+            if (keyData == Keys.Escape && onNewItem && !IsCurrentCellInEditMode) { ShowNewItemRow(); return true; }
             if (keyData != Keys.Enter || CurrentCell == null || ReadOnly) return base.ProcessDialogKey(keyData);
             int col = CurrentCell.ColumnIndex, row = CurrentCell.RowIndex;
-            if (newItem != null && CurrentRow.DataBoundItem == newItem)
+            if (onNewItem)
             {
                 if (EndEdit() && NewItemBlank) return true;
-                EndNewItem();
+                if (!EndNewItem()) return true;
                 ShowNewItemRow();
             }
             else EndEdit();

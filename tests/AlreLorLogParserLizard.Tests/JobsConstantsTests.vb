@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
-''' <summary>Issue 31, gap 1: the Constants and Code Snippets grids take new rows, which the query editor's Insert menu lists.</summary>
+''' <summary>Issue 31, gap 1: the Constants and Code Snippets grids take new rows, which the query editor's Insert menu lists. Issue 35, gap 1: a refused new row.</summary>
 <Collection("Jobs")>
 Public Class JobsConstantsTests
 
@@ -11,22 +11,34 @@ Public Class JobsConstantsTests
         target.PreProcessMessage(Message.Create(target.Handle, &H100, New IntPtr(key), IntPtr.Zero))
     End Sub
 
-    ''' <summary>Fills the grid's new-item row (its last) as a user does: a click on its first cell, then each value typed, Tab between them and Enter.</summary>
-    Private Shared Sub TypeNewRow(f As Form, g As DataGridView, ParamArray values As String())
-        JobsSetup.OnUi(f, Sub() g.CurrentCell = g.Rows(g.NewRowIndex).Cells.Cast(Of DataGridViewCell)().First(Function(c) c.Visible AndAlso Not c.ReadOnly))
-        JobsSetup.OnUi(f, Sub()
-                              For i = 0 To values.Length - 1
-                                  g.BeginEdit(True)
-                                  g.EditingControl.Text = values(i)
-                                  Press(g, If(i < values.Length - 1, Keys.Tab, Keys.Enter))
-                              Next
-                          End Sub)
-    End Sub
+    ''' <summary>
+    ''' Fills the grid's last row (the new-item row, or a refused row held there) as a user does: a click on its first cell, then
+    ''' each value typed (Nothing: the cell passed over), Tab between them and Enter. Returns the messages that the grid showed, each answered OK.
+    ''' </summary>
+    Private Shared Function TypeNewRow(f As Form, g As DataGridView, ParamArray values As String()) As List(Of String)
+        JobsSetup.OnUi(f, Sub() g.CurrentCell = g.Rows(g.RowCount - 1).Cells.Cast(Of DataGridViewCell)().First(Function(c) c.Visible AndAlso Not c.ReadOnly))
+        Dim typed = False
+        f.BeginInvoke(Sub()
+                          For i = 0 To values.Length - 1
+                              If values(i) IsNot Nothing Then g.BeginEdit(True) : g.EditingControl.Text = values(i)
+                              Press(g, If(i < values.Length - 1, Keys.Tab, Keys.Enter))
+                          Next
+                          typed = True
+                      End Sub)
+        Dim shown As New List(Of String)
+        Assert.True(JobsSetup.WaitFor(Function() typed, 30, pick:=Function(d)
+                                                                     If d Is f Then Return DialogResult.None
+                                                                     Dim text = CStr(JobsSetup.Field(d, "msgbox_text"))
+                                                                     If Not shown.Contains(text) Then shown.Add(text)
+                                                                     Return DialogResult.OK
+                                                                 End Function), "row not typed; " & JobsSetup.OpenFormsText())
+        Return shown
+    End Function
 
-    ''' <summary>OK, then Yes to saving the changes.</summary>
+    ''' <summary>OK, then Yes to saving the changes (the dialog itself, when modal, left to close).</summary>
     Private Shared Sub SaveWithOk(f As Form)
         f.BeginInvoke(Sub() CType(JobsSetup.Field(f, "btnOk"), DevExpress.XtraEditors.SimpleButton).PerformClick())
-        Assert.True(JobsSetup.WaitFor(Function() f.IsDisposed OrElse Not f.Visible, 30, reply:=DialogResult.Yes), "not saved; " & JobsSetup.OpenFormsText())
+        Assert.True(JobsSetup.WaitFor(Function() f.IsDisposed OrElse Not f.Visible, 30, pick:=Function(d) If(d Is f, DialogResult.None, DialogResult.Yes)), "not saved; " & JobsSetup.OpenFormsText())
     End Sub
 
     ''' <summary>The query editor's Insert menu as a new query window has it: each sub-menu's caption and its items' captions.</summary>
@@ -70,6 +82,47 @@ Public Class JobsConstantsTests
             Assert.Contains("#MYDOCUMENTS#", menu("Constants"))
         Finally
             ForgetSavedFiles()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RefusedNewConstantIsShownAndKeptToCorrectOrDrop()
+        Dim main = JobsSetup.MainWindow()
+        Try
+            ' A user whose saved constants the program's start has read: the names are the table's key.
+            File.WriteAllText(Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Constants.xml"), "<NewDataSet><Table1><Key>LOGS</Key><Value>C:\logs</Value></Table1></NewDataSet>")
+            LogParserConstants.Current.LoadConstants()
+            Dim before = Application.OpenForms.Cast(Of Form)().ToList()
+            Dim returned = False
+            main.BeginInvoke(Sub()
+                                 JobsSetup.ClickItem(main, "Constants")
+                                 returned = True
+                             End Sub)
+            Dim f = JobsSetup.NewForm(before, "Home > Manage Constants")
+            Assert.True(JobsSetup.WaitFor(Function() f.Visible, 30, answer:=False))
+            Dim g = CType(JobsSetup.Field(f, "grd"), DataGridView)
+            Dim rows = Function() CType(f.Invoke(Function() g.Rows.Cast(Of DataGridViewRow)().Select(Function(r) Convert.ToString(r.Cells("Key").Value) & "=" & Convert.ToString(r.Cells("Value").Value)).ToArray()), String())
+            ' No name: the message, and the row stays in the dialog, still modal, to be given one.
+            Assert.Equal({"Column 'Key' does not allow nulls."}, TypeNewRow(f, g, Nothing, "C:\archive").Select(Function(m) m.Split(ChrW(10))(0)))
+            Assert.True(f.Visible AndAlso f.Modal AndAlso Not returned)
+            Assert.Equal("=C:\archive", rows().Last())
+            Assert.Empty(TypeNewRow(f, g, "ARCHIVE"))
+            Assert.Contains("ARCHIVE=C:\archive", rows())
+            ' A name already there: the message, and Esc drops the row.
+            Dim shown = TypeNewRow(f, g, "LOGS", "C:\other")
+            Assert.Contains(shown, Function(m) m.Contains("is constrained to be unique") AndAlso m.Contains("LOGS"))
+            Assert.Equal("LOGS=C:\other", rows().Last())
+            JobsSetup.OnUi(f, Sub() Press(g, Keys.Escape))
+            Assert.DoesNotContain("LOGS=C:\other", rows())
+            Assert.True(f.Visible AndAlso f.Modal AndAlso Not returned)
+            ' The dialog's own flow goes on: OK saves the corrected row and the command returns.
+            SaveWithOk(f)
+            Assert.True(JobsSetup.WaitFor(Function() returned, 30, answer:=False))
+            LogParserConstants.Current.LoadConstants()
+            Assert.Equal({"C:\archive", "C:\logs"}, {"ARCHIVE", "LOGS"}.Select(Function(k) CStr(LogParserConstants.Current.Constants.Rows.Find(k)("Value"))))
+        Finally
+            ForgetSavedFiles()
+            JobsSetup.CloseForm(main)
         End Try
     End Sub
 
