@@ -1,6 +1,6 @@
 // Stand-in for DevExpress.XtraBars.Docking, .Docking2010 (document manager, views) and .Navigation:
 // dock panels are plain docked Panels (a caption with a close button over their container); one made visible
-// is placed on its manager's form at its side, before the Fill content; the document manager keeps its views
+// is placed on its manager's form at its side, between the ribbon and the Fill content; the document manager keeps its views
 // and documents (MDI children of its MdiParent become documents; the active one is brought to the front).
 using System;
 using System.Collections.Generic;
@@ -55,17 +55,15 @@ namespace DevExpress.XtraBars.Docking
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); caption.Text = Text; }
         /// <summary>The container fills the panel below the caption.</summary>
         protected override void OnControlAdded(ControlEventArgs e) { base.OnControlAdded(e); if (e.Control is ControlContainer) { e.Control.Dock = DockStyle.Fill; e.Control.BringToFront(); } }
-        /// <summary>Shown the first time, the panel goes on its manager's form at its saved side with its original size, laid out before the Fill content.</summary>
+        /// <summary>Shown the first time, the panel goes on its manager's form at its saved side with its original size, laid out between the ribbon and the Fill content.</summary>
         void Place()
         {
             var form = DockManager?.Form;
             if (visibility == DockVisibility.Hidden || form == null || Parent != null) return;
             Dock = SavedDock != DockingStyle.Float ? SavedDock : Dock;
             if (!OriginalSize.IsEmpty) Size = OriginalSize;
+            DevExpress.XtraBars.Ribbon.DockedFirst.Order(form);
             form.Controls.Add(this);
-            int fill = -1;
-            foreach (Control c in form.Controls) if (c != this && c.Dock == DockStyle.Fill) fill = Math.Max(fill, form.Controls.GetChildIndex(c));
-            if (fill >= 0) form.Controls.SetChildIndex(this, fill + 1);
         }
         public Guid ID { get; set; }
         public Size OriginalSize { get; set; }

@@ -4,6 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 using DevExpress.Utils;
 using DevExpress.XtraBars.Ribbon.Gallery;
@@ -233,22 +234,29 @@ namespace DevExpress.XtraBars.Ribbon
     }
 
     /// <summary>
-    /// Keeps a bar docked before its parent's other docked controls, as the suite's ribbon (top) and status bar (bottom)
-    /// are, so a Fill control sits between them: docking lays out the parent's last control first, so the bar is moved
-    /// last when it is placed and whenever a control joins it.
+    /// Keeps a parent's controls in the suite's docking order: the ribbon (top) and its status bar (bottom) outermost, then
+    /// the dock panels (a lower SavedIndex nearer the edge), then the other controls with the Fill content between them.
+    /// Docking lays out the parent's last control first, so the order is set as each layout of the parent begins, whatever
+    /// moved a control since (Mono's MDI form sends its MdiClient to the back whenever a control joins it).
     /// </summary>
     static class DockedFirst
     {
-        internal static void Keep(Control bar)
+        internal static void Keep(Control bar) { bar.ParentChanged += (s, e) => Order(bar.Parent); }
+        internal static void Order(Control parent)
         {
-            Control parent = null;
-            ControlEventHandler added = (s, e) => parent.Controls.SetChildIndex(bar, parent.Controls.Count - 1);
-            bar.ParentChanged += (s, e) =>
-            {
-                if (parent != null) parent.ControlAdded -= added;
-                parent = bar.Parent;
-                if (parent != null) { parent.ControlAdded += added; added(parent, null); }
-            };
+            if (parent == null) return;
+            parent.Layout -= Arrange;
+            parent.Layout += Arrange;
+        }
+        static void Arrange(object sender, LayoutEventArgs e)
+        {
+            var controls = ((Control)sender).Controls;
+            var order = controls.Cast<Control>().OrderBy(Rank).ToList();
+            for (int i = 0; i < order.Count; i++) if (controls.GetChildIndex(order[i]) != i) controls.SetChildIndex(order[i], i);
+        }
+        static int Rank(Control c)
+        {
+            return c is RibbonControl || c is RibbonStatusBar ? int.MaxValue : c is DevExpress.XtraBars.Docking.DockPanel p ? int.MaxValue - 1 - Math.Max(0, p.SavedIndex) : 0;
         }
     }
 
