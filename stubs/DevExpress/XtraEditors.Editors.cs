@@ -212,16 +212,26 @@ namespace DevExpress.XtraEditors
         public CheckEdit()
         {
             Box = Host(new CheckBox());
-            Box.CheckedChanged += (s, e) => { base.EditValue = Box.Checked; CheckedChanged?.Invoke(this, e); CheckStateChanged?.Invoke(this, e); };
+            Box.CheckedChanged += (s, e) => { if (Box.Checked) ClearGroup(); base.EditValue = Box.Checked; CheckedChanged?.Invoke(this, e); CheckStateChanged?.Invoke(this, e); };
+            Box.Click += (s, e) => { if (!Box.AutoCheck) Box.Checked = true; };
             base.EditValue = false;
         }
+        /// <summary>Check edits with one RadioGroupIndex in one container are exclusive: ticking one clears the others.</summary>
+        void ClearGroup()
+        {
+            if (Properties.RadioGroupIndex < 0 || Parent == null) return;
+            foreach (Control c in Parent.Controls)
+                if (c != this && c is CheckEdit other && other.Properties.RadioGroupIndex == Properties.RadioGroupIndex) other.Checked = false;
+        }
+        /// <summary>The caption as shown: without its simple markup where AllowHtmlDraw is on.</summary>
+        string Shown(string caption) { return Properties.AllowHtmlDraw == DefaultBoolean.True ? LabelControl.PlainText(caption) : caption; }
         /// <summary>The hosted CheckBox.</summary>
         protected CheckBox Box { get; }
         public new RepositoryItemCheckEdit Properties { get { return (RepositoryItemCheckEdit)PropertiesCore; } }
         protected override RepositoryItem PropertiesCore { get; } = new RepositoryItemCheckEdit();
         public bool Checked { get { return Box.Checked; } set { Box.Checked = value; } }
         public CheckState CheckState { get { return Box.CheckState; } set { Box.CheckState = value; } }
-        public override string Text { get { return Properties.Caption; } set { Properties.Caption = value; Box.Text = value; } }
+        public override string Text { get { return Properties.Caption; } set { Properties.Caption = value; Box.Text = Shown(value); } }
         public override object EditValue
         {
             get { return base.EditValue; }
@@ -232,8 +242,10 @@ namespace DevExpress.XtraEditors
         protected override void OnCreateControl()
         {
             base.OnCreateControl();
-            if (Properties.Caption != null) Box.Text = Properties.Caption;
+            if (Properties.Caption != null) Box.Text = Shown(Properties.Caption);
             if (Properties.CheckStyle == CheckStyles.Radio) Box.Appearance = Appearance.Normal;
+            // A ticked one stays ticked when clicked again, as a radio button does.
+            if (Properties.RadioGroupIndex >= 0) Box.AutoCheck = false;
         }
     }
 

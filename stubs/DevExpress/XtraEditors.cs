@@ -4,6 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
+using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using DevExpress.LookAndFeel;
 using DevExpress.Utils;
@@ -84,7 +85,10 @@ namespace DevExpress.XtraEditors
         public DefaultBoolean ShowFocusRectangle { get; set; }
         public DefaultBoolean AllowHtmlDraw { get; set; }
         public ImageLocation ImageLocation { get; set; }
-        public string ToolTip { get; set; }
+        System.Windows.Forms.ToolTip tip;
+        /// <summary>Shown on hover.</summary>
+        public string ToolTip { get { return tip?.GetToolTip(this); } set { (tip = tip ?? new System.Windows.Forms.ToolTip { ShowAlways = true }).SetToolTip(this, value); } }
+        protected override void Dispose(bool disposing) { if (disposing) tip?.Dispose(); base.Dispose(disposing); }
         public ToolTipIconType ToolTipIconType { get; set; }
         public string ToolTipTitle { get; set; }
         public SuperToolTip SuperTip { get; set; }
@@ -109,11 +113,30 @@ namespace DevExpress.XtraEditors
 
     public partial class LabelControl : Label
     {
+        LabelAutoSizeMode autoSizeMode;
         public LabelControl() { AutoSize = true; }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public AppearanceObject AppearanceHovered { get; } = new AppearanceObject();
-        public LabelAutoSizeMode AutoSizeMode { get; set; }
+        /// <summary>Vertical: the width stays and the text wraps in it, the height fits the text.</summary>
+        public LabelAutoSizeMode AutoSizeMode { get { return autoSizeMode; } set { autoSizeMode = value; if (Wraps) AutoSize = false; FitHeight(); } }
+        /// <summary>The Text's simple markup is shown as plain text.</summary>
         public bool AllowHtmlString { get; set; }
+        bool Wraps { get { return autoSizeMode == LabelAutoSizeMode.Vertical; } }
+        string Shown { get { return AllowHtmlString ? PlainText(Text) : Text; } }
+        void FitHeight() { if (Wraps) Height = TextRenderer.MeasureText(Shown, Font, new Size(Width, 0), TextFormatFlags.WordBreak).Height; }
+        protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); FitHeight(); }
+        protected override void OnFontChanged(EventArgs e) { base.OnFontChanged(e); FitHeight(); }
+        protected override void OnResize(EventArgs e) { base.OnResize(e); FitHeight(); }
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            if (!AllowHtmlString && !Wraps) { base.OnPaint(e); return; }
+            TextRenderer.DrawText(e.Graphics, Shown, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText, TextFormatFlags.WordBreak);
+        }
+        /// <summary>The text without its simple markup (&lt;b&gt;, &lt;i&gt;, &lt;u&gt;, &lt;href=...&gt;, ...); &lt;br&gt; as a line break.</summary>
+        internal static string PlainText(string html)
+        {
+            return html == null ? null : Regex.Replace(Regex.Replace(html, @"<br\s*/?>", "\n", RegexOptions.IgnoreCase), @"</?[a-z]+(=[^<>]*)?>", "", RegexOptions.IgnoreCase);
+        }
         public bool LineVisible { get; set; }
         public bool ShowLineShadow { get; set; }
         public string ToolTip { get; set; }
