@@ -231,7 +231,7 @@ namespace DevExpress.XtraEditors
         protected override RepositoryItem PropertiesCore { get; } = new RepositoryItemCheckEdit();
         public bool Checked { get { return Box.Checked; } set { Box.Checked = value; } }
         public CheckState CheckState { get { return Box.CheckState; } set { Box.CheckState = value; } }
-        public override string Text { get { return Properties.Caption; } set { Properties.Caption = value; Box.Text = Shown(value); } }
+        public override string Text { get { return Properties.Caption ?? ""; } set { Properties.Caption = value; Box.Text = Shown(value); } }
         public override object EditValue
         {
             get { return base.EditValue; }

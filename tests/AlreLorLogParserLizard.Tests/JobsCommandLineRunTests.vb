@@ -103,6 +103,9 @@ Public Class JobsCommandLineRunTests
             .SelectedIDs = New List(Of Guid) From {New Guid("7b1d4f54-3a7c-4e2b-8b64-1e3d9f1f2b02")},
             .Parameters = New RunQueryParameters With {.Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV, .OutputFolder = MyAppSettings.OtherOptions.DefaultOutputFolder, .OutputFileName = "squares"}})
         Dim line As String = Nothing
+        ' The Other tab opens beside the Output tab.
+        JobsSetup.OnUi(w, Sub() CType(JobsSetup.Field(w, "XtraTabControl1"), DevExpress.XtraTab.XtraTabControl).SelectedTabPage = CType(JobsSetup.Field(w, "XtraTabPage2"), DevExpress.XtraTab.XtraTabPage))
+        Assert.True(w.Visible AndAlso CType(JobsSetup.Field(w, "chkAutoRun"), Control).IsHandleCreated)
         JobsSetup.RunAnswering(Sub() CType(JobsSetup.Field(w, "btnCopyCommandLine"), IButtonControl).PerformClick(),
                                Function(d)
                                    line = Clipboard.GetText()
