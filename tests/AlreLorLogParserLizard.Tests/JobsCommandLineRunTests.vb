@@ -94,14 +94,16 @@ Public Class JobsCommandLineRunTests
         Assert.Equal({"plum,2", "apple,3", "pear,5"}, shown.Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & "," & r(1).ToString()))
     End Sub
 
-    ''' <summary>Issues 32 and 36: the command line that Run with Parameters copies for a saved query of the sample set, with the
-    ''' output folder it offers by default (ending in a backslash), runs it and saves into that folder.</summary>
+    ''' <summary>Issues 32, 36 and 39: the command line that Run with Parameters copies for a saved query of the sample set, with the
+    ''' output folder it offers by default (ending in a backslash) and a command that quotes the query's name (it holds spaces), runs
+    ''' it, saves into that folder and runs the command.</summary>
     <Fact>
     Public Sub RunWithParametersCommandLineRunsSavedQuery()
         JobsSetup.Root()
+        Dim done = Path.Combine(m_Home, "Numbers and squares.done")
         Dim w = JobsSetup.ShowOnUi(Function() New frmRunQueryParameters With {
             .SelectedIDs = New List(Of Guid) From {New Guid("7b1d4f54-3a7c-4e2b-8b64-1e3d9f1f2b02")},
-            .Parameters = New RunQueryParameters With {.Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV, .OutputFolder = MyAppSettings.OtherOptions.DefaultOutputFolder, .OutputFileName = "squares"}})
+            .Parameters = New RunQueryParameters With {.Flags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV, .OutputFolder = MyAppSettings.OtherOptions.DefaultOutputFolder, .OutputFileName = "squares", .RunThisCommandAfterEachFileIsCreated = $"touch ""{m_Home}/{{2}}.done"""}})
         Dim line As String = Nothing
         ' The Other tab opens beside the Output tab.
         JobsSetup.OnUi(w, Sub() CType(JobsSetup.Field(w, "XtraTabControl1"), DevExpress.XtraTab.XtraTabControl).SelectedTabPage = CType(JobsSetup.Field(w, "XtraTabPage2"), DevExpress.XtraTab.XtraTabPage))
@@ -118,7 +120,7 @@ Public Class JobsCommandLineRunTests
         Dim squares = {"Number,Square"}.Concat(Enumerable.Range(1, 10).Select(Function(x) $"{x},{x * x}"))
         Dim csv = Path.Combine(MyAppSettings.OtherOptions.DefaultOutputFolder, "squares.csv")
         Try
-            Assert.True(JobsSetup.WaitFor(Function() Lines(csv).SequenceEqual(squares), answer:=False), "no output file")
+            Assert.True(JobsSetup.WaitFor(Function() Lines(csv).SequenceEqual(squares) AndAlso File.Exists(done), answer:=False), "no output file, or the command did not run")
             ' The program's arguments as Main receives them.
             Assert.Contains("-outdir=" & MyAppSettings.OtherOptions.DefaultOutputFolder, File.ReadAllText($"/proc/{m_Program.Id}/cmdline").Split(ChrW(0)))
         Finally

@@ -57,13 +57,14 @@ Namespace RunningApplication
         End Property
 
         ''' <summary>
-        ''' Quotes a value that holds spaces or quotes, so that the parser reads it back whole. Backslashes that end a
-        ''' quoted value are doubled, as a shell and the Windows argument rules read \" as a quote inside the value.
+        ''' Quotes a value that holds spaces or quotes, so that the parser reads it back whole. A quote inside is written
+        ''' as \", which a shell and the Windows argument rules both read as a quote; backslashes before it or at the
+        ''' value's end are doubled.
         ''' </summary>
         Public Shared Function EncodeParameterArgument(value As String) As String
             If String.IsNullOrEmpty(value) Then Return """"""
             If value.IndexOfAny({" "c, ControlChars.Tab, """"c, ControlChars.Cr, ControlChars.Lf}) < 0 Then Return value
-            Return """" & Regex.Replace(value.Replace("""", """"""), "\\+\z", "$0$0") & """"
+            Return """" & Regex.Replace(Regex.Replace(value, "(\\*)""", "$1$1\"""), "\\+\z", "$0$0") & """"
         End Function
     End Class
 
