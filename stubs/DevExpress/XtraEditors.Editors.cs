@@ -11,10 +11,21 @@ using DevExpress.XtraEditors.Repository;
 
 namespace DevExpress.XtraEditors
 {
+    /// <summary>A tip shown on hover over a control and the controls it hosts, also when its window is not active.</summary>
+    sealed class HoverTip : System.Windows.Forms.ToolTip
+    {
+        readonly Control owner;
+        public HoverTip(Control owner) { ShowAlways = true; this.owner = owner; owner.Disposed += (s, e) => Dispose(); }
+        public string Text { get { return GetToolTip(owner); } set { Set(owner, value); } }
+        void Set(Control c, string text) { SetToolTip(c, text); foreach (Control child in c.Controls) Set(child, text); }
+    }
+
     public partial class BaseControl : Control
     {
+        HoverTip tip;
         public UserLookAndFeel LookAndFeel { get; } = new UserLookAndFeel();
-        public string ToolTip { get; set; }
+        /// <summary>Shown on hover over the editor and the control it hosts.</summary>
+        public string ToolTip { get { return tip?.Text; } set { (tip = tip ?? new HoverTip(this)).Text = value; } }
         public string ToolTipTitle { get; set; }
         public ToolTipIconType ToolTipIconType { get; set; }
         public SuperToolTip SuperTip { get; set; }

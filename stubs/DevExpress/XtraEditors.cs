@@ -85,10 +85,9 @@ namespace DevExpress.XtraEditors
         public DefaultBoolean ShowFocusRectangle { get; set; }
         public DefaultBoolean AllowHtmlDraw { get; set; }
         public ImageLocation ImageLocation { get; set; }
-        System.Windows.Forms.ToolTip tip;
+        HoverTip tip;
         /// <summary>Shown on hover.</summary>
-        public string ToolTip { get { return tip?.GetToolTip(this); } set { (tip = tip ?? new System.Windows.Forms.ToolTip { ShowAlways = true }).SetToolTip(this, value); } }
-        protected override void Dispose(bool disposing) { if (disposing) tip?.Dispose(); base.Dispose(disposing); }
+        public string ToolTip { get { return tip?.Text; } set { (tip = tip ?? new HoverTip(this)).Text = value; } }
         public ToolTipIconType ToolTipIconType { get; set; }
         public string ToolTipTitle { get; set; }
         public SuperToolTip SuperTip { get; set; }
