@@ -15,7 +15,10 @@ namespace DevExpress.XtraTab
         public XtraTabPage(string text) : base(text) { }
         public AppearanceObject Appearance { get; } = new AppearanceObject();
         public DevExpress.XtraEditors.ImageOptions ImageOptions { get; } = new DevExpress.XtraEditors.ImageOptions();
-        public bool PageVisible { get; set; } = true;
+        bool pageVisible = true;
+        internal XtraTabControl Owner;
+        // A hidden page keeps its place in TabPages but has no tab: the TabControl shows the visible pages only.
+        public bool PageVisible { get { return pageVisible; } set { pageVisible = value; Owner?.ShowPages(); } }
         public DefaultBoolean ShowCloseButton { get; set; }
         public string Tooltip { get; set; }
     }
@@ -23,19 +26,20 @@ namespace DevExpress.XtraTab
     public partial class XtraTabPageCollection
     {
         readonly XtraTabControl owner;
+        readonly System.Collections.Generic.List<XtraTabPage> pages = new System.Collections.Generic.List<XtraTabPage>();
         public XtraTabPageCollection(XtraTabControl owner) { this.owner = owner; }
-        public int Count { get { return owner.TabPagesCore.Count; } }
-        public XtraTabPage this[int index] { get { return (XtraTabPage)owner.TabPagesCore[index]; } }
-        public void Add(XtraTabPage page) { owner.TabPagesCore.Add(page); }
+        public int Count { get { return pages.Count; } }
+        public XtraTabPage this[int index] { get { return pages[index]; } }
+        public void Add(XtraTabPage page) { Insert(pages.Count, page); }
         public XtraTabPage Add(string text) { var p = new XtraTabPage(text); Add(p); return p; }
         public void AddRange(params XtraTabPage[] pages) { foreach (var p in pages) Add(p); }
-        public void Insert(int index, XtraTabPage page) { owner.TabPagesCore.Insert(index, page); }
-        public void Remove(XtraTabPage page) { owner.TabPagesCore.Remove(page); }
-        public void RemoveAt(int index) { owner.TabPagesCore.RemoveAt(index); }
-        public void Clear() { owner.TabPagesCore.Clear(); }
-        public bool Contains(XtraTabPage page) { return owner.TabPagesCore.Contains(page); }
-        public int IndexOf(XtraTabPage page) { return owner.TabPagesCore.IndexOf(page); }
-        public System.Collections.IEnumerator GetEnumerator() { return owner.TabPagesCore.GetEnumerator(); }
+        public void Insert(int index, XtraTabPage page) { pages.Insert(index, page); page.Owner = owner; owner.ShowPages(); }
+        public void Remove(XtraTabPage page) { pages.Remove(page); page.Owner = null; owner.TabPagesCore.Remove(page); }
+        public void RemoveAt(int index) { Remove(pages[index]); }
+        public void Clear() { pages.ForEach(p => p.Owner = null); pages.Clear(); owner.TabPagesCore.Clear(); }
+        public bool Contains(XtraTabPage page) { return pages.Contains(page); }
+        public int IndexOf(XtraTabPage page) { return pages.IndexOf(page); }
+        public System.Collections.IEnumerator GetEnumerator() { return pages.GetEnumerator(); }
     }
 
     public partial class TabPageChangedEventArgs : EventArgs
@@ -60,8 +64,21 @@ namespace DevExpress.XtraTab
         public void EndInit() { }
         internal TabPageCollection TabPagesCore { get { return base.TabPages; } }
         public new XtraTabPageCollection TabPages { get; }
-        public XtraTabPage SelectedTabPage { get { return SelectedTab as XtraTabPage; } set { SelectedTab = value; } }
-        public int SelectedTabPageIndex { get { return SelectedIndex; } set { SelectedIndex = value; } }
+        // Tabs of the visible pages, in their order among all the pages.
+        internal void ShowPages()
+        {
+            int i = 0;
+            var selected = SelectedTab;
+            foreach (XtraTabPage p in TabPages)
+                if (!p.PageVisible) TabPagesCore.Remove(p);
+                else if (i < TabPagesCore.Count && TabPagesCore[i] == p) i++;
+                else TabPagesCore.Insert(i++, p);
+            // A tab put back before the selected one keeps that one selected.
+            if (selected?.Parent == this) SelectedTab = selected;
+        }
+        // A hidden page is not selected; the index counts hidden pages too.
+        public XtraTabPage SelectedTabPage { get { return SelectedTab as XtraTabPage; } set { if (value == null || value.PageVisible) SelectedTab = value; } }
+        public int SelectedTabPageIndex { get { return TabPages.IndexOf(SelectedTabPage); } set { SelectedTabPage = TabPages[value]; } }
         public DevExpress.XtraEditors.Controls.BorderStyles BorderStyle { get; set; }
         public DevExpress.XtraEditors.Controls.BorderStyles BorderStylePage { get; set; }
         public TabHeaderLocation HeaderLocation { get { return (TabHeaderLocation)(int)Alignment; } set { Alignment = (TabAlignment)(int)value; } }

@@ -121,6 +121,27 @@ Public Class JobsWindowsTests
     End Sub
 
     <Fact>
+    Public Sub OptionsShowTheSqlServerTabOnlyWithLegacyFeatures()
+        Dim main = JobsSetup.MainWindow()
+        Dim tabs As String() = Nothing
+        Dim readTabs = Function(d As Form)
+                           If TypeOf d Is frmOptions Then tabs = CType(JobsSetup.Field(d, "XtraTabControl1"), TabControl).TabPages.Cast(Of TabPage)().Select(Function(p) p.Text).ToArray()
+                           Return DialogResult.Cancel
+                       End Function
+        Dim before = MyAppSettings.Preferences
+        Try
+            MyAppSettings.Preferences = before And Not MyAppSettings.PreferencesEnum.EnableLegacyFeatures
+            RunMainCommand(main, "Options", readTabs)
+            Assert.Equal({"Defaults", "Preferences"}, tabs)
+            MyAppSettings.Preferences = before Or MyAppSettings.PreferencesEnum.EnableLegacyFeatures
+            RunMainCommand(main, "Options", readTabs)
+            Assert.Equal({"Defaults", "Preferences", "SQL Server Query Set"}, tabs)
+        Finally
+            MyAppSettings.Preferences = before
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RightClickInTheQueryEditorShowsInsert()
         Dim shown As String() = Nothing
         JobsQueryTests.RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 1 AS N", withResults:=
