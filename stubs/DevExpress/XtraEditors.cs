@@ -4,6 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
+using System.Linq;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using DevExpress.LookAndFeel;
@@ -127,6 +128,15 @@ namespace DevExpress.XtraEditors
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); FitHeight(); }
         protected override void OnFontChanged(EventArgs e) { base.OnFontChanged(e); FitHeight(); }
         protected override void OnResize(EventArgs e) { base.OnResize(e); FitHeight(); }
+        /// <summary>Auto-sized to the text it shows; where another control stands in its row, it keeps to the room before that control and wraps its text there.</summary>
+        public override Size GetPreferredSize(Size proposedSize)
+        {
+            Size size = Measure(proposedSize);
+            int room = Parent == null ? int.MaxValue : Parent.Controls.Cast<Control>().Where(c => c != this && c.Left > Left && c.Top < Top + size.Height && c.Bottom > Top)
+                .Select(c => c.Left - c.Margin.Left - Margin.Right - Left).DefaultIfEmpty(int.MaxValue).Min();
+            return size.Width <= room ? size : Measure(new Size(room, 0));
+        }
+        Size Measure(Size proposed) { return AllowHtmlString ? TextRenderer.MeasureText(Shown, Font, proposed, TextFormatFlags.WordBreak) : base.GetPreferredSize(proposed); }
         protected override void OnPaint(PaintEventArgs e)
         {
             if (!AllowHtmlString && !Wraps) { base.OnPaint(e); return; }

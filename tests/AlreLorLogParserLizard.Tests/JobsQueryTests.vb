@@ -98,16 +98,22 @@ Public Class JobsQueryTests
     <Fact>
     Public Sub RunWithParametersDialogRunsAndSavesAsChosen()
         Dim outDir = Path.Combine(JobsSetup.Root(), "rwp")
+        Dim autoRun As Control = Nothing, atAutoRun As Control = Nothing
         RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 5 AS N", withResults:=
             Sub(w) JobsSetup.RunAnswering(Sub() JobsSetup.ClickItem(w, "Run With Parameters"),
                                           Function(d)
                                               If TypeOf d IsNot frmRunQueryParameters Then Return DialogResult.Cancel
+                                              ' Other tab: a click at the Auto Run switch's centre reaches the switch, not its label beside it.
+                                              CType(JobsSetup.Field(d, "XtraTabControl1"), DevExpress.XtraTab.XtraTabControl).SelectedTabPage = CType(JobsSetup.Field(d, "XtraTabPage2"), DevExpress.XtraTab.XtraTabPage)
+                                              autoRun = CType(JobsSetup.Field(d, "chkAutoRun"), Control)
+                                              atAutoRun = autoRun.Parent.GetChildAtPoint(New Drawing.Point(autoRun.Left + autoRun.Width \ 2, autoRun.Top + autoRun.Height \ 2))
                                               CType(JobsSetup.Field(d, "txtFolder"), Control).Text = outDir
                                               CType(JobsSetup.Field(d, "txtOutputFileName"), Control).Text = "five"
                                               CType(JobsSetup.Field(d, "flagsCommandFlags"), ucFlags).Value = RunQueryParameters.RunQueryParametersFlags.SaveToCSV
                                               CType(JobsSetup.Field(d, "btnOk"), Button).PerformClick()
                                               Return DialogResult.None
                                           End Function))
+        Assert.Same(autoRun, atAutoRun)
         Dim csv = Path.Combine(outDir, "five.csv")
         Assert.True(JobsSetup.WaitFor(Function() File.Exists(csv), 30, answer:=False), "no output file")
         Assert.Equal({"N", "5"}, File.ReadAllLines(csv).Where(Function(l) l.Trim() <> "").Select(Function(l) l.Trim(""""c)))
