@@ -127,15 +127,64 @@ namespace DevExpress.XtraEditors
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); FitHeight(); }
         protected override void OnFontChanged(EventArgs e) { base.OnFontChanged(e); FitHeight(); }
         protected override void OnResize(EventArgs e) { base.OnResize(e); FitHeight(); }
+        /// <summary>Wrapped, marked-up or link text is drawn in its HAlignment, its links in blue.</summary>
         protected override void OnPaint(PaintEventArgs e)
         {
-            if (!AllowHtmlString && !Wraps) { base.OnPaint(e); return; }
-            TextRenderer.DrawText(e.Graphics, Shown, Font, ClientRectangle, Enabled ? ForeColor : SystemColors.GrayText, TextFormatFlags.WordBreak);
+            if (!AllowHtmlString && !Wraps && !(this is HyperlinkLabelControl)) { base.OnPaint(e); return; }
+            string shown; var links = Links(out shown);
+            using (var f = Format())
+            {
+                var areas = LinkAreas(e.Graphics, shown, links, f);
+                foreach (var a in areas) e.Graphics.ExcludeClip(a);
+                using (var b = new SolidBrush(Enabled ? ForeColor : SystemColors.GrayText)) e.Graphics.DrawString(shown, Font, b, ClientRectangle, f);
+                foreach (var a in areas) { e.Graphics.Clip = a; e.Graphics.DrawString(shown, Font, Enabled ? Brushes.Blue : SystemBrushes.GrayText, ClientRectangle, f); }
+            }
         }
-        /// <summary>The text without its simple markup (&lt;b&gt;, &lt;i&gt;, &lt;u&gt;, &lt;href=...&gt;, ...); &lt;br&gt; as a line break.</summary>
-        internal static string PlainText(string html)
+        /// <summary>A click on a link's text raises HyperlinkClick with its Link and Text.</summary>
+        protected override void OnMouseClick(MouseEventArgs e)
         {
-            return html == null ? null : Regex.Replace(Regex.Replace(html, @"<br\s*/?>", "\n", RegexOptions.IgnoreCase), @"</?[a-z]+(=[^<>]*)?>", "", RegexOptions.IgnoreCase);
+            base.OnMouseClick(e);
+            string shown; var links = Links(out shown);
+            using (var g = CreateGraphics()) using (var f = Format())
+            {
+                var areas = LinkAreas(g, shown, links, f);
+                for (int i = 0; i < areas.Length; i++)
+                    if (areas[i].IsVisible(e.Location)) { HyperlinkClick?.Invoke(this, new HyperlinkClickEventArgs { Link = links[i].Key, Text = shown.Substring(links[i].Value.First, links[i].Value.Length) }); return; }
+            }
+        }
+        StringFormat Format()
+        {
+            var h = Appearance.TextOptions.HAlignment;
+            return new StringFormat { Alignment = h == HorzAlignment.Center ? StringAlignment.Center : h == HorzAlignment.Far ? StringAlignment.Far : StringAlignment.Near };
+        }
+        /// <summary>The shown text's links (target, character range); a HyperlinkLabelControl's text without links is one.</summary>
+        List<KeyValuePair<string, CharacterRange>> Links(out string shown)
+        {
+            var links = new List<KeyValuePair<string, CharacterRange>>();
+            shown = (AllowHtmlString ? PlainText(Text, links) : Text) ?? "";
+            if (this is HyperlinkLabelControl && links.Count == 0) links.Add(new KeyValuePair<string, CharacterRange>(shown, new CharacterRange(0, shown.Length)));
+            return links;
+        }
+        Region[] LinkAreas(Graphics g, string shown, List<KeyValuePair<string, CharacterRange>> links, StringFormat f)
+        {
+            if (links.Count == 0) return new Region[0];
+            f.SetMeasurableCharacterRanges(links.ConvertAll(l => l.Value).ToArray());
+            return g.MeasureCharacterRanges(shown, Font, ClientRectangle, f);
+        }
+        /// <summary>The text without its simple markup (&lt;b&gt;, &lt;i&gt;, &lt;u&gt;, &lt;href=...&gt;, ...); &lt;br&gt; as a line break.
+        /// Links, where given, gets each &lt;href=...&gt;'s target (its entities decoded) and its text's range.</summary>
+        internal static string PlainText(string html, List<KeyValuePair<string, CharacterRange>> links = null)
+        {
+            if (html == null) return null;
+            int delta = 0, start = 0; string href = null;
+            return Regex.Replace(html, @"<br\s*/?>|</?([a-z]+)(=([^<>]*))?>", m =>
+            {
+                string r = m.Groups[1].Success ? "" : "\n"; int at = m.Index + delta; delta += r.Length - m.Length;
+                if (links != null && m.Groups[1].Value.Equals("href", StringComparison.OrdinalIgnoreCase))
+                    if (m.Value[1] != '/') { href = System.Net.WebUtility.HtmlDecode(m.Groups[3].Value); start = at; }
+                    else if (href != null) links.Add(new KeyValuePair<string, CharacterRange>(href, new CharacterRange(start, at - start)));
+                return r;
+            }, RegexOptions.IgnoreCase);
         }
         public bool LineVisible { get; set; }
         public bool ShowLineShadow { get; set; }

@@ -158,12 +158,14 @@ Public Class frmQuestionHtmlForm
             frm.Text = caption
             frm.Size = New Size(520, 260)
             frm.StartPosition = FormStartPosition.CenterScreen
+            frm.Padding = New Padding(8)
             Dim yes As New Button With {.Text = "Yes", .DialogResult = DialogResult.Yes, .Dock = DockStyle.Right}
             Dim no As New Button With {.Text = "No", .DialogResult = DialogResult.No, .Dock = DockStyle.Right}
             Dim buttons As New Panel With {.Dock = DockStyle.Bottom, .Height = 28}
             buttons.Controls.AddRange({yes, no})
-            Dim plain = System.Text.RegularExpressions.Regex.Replace(text, "</?href[^>]*>", "")
-            frm.Controls.Add(New TextBox With {.Text = plain, .Multiline = True, .ReadOnly = True, .Dock = DockStyle.Fill, .WordWrap = True})
+            Dim message As New LabelControl With {.AllowHtmlString = True, .AutoSize = False, .Text = text, .Dock = DockStyle.Fill}
+            AddHandler message.HyperlinkClick, Sub(s, e) HelpersUI.HandleHyperLink(e.Link)
+            frm.Controls.Add(message)
             frm.Controls.Add(buttons)
             frm.CancelButton = no
             Return frm.ShowDialog(owner)
