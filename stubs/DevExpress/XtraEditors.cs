@@ -122,7 +122,7 @@ namespace DevExpress.XtraEditors
         /// <summary>The Text's simple markup is shown as plain text.</summary>
         public bool AllowHtmlString { get; set; }
         bool Wraps { get { return autoSizeMode == LabelAutoSizeMode.Vertical; } }
-        string Shown { get { return AllowHtmlString ? PlainText(Text) : Text; } }
+        string Shown { get { string shown; Links(out shown); return shown; } }
         void FitHeight() { if (Wraps) Height = TextRenderer.MeasureText(Shown, Font, new Size(Width, 0), TextFormatFlags.WordBreak).Height; }
         protected override void OnTextChanged(EventArgs e) { base.OnTextChanged(e); FitHeight(); }
         protected override void OnFontChanged(EventArgs e) { base.OnFontChanged(e); FitHeight(); }
