@@ -35,7 +35,8 @@ namespace EvveTia.Classes.AcessoDados
             {
                 using (TransactionScope TransactionScope = new TransactionScope(TransactionScopeOption.Required, TransactionOptions))
                 {
-                    using (SqlBulkCopy BulkCopy = new SqlBulkCopy((SqlConnection)ActiveConnection()))
+                    using (SqlConnection BulkConnection = (SqlConnection)ActiveConnection())
+                    using (SqlBulkCopy BulkCopy = new SqlBulkCopy(BulkConnection))
                     {
                         BulkCopy.BulkCopyTimeout = 1200000;
                         BulkCopy.DestinationTableName = tableName;
@@ -237,20 +238,28 @@ namespace EvveTia.Classes.AcessoDados
             DataSet ds = new DataSet();
             // Create a new instance of the command using the connection
             IDbConnection _Connection = ObjectConnection();
-            _Connection.Open();
-            ObjectCommand.Connection = _Connection;
-            ObjectCommand.CommandTimeout = 120000;
+            try
+            {
+                _Connection.Open();
+                ObjectCommand.Connection = _Connection;
+                ObjectCommand.CommandTimeout = 120000;
 
-            // Create a new adapter
-            ds.EnforceConstraints = false;
-            ds.Tables.Add("Geral");
-            ds.Tables["Geral"].BeginLoadData();
-            SqlDataAdapter da = new SqlDataAdapter((SqlCommand)ObjectCommand);
+                // Create a new adapter
+                ds.EnforceConstraints = false;
+                ds.Tables.Add("Geral");
+                ds.Tables["Geral"].BeginLoadData();
+                SqlDataAdapter da = new SqlDataAdapter((SqlCommand)ObjectCommand);
 
-            // Use the Fill method to retrieve the data
-            da.Fill(ds.Tables["Geral"]);
-            ds.Tables["Geral"].EndLoadData();
-            return ds;
+                // Use the Fill method to retrieve the data
+                da.Fill(ds.Tables["Geral"]);
+                ds.Tables["Geral"].EndLoadData();
+                return ds;
+            }
+            finally
+            {
+                _Connection.Close();
+                _Connection.Dispose();
+            }
         }
 
         [Obsolete("ESTE MÉTODO ESTA OBSOLETO. USE PROJETO (DalviZa) CLASSE (DbHelper) MÉTODO (GetDataReader)")]
@@ -262,7 +271,7 @@ namespace EvveTia.Classes.AcessoDados
             ObjectCommand.CommandTimeout = 120000;
 
             // Create the DataReader
-            IDataReader _SqlDataReader = ObjectCommand.ExecuteReader();
+            IDataReader _SqlDataReader = ObjectCommand.ExecuteReader(CommandBehavior.CloseConnection);
             return _SqlDataReader;
         }
 
@@ -411,7 +420,11 @@ namespace EvveTia.Classes.AcessoDados
 
                     num++;
 
-                    if (item.DbType == DbType.Int16 || item.DbType == DbType.Int32 || item.DbType == DbType.Int64 ||//VERIFICAÇÃO PARA TIPOS INTEIROS
+                    if (item.Value == DBNull.Value)
+                    {
+                        SqlCmd.Append("NULL" + (num < objectCommand.Parameters.Count ? "," : "); "));
+                    }
+                    else if (item.DbType == DbType.Int16 || item.DbType == DbType.Int32 || item.DbType == DbType.Int64 ||//VERIFICAÇÃO PARA TIPOS INTEIROS
                         item.DbType == DbType.Double || item.DbType == DbType.Currency || item.DbType == DbType.Decimal || item.DbType == DbType.VarNumeric || //VERIFICAÇÃO PARA TIPOS DOUBLE
                         item.DbType == DbType.Single) //VERIFICAÇÃO PARA TIPOS REAL
                     {
@@ -441,7 +454,7 @@ namespace EvveTia.Classes.AcessoDados
         {
             int num = 0;
             bool isDate = false;
-            string SqlCmd = objectCommand.CommandText;
+            string SqlCmd = objectCommand.CommandText + " ";
 
             if (objectCommand.Parameters.Count == 0)
                 return objectCommand.CommandText;
@@ -451,7 +464,13 @@ namespace EvveTia.Classes.AcessoDados
                 {
                     num++;
 
-                    if (Param.DbType == DbType.DateTime || Param.DbType == DbType.DateTime2)
+                    if (Param.Value == DBNull.Value)
+                    {
+                        SqlCmd = SqlCmd.Replace(Param.ParameterName + " ", "NULL ");
+                        SqlCmd = SqlCmd.Replace(Param.ParameterName + ",", "NULL,");
+                        SqlCmd = SqlCmd.Replace(Param.ParameterName + ")", "NULL)");
+                    }
+                    else if (Param.DbType == DbType.DateTime || Param.DbType == DbType.DateTime2)
                     {
                         isDate = true;
                         SqlCmd = SqlCmd.Replace(Param.ParameterName + " ", "'" + ((DateTime)Param.Value).ToString("dd/MM/yyyy HH:mm:ss").Replace("'", "") + "' ");
