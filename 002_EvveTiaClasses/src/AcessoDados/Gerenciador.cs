@@ -44,9 +44,8 @@ namespace EvveTia.Classes.AcessoDados
 
         public static bool ExistsForeignKey<T>(T objectType)
         {
-            // A null scalar counts as zero. The conversion goes through Int16, so a count above
-            // 32767 throws.
-            int qtd = Convert.ToInt16(DAL.ExecuteScalar(CommandSql.ExistsForeignKey<T>(objectType))??0);
+            // A null scalar counts as zero.
+            int qtd = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.ExistsForeignKey<T>(objectType))??0);
             return qtd > 0;
         }
         public static Object MaxValue<T>(T objectType, string field)
@@ -360,7 +359,7 @@ namespace EvveTia.Classes.AcessoDados
         public static string DeletaPermissaoBalcaoCaixa(string tela, string funcao)
         {
             DbHelper db = new DbHelper();
-            var cmd = DbHelper.CriarComando("DELETE FROM detnew..[ConfigPermissao] WHERE ConfigPermissao.Tela = @Tela and ConfigPermissao.Funcao = @Funcao", 120, CommandType.Text);
+            var cmd = DbHelper.CriarComando("DELETE FROM soldarenNEW..[ConfigPermissao] WHERE ConfigPermissao.Tela = @Tela and ConfigPermissao.Funcao = @Funcao", 120, CommandType.Text);
             cmd.Parameters.Add(DAL.ObjectParameter("@Tela", tela ?? ""));
             cmd.Parameters.Add(DAL.ObjectParameter("@Funcao", funcao ?? ""));
             return System.Convert.ToString(db.ExecuteNonQuery(cmd,
@@ -468,7 +467,7 @@ namespace EvveTia.Classes.AcessoDados
                     }
                     else
                     {
-                        comandoSQL = "UPDATE DETNEW..ConfigIMG SET Imagem = @IMG WHERE Chave = @Chave";
+                        comandoSQL = "UPDATE SoldarenNEW..ConfigIMG SET Imagem = @IMG WHERE Chave = @Chave";
                     }
 
 
