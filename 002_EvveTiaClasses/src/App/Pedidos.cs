@@ -45,8 +45,8 @@ namespace EvveTia.Classes.App
 
         /// <summary>
         /// Geocodes a postcode and returns a single-entry dictionary whose key is the latitude and
-        /// whose value is the longitude. Callers read it with ElementAt(0), so it must keep exactly
-        /// one entry.
+        /// whose value is the longitude. It is empty when no location is found; otherwise it keeps
+        /// exactly one entry, which callers read with ElementAt(0).
         /// </summary>
         public static Dictionary<double, double> ConverterLocalizacao(string Cep)
         {
@@ -66,6 +66,8 @@ namespace EvveTia.Classes.App
 
             // Only the first geocoding result is used. Any other candidate locations the service
             // returns are ignored.
+            if (ret == null || ret.Results == null || ret.Results.Count == 0)
+                return new Dictionary<double, double>();
             var loc = ret.Results[0].Geometry.Location;
             var location = new Dictionary<double, double> {
               { loc.Lat,loc.Lng},
@@ -170,7 +172,8 @@ namespace EvveTia.Classes.App
                 where CAB.Status = 'A'";
             List<Pedido> ped = new List<Pedido>();
 
-            System.Data.IDataReader leitura = DAL.GetDataReader(CommandSql.Select(cmd));
+            using (System.Data.IDataReader leitura = DAL.GetDataReader(CommandSql.Select(cmd)))
+            {
             Dictionary<double, double> locEnterega = new Dictionary<double, double>();
             Empresa listEmp = new Empresa();
 
@@ -194,7 +197,7 @@ namespace EvveTia.Classes.App
                     // listEmp keeps its value across iterations. It is only read for rows whose
                     // store column is zero, which are exactly the rows that reassign it just
                     // above.
-                    listEmp = LocalizacaoEmp(locEnterega.ElementAt(0).Key, locEnterega.ElementAt(0).Value); //Convertendo as lat long Google em Empresa.
+                    listEmp = locEnterega.Count == 0 ? new Empresa() : LocalizacaoEmp(locEnterega.ElementAt(0).Key, locEnterega.ElementAt(0).Value); //Convertendo as lat long Google em Empresa.
                 }
                
 
@@ -220,6 +223,7 @@ namespace EvveTia.Classes.App
                     CodCidade= Convert.ToInt32(leitura.GetValue(16)),
                     Troco= Convert.ToDecimal(leitura.GetValue(17))
                 });
+            }
             }
             return ped;
 
