@@ -113,11 +113,9 @@ namespace EvveTia.Classes.Beneficios
         public static Image Base64ToImage(string base64String)
         {
             byte[] imageBytes = Convert.FromBase64String(base64String);
-            using (var ms = new MemoryStream(imageBytes, 0, imageBytes.Length))
-            {
-                var image = Image.FromStream(ms, true);
-                return image;
-            }
+            // The stream stays open for the lifetime of the image, as Image.FromStream requires.
+            var ms = new MemoryStream(imageBytes, 0, imageBytes.Length);
+            return Image.FromStream(ms, true);
         }
 
         public static void Excluir(int CodBeneficio)
