@@ -74,14 +74,14 @@ namespace EvveTia.Classes.Beneficios
         /// Finds the benefit that owns a card. If nothing matches, it returns a new empty
         /// Beneficios with CodBeneficio 0, never null. Only the first row is used.
         /// </summary>
-        public static Beneficios Buscar(Single NumCartao)
+        public static Beneficios Buscar(Double NumCartao)
         {
             Beneficios Retorno = new Beneficios();
 
             System.Data.IDbCommand comando = AcessoDados.DAL.ObjectCommand();
             comando.CommandText = "SELECT CodBeneficio,Descricao,TipoPreco,DescAdicional,AcumPonto,ValorPonto,ConsPV " +
                             "From DETNEW..Beneficios Where CodBeneficio in" +
-                            "(Select CodBeneficio From DETNEW..CartoesBeneficio where NumCartao =" + NumCartao.ToString() + ")";
+                            "(Select CodBeneficio From DETNEW..CartoesBeneficio where NumCartao =" + Convert.ToInt64(NumCartao).ToString() + ")";
             using (System.Data.IDataReader reader = AcessoDados.DAL.GetDataReader(comando))
             {
                 if (reader != null)

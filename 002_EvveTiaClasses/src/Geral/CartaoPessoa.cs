@@ -70,7 +70,7 @@ namespace EvveTia.Classes.Geral
         /// </summary>
         /// <param name="NumCartao"></param>
         /// <returns></returns>
-        public static CartaoPessoa Buscar(float NumCartao)
+        public static CartaoPessoa Buscar(double NumCartao)
         {
             // With no matching card an empty CartaoPessoa (CodPessoa 0) is returned, not null.
             CartaoPessoa cartao = new CartaoPessoa();
@@ -80,7 +80,7 @@ namespace EvveTia.Classes.Geral
                                " on CartaoPessoa.NumCartao = CartoesBeneficio.NumCartao " +
                                " inner join DETNEW..Beneficios " +
                                " on Beneficios.CodBeneficio = CartoesBeneficio.CodBeneficio" +
-                               " WHERE CartaoPessoa.NumCartao = " + NumCartao;
+                               " WHERE CartaoPessoa.NumCartao = " + Convert.ToInt64(NumCartao);
             using (IDataReader dr = DAL.GetDataReader(sele))
             {
                 if (dr == null) return cartao;
