@@ -234,13 +234,13 @@ namespace EvveTia.Classes.Cadastros
                         // maximum counts as a positive discount. For example, PrecoVenda 18 and
                         // PrecoMaximo 20 give 2.00.
                         margemValor = ((dr["PrecoVenda"].ToDecimal() - dr[precoRef].ToDecimal()) * (precoRef == "PrecoMaximo" ? -1 : 1)).RoundDecimal(2);
-                        if (precoAbc > 0)
+                        // A zero reference value gives no percentage, so the product keeps a
+                        // margin of 0 instead of dividing by zero.
+                        if (precoAbc > 0 && dr[precoRef].ToDecimal() != 0)
                         {
                             var precoRefDecimal = dr[precoRef].ToDecimal();
                             // The margin as a percentage of the current reference value. For
-                            // example, 2.00 over 20.00 gives 10.00. The same reference value is
-                            // divided by, so a zero in that column would end the whole load
-                            // through the catch below.
+                            // example, 2.00 over 20.00 gives 10.00.
                             novaMargem = Convert.ToDecimal((margemValor / precoRefDecimal) * 100).RoundDecimal(2);
                             // Price levels 2 to 4 get their own percentage only when they
                             // currently hold a price. Otherwise the percentage stays 0, and the
@@ -277,10 +277,11 @@ namespace EvveTia.Classes.Cadastros
                 }
                 return dt;
             }
-            catch (Exception)
+            catch (Exception ex)
             {
-                // On any failure the caller gets a table without the columns defined above, not a
-                // partially filled one.
+                // On any failure the error is shown and the caller gets a table without the
+                // columns defined above, not a partially filled one.
+                GeralSoldaren.Message.Show("Problema ao carregar alterações de preço: " + ex.Message, TipoMensagem.Bloqueio);
                 return new DataTable();
             }
         }
@@ -324,26 +325,26 @@ namespace EvveTia.Classes.Cadastros
                         // means renumbering every index here.
                         AbcFarma ItensAbcFarma = new AbcFarma()
                         {
-                            Med_Abc = dt.GetString(0),
-                            Med_Ctr = dt.GetString(1),
-                            Med_Lab = dt.GetString(2),
-                            Lab_Nom = dt.GetString(3),
-                            Med_Des = dt.GetString(4),
-                            Med_Apr = dt.GetString(5),
+                            Med_Abc = Convert.ToString(dt[0] ?? ""),
+                            Med_Ctr = Convert.ToString(dt[1] ?? ""),
+                            Med_Lab = Convert.ToString(dt[2] ?? ""),
+                            Lab_Nom = Convert.ToString(dt[3] ?? ""),
+                            Med_Des = Convert.ToString(dt[4] ?? ""),
+                            Med_Apr = Convert.ToString(dt[5] ?? ""),
                             Med_Fra1 = dt.GetDecimal(6),
                             Med_Uni = dt.GetDecimal(7),
                             Med_IPI = dt.GetDecimal(8),
-                            Med_DtVig = dt.GetString(9),
-                            Exp_13 = dt.GetString(10),
-                            Med_Barra = dt.GetString(11),
-                            Med_NegPos = dt.GetString(13),
-                            Med_Princi = dt.GetString(14),
-                            Med_Neutro = dt.GetString(15),
+                            Med_DtVig = Convert.ToString(dt[9] ?? ""),
+                            Exp_13 = Convert.ToString(dt[10] ?? ""),
+                            Med_Barra = Convert.ToString(dt[11] ?? ""),
+                            Med_NegPos = Convert.ToString(dt[13] ?? ""),
+                            Med_Princi = Convert.ToString(dt[14] ?? ""),
+                            Med_Neutro = Convert.ToString(dt[15] ?? ""),
                             Med_Pla1 = dt.GetDecimal(16),
                             Med_Pco1 = dt.GetDecimal(17),
                             Classif = dt.GetString(18) ?? "",
                             Lista = dt.GetString(19) ?? "",
-                            Med_RegiMS = dt.GetString(20) ?? "",
+                            Med_RegiMS = Convert.ToString(dt[20] ?? ""),
                             MED_TIPMED = Convert.ToString(dt[21] ?? ""),
                             MED_NCM = Convert.ToString(dt[22] ?? ""),
                             MED_DCB = Convert.ToString(dt[23] ?? ""),
@@ -365,29 +366,36 @@ namespace EvveTia.Classes.Cadastros
         }
         public static void GravarAlteracoesPrecos(List<IDbCommand> comandos)
         {
-            // The store number is reset to 0 before saving, so a later GetTableAlteracoes call in
-            // this session reads store 1.
+            // The store number is set to 0 while saving and restored afterwards.
+            var lojaAtual = GeralSoldaren.NumeroLoja;
             GeralSoldaren.NumeroLoja = 0;
             var transactionOptions = new TransactionOptions
             {
                 IsolationLevel = System.Transactions.IsolationLevel.ReadCommitted,
                 Timeout = TimeSpan.MaxValue
             };
-            // All commands share one ambient transaction. They take effect only if every one
-            // succeeds and Complete is reached. Leaving the scope without Complete undoes them
-            // all.
-            using (var scope = new TransactionScope(TransactionScopeOption.Required, transactionOptions))
+            try
             {
-                try
+                // All commands share one ambient transaction. They take effect only if every one
+                // succeeds and Complete is reached. Leaving the scope without Complete undoes them
+                // all.
+                using (var scope = new TransactionScope(TransactionScopeOption.Required, transactionOptions))
                 {
-                    DAL.ExecuteListCommand(comandos);
-                    scope.Complete();
+                    try
+                    {
+                        DAL.ExecuteListCommand(comandos);
+                        scope.Complete();
+                    }
+                    catch (TransactionAbortedException)
+                    {
+                        Transaction.Current.Rollback();
+                        throw;
+                    }
                 }
-                catch (TransactionAbortedException)
-                {
-                    Transaction.Current.Rollback();
-                    throw;
-                }
+            }
+            finally
+            {
+                GeralSoldaren.NumeroLoja = lojaAtual;
             }
         }
 
@@ -461,11 +469,12 @@ namespace EvveTia.Classes.Cadastros
                 // error leaves the old data in place. The truncate and the inserts run as separate
                 // calls, not in one scope.
                 var db = new DbHelper();
-                db.ExecuteNonQuery(DbHelper.CriarComando("TRUNCATE TABLE DETNEW..ABCFARMA", 120));
-                db.ExecuteNonQueryLista(lst);
+                db.ExecuteNonQuery(DbHelper.CriarComando("TRUNCATE TABLE DETNEW..ABCFARMA", 120), throwException: true);
+                db.ExecuteNonQueryLista(lst, throwException: true);
             }
             catch
             {
+                throw;
             }
         }
         /// <summary>
@@ -509,10 +518,10 @@ namespace EvveTia.Classes.Cadastros
                     {}
                 }
                 var db = new DbHelper();
-                db.ExecuteNonQuery(DbHelper.CriarComando("TRUNCATE TABLE DETNEW..ABCFARMA", 120));
-                db.ExecuteNonQueryLista(lst);
+                db.ExecuteNonQuery(DbHelper.CriarComando("TRUNCATE TABLE DETNEW..ABCFARMA", 120), throwException: true);
+                db.ExecuteNonQueryLista(lst, throwException: true);
             }
-            catch { }
+            catch { throw; }
         }
 
         /// <summary>
