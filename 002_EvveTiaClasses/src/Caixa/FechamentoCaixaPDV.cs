@@ -253,6 +253,9 @@ namespace EvveTia.Classes.Caixa {
             } catch {
 
 
+            } finally {
+                readerFechaCaixa.Dispose();
+                readerFechaCaixaSoldaren.Dispose();
             }
 
         }
@@ -570,7 +573,7 @@ namespace EvveTia.Classes.Caixa {
             try {
                 string sqlDesc = string.Format(@"SET DATEFORMAT DMY;
                              Select SUM(cfp.valor_cfp) as Total 
-                             from CAIXA..CupomFormaPagto as Cf
+                             from CAIXA..CupomFormaPagto as cfp
                              WHERE  cfp.CodEmpresa_cfp= {0} 
                              and CAST(cfp.nrocupom_cfp as varchar) + ';' + nroecf_cfp in(
 							                            Select NroCupom +';'+ NroTerminal from CAIXA..FechamentoCaixaTemp
@@ -580,7 +583,7 @@ namespace EvveTia.Classes.Caixa {
 							                            and DataRefInicial = '{3}'
                              ) AND cfp.CodFPagto_cfp = '-2';
                              Select SUM(cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_LcF)) as numeric(18,2))) as Total
-                             from CAIXA..LogCaixaSoldaren as Cf 
+                             from CAIXA..LogCaixaSoldaren as cfp 
                              WHERE  cfp.CodEmpresa_Lcf= {4} 
                              and CAST(cfp.numero_Lcf as varchar) +';' + NroTerminal_lcf in(
 							                              Select NroCupom +';'+ NroTerminal from CAIXA..FechamentoCaixaTemp

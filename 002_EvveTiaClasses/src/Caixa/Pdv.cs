@@ -124,6 +124,11 @@ select Distinct CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, cast(
             catch
             {
             }
+            finally
+            {
+                LogCaixa.Dispose();
+                LogCaixaSoldaren.Dispose();
+            }
         }
 
 
@@ -213,6 +218,11 @@ select Distinct CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, cast(
             }
             catch
             {
+            }
+            finally
+            {
+                LogCaixa.Dispose();
+                LogCaixaSoldaren.Dispose();
             }
         }
         /// <summary>
