@@ -43,7 +43,7 @@ namespace EvveTia.Classes.Caixa
             // DATEFORMAT DMY must come first or SQL Server can misread the day and month. An
             // Operador of zero or less drops the operator filter and returns every operator of the
             // store.
-            IDataReader dr = datahelper.GetDataReader("SET DATEFORMAT DMY;Select CodMov_mov,Descricao_mov,Valor_mov,Completa_mov,Sequencia_mov,Tipo_cov,Nome_cov,COALESCE(CentroCusto_mov,-1),Guid_Mov,IsPos FROM CAIXA..Movimentacoes inner join CAIXA..CadMovimento on Codigo_Cov = CodMov_mov Where CodEmpresa_mov =" + Loja.ToString() + (Operador > 0 ? " and NroOperador_mov =" + Operador.ToString() : "") + " AND Data_mov BETWEEN '" + Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Data.ToString("dd/MM/yyyy 23:59:59") + "'", false, System.Data.CommandType.Text);
+            using (IDataReader dr = datahelper.GetDataReader("SET DATEFORMAT DMY;Select CodMov_mov,Descricao_mov,Valor_mov,Completa_mov,Sequencia_mov,Tipo_cov,Nome_cov,COALESCE(CentroCusto_mov,-1),Guid_Mov,IsPos FROM CAIXA..Movimentacoes inner join CAIXA..CadMovimento on Codigo_Cov = CodMov_mov Where CodEmpresa_mov =" + Loja.ToString() + (Operador > 0 ? " and NroOperador_mov =" + Operador.ToString() : "") + " AND Data_mov BETWEEN '" + Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Data.ToString("dd/MM/yyyy 23:59:59") + "'", false, System.Data.CommandType.Text))
             while (dr.Read())
             {
                 Movimentacao m = new Movimentacao()
@@ -70,8 +70,8 @@ namespace EvveTia.Classes.Caixa
         {
             DataBaseHelper datahelper = new DataBaseHelper();
             datahelper.LimparParametros();
-            IDataReader dr = datahelper.GetDataReader("Select Codigo_cov,Nome_cov,DescPadrao_cov FROM CAIXA..CadMovimento", false, System.Data.CommandType.Text);
             List<Movimentacao> retorno = new List<Movimentacao>();
+            using (IDataReader dr = datahelper.GetDataReader("Select Codigo_cov,Nome_cov,DescPadrao_cov FROM CAIXA..CadMovimento", false, System.Data.CommandType.Text))
             while (dr.Read())
             {
                 Movimentacao m = new Movimentacao()
@@ -89,7 +89,7 @@ namespace EvveTia.Classes.Caixa
         {
             DataBaseHelper datahelper = new DataBaseHelper();
             datahelper.LimparParametros();
-            string cmd = @" SELECT  CodMov_mov,
+            string cmd = @"SET DATEFORMAT DMY; SELECT  CodMov_mov,
                                        Descricao_mov,
                                        Valor_mov,
                                        Completa_mov,
@@ -103,7 +103,7 @@ namespace EvveTia.Classes.Caixa
                                 INNER JOIN CAIXA..CadMovimento ON Codigo_Cov = CodMov_mov
                                 WHERE CodEmpresa_mov = " + loja.ToString() + " AND NroOperador_mov = " + operador.ToString() + " AND Data_mov BETWEEN '" + dataMov.ToString("dd/MM/yyyy 00:00:00") + "' and '" + dataMov.ToString("dd/MM/yyyy 23:59:59") + "' AND CodMov_Mov = 100 AND substring(Descricao_mov, CHARINDEX( '" + EscaparSql(cupom) + "', Descricao_mov), len(Descricao_mov)) = '" + EscaparSql(cupom) + "'";
             Movimentacao m = null;
-            IDataReader dr = datahelper.GetDataReader(cmd, false, System.Data.CommandType.Text);
+            using (IDataReader dr = datahelper.GetDataReader(cmd, false, System.Data.CommandType.Text))
             // Only the first row is read; if several expenses match, which one is returned depends
             // on the server's row order.
             if (dr.Read())
@@ -143,10 +143,7 @@ namespace EvveTia.Classes.Caixa
         public static void Excluir(Int32 Loja, Movimentacao Mov, DateTime dataInicial, DateTime dataFinal)
         {
             DbHelper datahelper = new DbHelper();
-            // dataInicial and dataFinal are formatted with the current culture's default DateTime
-            // text, so the DMY setting only matches them when that culture writes day before
-            // month.
-            datahelper.ExecuteNonQuery(DbHelper.CriarComando(String.Format("SET DATEFORMAT DMY;DELETE FROM CAIXA..Movimentacoes where CodEmpresa_mov ={0} AND nroOperador_mov = {1} AND CodMov_mov={2} AND Sequencia_mov = {3} AND Data_mov BETWEEN '{4}' AND '{5}'", Loja, Mov.Operador, Mov.Codigo, Mov.Sequencia, dataInicial, dataFinal), 120, CommandType.Text), DalviZa.Db.eTipoReplicacao.Lojas, new int[] { Loja }, true);
+            datahelper.ExecuteNonQuery(DbHelper.CriarComando(String.Format("SET DATEFORMAT DMY;DELETE FROM CAIXA..Movimentacoes where CodEmpresa_mov ={0} AND nroOperador_mov = {1} AND CodMov_mov={2} AND Sequencia_mov = {3} AND Data_mov BETWEEN '{4:dd/MM/yyyy HH:mm:ss}' AND '{5:dd/MM/yyyy HH:mm:ss}'", Loja, Mov.Operador, Mov.Codigo, Mov.Sequencia, dataInicial, dataFinal), 120, CommandType.Text), DalviZa.Db.eTipoReplicacao.Lojas, new int[] { Loja }, true);
         }
 
 
@@ -163,7 +160,7 @@ namespace EvveTia.Classes.Caixa
                 // Max+1 counts every store and every movement code for the operator on that day,
                 // e.g. existing sequences 1, 2 and 5 give 6. Read and insert are separate
                 // commands, so two saves at the same moment can get the same number.
-                Seq = Convert.ToInt32(datahelper.ExecuteScalar("SELECT COALESCE(Max(Sequencia_mov),0)+1 FROM CAIXA..Movimentacoes where Data_mov BETWEEN '" + Mov.Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Mov.Data.ToString("dd/MM/yyyy 23:59:59") + "' AND NroOperador_mov = " + Mov.Operador.ToString(), false, System.Data.CommandType.Text));
+                Seq = Convert.ToInt32(datahelper.ExecuteScalar("SET DATEFORMAT DMY;SELECT COALESCE(Max(Sequencia_mov),0)+1 FROM CAIXA..Movimentacoes where Data_mov BETWEEN '" + Mov.Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Mov.Data.ToString("dd/MM/yyyy 23:59:59") + "' AND NroOperador_mov = " + Mov.Operador.ToString(), false, System.Data.CommandType.Text));
                 Mov.Sequencia = Seq;
             }
             else
@@ -185,7 +182,7 @@ namespace EvveTia.Classes.Caixa
             DataBaseHelper datahelper = new DataBaseHelper();
             datahelper.LimparParametros();
             List<Movimentacao> retorno = new List<Movimentacao>();
-            IDataReader dr = datahelper.GetDataReader(String.Format(@"SET DATEFORMAT DMY;
+            using (IDataReader dr = datahelper.GetDataReader(String.Format(@"SET DATEFORMAT DMY;
                                            Select CodMov_mov,
                                                   Descricao_mov,
                                                   Valor_mov,
@@ -199,7 +196,7 @@ namespace EvveTia.Classes.Caixa
                                            inner join CAIXA..CadMovimento on Codigo_Cov = CodMov_mov
                                            Where CodEmpresa_mov = {0}
                                            {1} 
-                                           AND Data_mov BETWEEN '{2}' AND '{3}';", Loja, Operador > 0 ? $" and NroOperador_mov = {Operador}" : "", dataInicial, dataFinal), false, System.Data.CommandType.Text);
+                                           AND Data_mov BETWEEN '{2:dd/MM/yyyy HH:mm:ss}' AND '{3:dd/MM/yyyy HH:mm:ss}';", Loja, Operador > 0 ? $" and NroOperador_mov = {Operador}" : "", dataInicial, dataFinal), false, System.Data.CommandType.Text))
             while (dr.Read())
             {
                 Movimentacao m = new Movimentacao()
