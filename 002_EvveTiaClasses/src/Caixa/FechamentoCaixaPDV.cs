@@ -225,25 +225,27 @@ namespace EvveTia.Classes.Caixa {
                     // This rebuild filters only by store and sale number (column 3 of the
                     // duplicate reader). It therefore covers every terminal and date with that
                     // number, unlike the item rebuild above, which also bounds the date.
-                    db.ExecuteNonQuery(DbHelper.CriarComando(string.Format(@"DECLARE  @TTcupomfiscal as table([CodEmpresa_Lcf] [int] NULL,[NroTerminal_Lcf] [varchar](20) NULL, [DataHora_Lcf] [datetime] NULL, [Numero_Lcf] [numeric](17, 0) NULL, [Col1_Lcf] varchar(100) NULL,[Col2_Lcf] varchar(100) ) ;  
+                    db.ExecuteNonQuery(DbHelper.CriarComando(string.Format(@"DECLARE  @TTcupomfiscal as table([CodEmpresa_Lcf] [int] NULL,[NroTerminal_Lcf] [varchar](20) NULL, [DataHora_Lcf] [datetime] NULL, [Numero_Lcf] [numeric](17, 0) NULL, [Col1_Lcf] varchar(100) NULL,[Col2_Lcf] varchar(100),[Col3_Lcf] varchar(200) NULL ) ;  
                                                                  insert into @TTcupomfiscal 
                                                                  select Distinct CodEmpresa_Lcf, 
 	                                                                    NroTerminal_Lcf, 
 	                                                                    DataHora_Lcf, 
 	                                                                    Numero_Lcf, 
 	                                                                    cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf)) as int),
-	                                                                    cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf)) as numeric(18, 2)) 
+	                                                                    cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf)) as numeric(18, 2)),
+	                                                                    convert(varchar(200), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col3_Lcf))
                                                                  FROM Caixa..LogCaixaSoldaren 
                                                                  where CodEmpresa_Lcf = {0} AND Numero_Lcf = {1} 
                                                                  delete from CAIXA..LogCaixaSoldaren 
                                                                  where CodEmpresa_Lcf = {2} AND Numero_Lcf = {3}                          
-                                                                 insert into CAIXA..LogCaixaSoldaren(CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, Col1_Lcf, Col2_Lcf) 
+                                                                 insert into CAIXA..LogCaixaSoldaren(CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, Col1_Lcf, Col2_Lcf, Col3_Lcf) 
                                                                  select CodEmpresa_Lcf, 
 	                                                                    NroTerminal_Lcf, 
 	                                                                    DataHora_Lcf, 
 	                                                                    Numero_Lcf, 
 	                                                                    ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf), 
-	                                                                    ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf)
+	                                                                    ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf),
+	                                                                    ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col3_Lcf)
                                                                  from @TTcupomfiscal  
                                                                  WHERE CodEmpresa_Lcf = {4} 
                                                                  AND Numero_Lcf = {5};", Loja, readerFechaCaixaSoldaren.GetValue(3), Loja, readerFechaCaixaSoldaren.GetValue(3), Loja, readerFechaCaixaSoldaren.GetValue(3)).Replace("@senhaSoldaren", Geral.Geral.GetSenha(cChaveSenha)), 120, CommandType.Text), eTipoReplicacao.Nenhum, null, true);

@@ -111,13 +111,13 @@ select * from @TTcupomfiscal where CodEmpresa_cf= {Loja} AND DataHora_Cf between
 
                 while (LogCaixaSoldaren.Read())
                 {
-                    dbHelper.ExecuteNonQuery($@"DECLARE  @TTcupomfiscal as table([CodEmpresa_Lcf] [int] NULL,[NroTerminal_Lcf] [varchar](20) NULL, [DataHora_Lcf] [datetime] NULL, [Numero_Lcf] [numeric](17, 0) NULL, [Col1_Lcf] varchar(100) NULL,[Col2_Lcf] varchar(100) ) ; 
+                    dbHelper.ExecuteNonQuery($@"DECLARE  @TTcupomfiscal as table([CodEmpresa_Lcf] [int] NULL,[NroTerminal_Lcf] [varchar](20) NULL, [DataHora_Lcf] [datetime] NULL, [Numero_Lcf] [numeric](17, 0) NULL, [Col1_Lcf] varchar(100) NULL,[Col2_Lcf] varchar(100),[Col3_Lcf] varchar(200) NULL ) ; 
  insert into @TTcupomfiscal 
-select Distinct CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf)) as int),cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf)) as numeric(18, 2))
+select Distinct CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf)) as int),cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf)) as numeric(18, 2)),convert(varchar(200), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col3_Lcf))
  FROM Caixa..LogCaixaSoldaren where CodEmpresa_Lcf = {Loja} AND Numero_Lcf = {LogCaixaSoldaren.GetValue(3)} ;
                         delete from CAIXA..LogCaixaSoldaren where CodEmpresa_Lcf = {Loja} AND Numero_Lcf = {LogCaixaSoldaren.GetValue(3)};
-                        insert into CAIXA..LogCaixaSoldaren(CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, Col1_Lcf, Col2_Lcf) 
- select CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf), ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf) 
+                        insert into CAIXA..LogCaixaSoldaren(CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, Col1_Lcf, Col2_Lcf, Col3_Lcf) 
+ select CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf), ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf), ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col3_Lcf) 
  from @TTcupomfiscal  WHERE CodEmpresa_Lcf = {Loja} AND Numero_Lcf = {LogCaixaSoldaren.GetValue(3)}; ".Replace("@senhaSoldaren", Geral.Geral.GetSenha(SenhaCrip)), eTipoReplicacao.IgnorarReplicacao);
                 }
             }
@@ -206,13 +206,13 @@ select * from @TTcupomfiscal where CodEmpresa_cf= {Loja} AND DataHora_Cf between
 
                 while (LogCaixaSoldaren.Read())
                 {
-                    dbHelper.ExecuteNonQuery(DbHelper.CriarComando($@"DECLARE  @TTcupomfiscal as table([CodEmpresa_Lcf] [int] NULL,[NroTerminal_Lcf] [varchar](20) NULL, [DataHora_Lcf] [datetime] NULL, [Numero_Lcf] [numeric](17, 0) NULL, [Col1_Lcf] varchar(100) NULL,[Col2_Lcf] varchar(100) ) ; 
+                    dbHelper.ExecuteNonQuery(DbHelper.CriarComando($@"DECLARE  @TTcupomfiscal as table([CodEmpresa_Lcf] [int] NULL,[NroTerminal_Lcf] [varchar](20) NULL, [DataHora_Lcf] [datetime] NULL, [Numero_Lcf] [numeric](17, 0) NULL, [Col1_Lcf] varchar(100) NULL,[Col2_Lcf] varchar(100),[Col3_Lcf] varchar(200) NULL ) ; 
  insert into @TTcupomfiscal 
-select Distinct CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf)) as int),cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf)) as numeric(18, 2))
+select Distinct CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf)) as int),cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf)) as numeric(18, 2)),convert(varchar(200), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col3_Lcf))
  FROM Caixa..LogCaixaSoldaren where CodEmpresa_Lcf = {Loja} AND Numero_Lcf = {LogCaixaSoldaren.GetValue(3)} ;
                         delete from CAIXA..LogCaixaSoldaren where CodEmpresa_Lcf = {Loja} AND Numero_Lcf = {LogCaixaSoldaren.GetValue(3)};
-                        insert into CAIXA..LogCaixaSoldaren(CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, Col1_Lcf, Col2_Lcf) 
- select CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf), ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf) 
+                        insert into CAIXA..LogCaixaSoldaren(CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, Col1_Lcf, Col2_Lcf, Col3_Lcf) 
+ select CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col1_Lcf), ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lcf), ENCRYPTBYPASSPHRASE(@senhaSoldaren, Col3_Lcf) 
  from @TTcupomfiscal  WHERE CodEmpresa_Lcf = {Loja} AND Numero_Lcf = {LogCaixaSoldaren.GetValue(3)}; ".Replace("@senhaSoldaren", Geral.Geral.GetSenha(SenhaCrip)), 120, CommandType.Text), eTipoReplicacao.IgnorarReplicacao);
                 }
             }
@@ -232,6 +232,8 @@ select Distinct CodEmpresa_Lcf, NroTerminal_Lcf, DataHora_Lcf, Numero_Lcf, cast(
         {
             var dbHelper = new DataBaseHelper();
             dbHelper.LimparParametros();
+
+            data = data?.Replace("'", "''");
 
             LimparDuplicidades(Loja, operador, data);
 
@@ -346,12 +348,13 @@ select nroTerminal_Lc, Numero_lc from(
         /// </summary>
         public static double GetTotalDesconto(int Loja, int operador, string data)
         {
+            data = data?.Replace("'", "''");
             try
             {
                 string Sql = "SET DATEFORMAT DMY;";
                 //cupom
                 Sql = Sql + "Select SUM(cfp.valor_cfp) as Total from " +
-                    "CAIXA..CupomFormaPagto as Cf " +
+                    "CAIXA..CupomFormaPagto as cfp " +
                     "WHERE  cfp.CodEmpresa_cfp=" + Loja.ToString() +
                     " and CAST(cfp.nrocupom_cfp as varchar) +';' + nroecf_cfp in" +
                     "(Select Valor2 +';'+ Valor4 from DETNEW..tempGeral " +
@@ -359,7 +362,7 @@ select nroTerminal_Lc, Numero_lc from(
                     " and Valor5='" + data + "')" + " AND cfp.CodFPagto_cfp = '-2'";
 
                 Sql = Sql + "Select SUM(cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_LcF)) as numeric(18,2))) as Total from " +
-                    "CAIXA..LogCaixaSoldaren as Cf " +
+                    "CAIXA..LogCaixaSoldaren as cfp " +
                     "WHERE  cfp.CodEmpresa_Lcf=" + Loja.ToString() +
                     " and CAST(cfp.numero_Lcf as varchar) +';' + NroTerminal_lcf in" +
                     "(Select Valor2 +';'+ Valor4 from DETNEW..tempGeral " +
@@ -378,6 +381,8 @@ select nroTerminal_Lc, Numero_lc from(
         }
         public static DataTable DetalhaFormaPagto(int Loja, int operador, string data, string FormaPg, bool OclVendFI = false)
         {
+            data = data?.Replace("'", "''");
+            FormaPg = FormaPg?.Replace("'", "''");
             String Sql2 = "declare @TTPES as table(CodEmpresa int,NroCupom numeric(18,0),nroEcf varchar(25),NomePes varchar(300)); " +
                 " insert into @TTPES " +
                 " select CodEmpresa_cf,CAST(nrocupom_cf as varchar), nroecf_cf,COALESCE(Pessoa.nome, '') from caixa..cupomfiscal " +
@@ -724,7 +729,7 @@ where CodEmpresa_Lc = @CodEmpresa and cast( convert(varchar(20),DECRYPTBYPASSPHR
             .ToInt32() > 0;
 
         public static bool CheckPrevendaInalterada(int codEmpresa, long numPrevenda, DateTime dataPrevenda) => new DbHelper()
-            .ExecuteScalar(DbHelper.CriarComando($"select count(numPrevenda) from detnew..prevenda where numprevenda = {numPrevenda} and codempresa = {codEmpresa} and data = '{dataPrevenda}';", 120, CommandType.Text), false)
+            .ExecuteScalar(DbHelper.CriarComando($"select count(numPrevenda) from detnew..prevenda where numprevenda = {numPrevenda} and codempresa = {codEmpresa} and data = '{dataPrevenda.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)}';", 120, CommandType.Text), false)
             .ToInt32() > 0;
 
         public static string CupomFarmPop(long numPrevenda, int codEmpresa)
@@ -735,7 +740,7 @@ where CodEmpresa_Lc = @CodEmpresa and cast( convert(varchar(20),DECRYPTBYPASSPHR
 
             command.AddParametros("@CodEmpresa", codEmpresa);
 
-            return new DbHelper().ExecuteScalar(command, false).ToString();
+            return Convert.ToString(new DbHelper().ExecuteScalar(command, false));
         }
 
         public static bool FarmPopAutorizadaAnteriormente(long numPrevenda, int codEmpresa)
