@@ -36,7 +36,7 @@ namespace EvveTia.Classes.Compras
 
             var strSql = "SELECT Codigo,Nome,Cnpj,Condicao,Prazo,Repasse,email,COALESCE(FatMinima,0) as FatMinima,COALESCE(DistCot,0) as DistCot,CmpExt1,CmpExt2,COALESCE(CodPessoa,0) as CodPessoa,COALESCE(MidiaCom,0) as MidiaCom from DETNEW..Distribuidores ";
 
-            IDataReader Distribuidoresxy = DAL.GetDataReader(CommandSql.Select(strSql));
+            using (IDataReader Distribuidoresxy = DAL.GetDataReader(CommandSql.Select(strSql)))
             while (Distribuidoresxy.Read())
             {
                 distribuidores.Add(new Distribuidores
