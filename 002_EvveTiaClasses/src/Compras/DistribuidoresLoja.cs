@@ -36,8 +36,9 @@ namespace EvveTia.Classes.Compras
            
             // The select has no Codigo column, so Codigo stays null on every item listed.
             // NumUltPed is coalesced so an empty value reads as 0.
-            IDataReader Distribuidoresxy = DAL
-                .GetDataReader(CommandSql.Select("select codempresa,Distribuidor,CodPrincipal,EndEletronico,Login,Senha,CmpExt1,CmpExt2,COALESCE(NumUltPed,0) from DETNEW..distribuidoresloja"));
+            using (IDataReader Distribuidoresxy = DAL
+                .GetDataReader(CommandSql.Select("select codempresa,Distribuidor,CodPrincipal,EndEletronico,Login,Senha,CmpExt1,CmpExt2,COALESCE(NumUltPed,0) from DETNEW..distribuidoresloja")))
+            {
             while (Distribuidoresxy.Read())
             {
                 distribuidores.Add(new DistribuidoresLoja
@@ -89,6 +90,7 @@ namespace EvveTia.Classes.Compras
                                                ToInt64(Distribuidoresxy.
                                                            GetValue(8))
                                        });
+            }
             }
 
             return distribuidores;
