@@ -327,7 +327,7 @@ namespace EvveTia.Classes.Config
                     if (!CaracteresIgnorados.Contains(textoTemp.Substring(limiteCorte, 1)))
                     {
                         string strSubFrase = textoTemp.Substring(0, limiteCorte);
-                        if (strSubFrase.Contains(" "))
+                        if (strSubFrase.LastIndexOf(" ") > 0)
                         {
                             // retira ultimo caracter ,caso ele seja diferente dos aceitos
                             textoTemp = strSubFrase.Substring(0, strSubFrase.LastIndexOf(" "));
