@@ -107,7 +107,7 @@ namespace EvveTia.Classes.Config
                 // the new element and any other content on it is lost.
                 if (linha.Contains("<" + Chave + ">"))
                 {
-                    file2.WriteLine("<" + Chave + ">" + Valor + "</" + Chave + ">");
+                    file2.WriteLine("<" + Chave + ">" + System.Security.SecurityElement.Escape(Valor) + "</" + Chave + ">");
                     ValorEncontrado = true;
                 }
                 else
@@ -127,9 +127,9 @@ namespace EvveTia.Classes.Config
                 file = new System.IO.StreamReader(stringPathXmlConfig);
                 file2 = new System.IO.StreamWriter(stringPathXmlConfig + "1");
                 string ultimaLinha = file.ReadToEnd();
-                // A key that was not found is always added as VersaoAtual, whatever Chave was,
-                // inside ConfigGeral.
-                ultimaLinha = ultimaLinha.Replace("</ConfigGeral>", "<VersaoAtual>" + Valor + "</VersaoAtual></ConfigGeral>");
+                // A key that was not found is added under its own name, Chave, on its own line
+                // inside ConfigGeral, so a later call can replace that line.
+                ultimaLinha = ultimaLinha.Replace("</ConfigGeral>", "<" + Chave + ">" + System.Security.SecurityElement.Escape(Valor) + "</" + Chave + ">" + Environment.NewLine + "</ConfigGeral>");
                 file2.Write(ultimaLinha);
                 file.Close();
                 file2.Close();                
