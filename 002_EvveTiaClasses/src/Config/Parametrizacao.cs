@@ -83,9 +83,9 @@ namespace EvveTia.Classes.Config
             sbSql.Append("declare @dataBase varchar(19) = CONVERT(varchar(19),GETDATE(),127) ");
             sbSql.Append("declare @timeZone int = DATEDIFF(HOUR, GETUTCDATE(), GETDATE()) ");
             sbSql.Append("Select @dataBase + ");
-            // The sign is taken as the first character of the offset. For a zero offset this is
-            // "0", not "+".
-            sbSql.Append("Left(cast(@timeZone as varchar(2)),1) + ");
+            // The sign is '-' for a negative offset and '+' otherwise, including a zero
+            // offset.
+            sbSql.Append("(CASE WHEN @timeZone < 0 THEN '-' ELSE '+' END) + ");
             sbSql.Append("REPLICATE('0',len(Cast(ABS(@timeZone)as varchar(2)))) + ");
             sbSql.Append("Cast(ABS(@timeZone)as varchar(2)) + ':00' ");
             System.Data.IDbCommand objCommand = DAL.ObjectCommand(sbSql.ToString());
