@@ -108,6 +108,7 @@ namespace EvveTia.Classes.Convenio
             StringBuilder where = new StringBuilder("CodConvenio ");
             
             Convenio filtro = AcessoDados.Gerenciador.Find<Convenio>(sql, null, null);
+            if (filtro == null) return null;
             filtro.BPessoa = EvveTia.Classes.Geral.Pessoa.Buscar(filtro.CodPessoa);
             return filtro;
 
@@ -202,7 +203,7 @@ namespace EvveTia.Classes.Convenio
         /// <summary>
         /// Picks the next closing day from Convenio.Fechamento, which holds one day or two days
         /// split by '|'. Example: "10|25" on the 12th gives the 25th of this month; on the 26th
-        /// neither day is ahead and they differ, so no branch matches and today's date is returned.
+        /// neither day is ahead, so the 10th of next month is returned.
         /// </summary>
         public static DateTime GetDataProximoFechamento(int Empresa)
         {
@@ -253,7 +254,7 @@ namespace EvveTia.Classes.Convenio
                 {
                     iDia = iFechamentos[1];
                 }
-                else if (iFechamentos[0] == iFechamentos[1])
+                else
                 {
                     iDia = iFechamentos[0];
                     if (iMes == 12)
@@ -333,7 +334,7 @@ namespace EvveTia.Classes.Convenio
                 {
                     iDia = iFechamentos[1];
                 }
-                else if (iFechamentos[0] == iFechamentos[1])
+                else
                 {
                     iDia = iFechamentos[0];
                     if (iMes == 12)
