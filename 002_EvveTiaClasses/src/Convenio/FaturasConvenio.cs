@@ -80,18 +80,19 @@ namespace EvveTia.Classes.Convenio
             new DbHelper().ExecuteNonQuery(DbHelper.CriarComando("SET DATEFORMAT dmy;UPDATE Historico..ComprasConvenio SET Status ='B',DataBaixa = getdate() WHERE Fatura ='" + Codigo.ToString() + "' "));
 
             // The invoice row is overwritten with the paid amount and marked settled; the value it
-            // had before is not kept.
+            // had before is kept in ValorFatura.
+            double ValorFatura = Fat.Valor;
             Fat.Valor = Valor;
             Fat.Status = "B";
             helper.ExecuteNonQueryObjeto(Fat, eTipoPersistencia.ATUALIZAR);
 
-            // The check runs after Fat.Valor was set to Valor, so it is never true and no
-            // difference invoice is written here.
-            if (Fat.Valor != Valor)
+            // The invoice's earlier value is compared with the paid amount, and any unpaid
+            // difference is written as a new invoice.
+            if (ValorFatura != Valor)
             {
                 Fat.Status = "P";
                 Fat.Descricao = "Diferença Fat. " + Codigo.ToString();
-                Fat.Valor = (Fat.Valor - Valor);
+                Fat.Valor = (ValorFatura - Valor);
                 Gravar(Fat);
             }
 
@@ -101,7 +102,7 @@ namespace EvveTia.Classes.Convenio
                 // Receivables are keyed by "CodFatura;CodConvenio" in ChaveNfe under cost centre
                 // 4, the same key FecharFatura writes; a failure here is swallowed after the
                 // invoice is already settled.
-                helper.ExecuteNonQuery(DbHelper.CriarComando("UPDATE DETNEW..ContasAReceber Set Status ='B' Where CentroCusto ='4' and ChaveNfe ='" + Fat.CodFatura.ToString() + ";" + Fat.CodConvenio.ToString() + "'"));
+                helper.ExecuteNonQuery(DbHelper.CriarComando("UPDATE DETNEW..ContasAReceber Set Status ='B' Where CentroCusto ='4' and ChaveNfe ='" + Codigo.ToString() + ";" + Fat.CodConvenio.ToString() + "'"));
 
             }
             catch
@@ -230,7 +231,7 @@ namespace EvveTia.Classes.Convenio
             if (ValorComJuro > 0)
                 SaldoDevedor = ValorComJuro;
 
-            DataTable Dt = new DbHelper().GetDataTable(DbHelper.CriarComando("SET DATEFORMAT dmy;Select CodPessoa,CodEmpresa,Terminal,Registro,autorizacao,data,CAST(parcela as varchar) + ' de '+ cast(TotParc as varchar) as parcela, valor,status from Historico..ComprasConvenio where CodPessoa =" + CodiConv.ToString() + " AND Status ='F'"));
+            DataTable Dt = new DbHelper().GetDataTable(ComAutorizacoes(DbHelper.CriarComando("SET DATEFORMAT dmy;Select CodPessoa,CodEmpresa,Terminal,Registro,autorizacao,data,CAST(parcela as varchar) + ' de '+ cast(TotParc as varchar) as parcela, valor,status from Historico..ComprasConvenio where CodPessoa =" + CodiConv.ToString() + " AND Status ='B' And " + (UsaAutorizacao ? " cast(Fatura as varchar)+'|' + cast(CodPessoa as varchar) " : " cast(autorizacao as varchar)+'|' + cast(parcela as varchar) ") + " IN(" + ParamAut + ")"), ValoresAut));
 
             // Both values are rounded to two decimals through text before comparing, so
             // differences below a cent are ignored.
@@ -425,11 +426,11 @@ namespace EvveTia.Classes.Convenio
             db.ExecuteNonQuery(DbHelper.CriarComando("SET DATEFORMAT dmy;UPDATE Historico..ComprasConvenio SET Status ='A' WHERE CodPessoa =" + CodiConv.ToString() + " AND Status IN('A','P') And Fatura =" + CodFatura.ToString()));
 
             Double Valor = Convert.ToDouble(new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT COALESCE(SUM(Valor),0) FROM Historico..ComprasConvenio WHERE CodPessoa =" + CodiConv.ToString() + " AND Status ='A' And Fatura =" + CodFatura.ToString())));
+            // Each store's share is taken from the reopened items only, read before they are
+            // settled; when none were reopened no rows are returned.
+            IDataReader Rr = new DbHelper().GetDataTable(DbHelper.CriarComando("SET DATEFORMAT dmy;select CodEmpresa,SUM(Valor) as TotalLoja,cast(SUM((valor / " + Valor.ToString("F").Replace(",", ".") + ")*100) as numeric(18,2)) as Perc from Historico..comprasconvenio WHERE CodPessoa =" + CodiConv.ToString()
+                                                                                                         + " AND Status ='A' And Fatura =" + CodFatura.ToString() + " group by CodEmpresa")).CreateDataReader();
             db.ExecuteNonQuery(DbHelper.CriarComando("SET DATEFORMAT dmy;UPDATE Historico..ComprasConvenio SET Status ='B' WHERE CodPessoa =" + CodiConv.ToString() + " AND Status IN('A','P') And Fatura =" + CodFatura.ToString()));
-            // Each store's share is taken from the reopened total; a total of 0 would make the
-            // division fail.
-            IDataReader Rr = new DbHelper().GetDataReader(DbHelper.CriarComando("SET DATEFORMAT dmy;select CodEmpresa,SUM(Valor) as TotalLoja,cast(SUM((valor / " + Valor.ToString("F").Replace(",", ".") + ")*100) as numeric(18,2)) as Perc from Historico..comprasconvenio WHERE CodPessoa =" + CodiConv.ToString()
-                                                                                                         + " And Fatura =" + CodFatura.ToString() + " group by CodEmpresa"));
             // The whole reopened value plus one full period of interest is spread across the
             // stores.
             double Dif = Valor + Juros;
