@@ -10,6 +10,7 @@ namespace EvveTia.Classes.Convenio
         
         #region Propriedades
         public int LojaAtual { get; set; }
+        private static int _lojaConfig;
         public ComprasConvenio _Comp = new ComprasConvenio();
         public EvveTia.Classes.Geral.Cidades _Cid = new EvveTia.Classes.Geral.Cidades();
         public Convenio _Empre = new Convenio();
@@ -24,7 +25,7 @@ namespace EvveTia.Classes.Convenio
             if (System.IO.File.Exists(@"C:\SOLDAREN\SitePBM.xml"))
             {
                 // Runs once per process: once StringConnection is set, later instances skip the
-                // file and leave LojaAtual at 0.
+                // file and reuse the stored store code.
                 if(string.IsNullOrEmpty(AcessoDados.DAL.StringConnection))
                 {
                 //DESERIALIZA O ATUALIZADOR:
@@ -32,7 +33,7 @@ namespace EvveTia.Classes.Convenio
                     // The OLE DB provider clause is removed for the connection string; when no
                     // Initial Catalog is present, SoldarenNew is appended.
                     AcessoDados.DAL.StringConnection = _atzconfig.Conexao.Replace("Provider=SQLOLEDB.1;", "") + (_atzconfig.Conexao.ToUpper().Contains("INITIAL") ? "" : ";Initial Catalog=SoldarenNew");
-                    LojaAtual = _atzconfig.CodEmpresa;
+                    _lojaConfig = _atzconfig.CodEmpresa;
                     EvveTia.Geral.UsaReplicSiteConv = System.IO.File.Exists("c:\\SOLDAREN\\Replic\\Conexoes.xml");
                     // Stops HTTP requests from sending the Expect: 100-continue header.
                     System.Net.ServicePointManager.Expect100Continue = false;
@@ -43,6 +44,7 @@ namespace EvveTia.Classes.Convenio
                     // path is swapped for the integrator service.
                     EvveTia.Classes.AcessoDados.DAL.WsIntegra.Url = EvveTia.Classes.AcessoDados.DAL.Replic.Url.ToUpper().Replace("/SNGPC/WS/WSGERAL.ASMX", "/WSPBM/WS/WsIntegrador.asmx");
                 }
+                LojaAtual = _lojaConfig;
             }
         }
     }
