@@ -2,6 +2,7 @@ using System;
 using EvveTia.Classes.AcessoDados;
 using DalviZa.Db;
 using System.Data;
+using System.Globalization;
 
 namespace EvveTia.Classes.Estoque
 {
@@ -28,7 +29,7 @@ namespace EvveTia.Classes.Estoque
                         INNER JOIN DETNEW..prodgrupo on ProdGrupo.CodGrupo = produto.CodGrupo
                         inner join detnew..prodpreco on prodpreco.codproduto = prod.codproduto and prodpreco.codempresa = prod.codempresa
                         where tipo = 'ajuste'
-                        and cast(prod.DataHora as date) between '" + dtInicial.ToString() + "' and '"+dtfinal.ToString()+"'  order by descricaoproduto";
+                        and cast(prod.DataHora as date) between '" + dtInicial.ToString("yyyyMMdd", CultureInfo.InvariantCulture) + "' and '"+dtfinal.ToString("yyyyMMdd", CultureInfo.InvariantCulture)+"'  order by descricaoproduto";
 
             return DAL.GetDataTable(CommandSql.Select(cmd));
         }

@@ -85,8 +85,8 @@ namespace EvveTia.Classes.Geral
         {
             var dbHelper = new DbHelper();
 
-            // Dates are interpolated with the current culture's DateTime.ToString, so the batch
-            // depends on SQL Server parsing that text as a date. The #VendasTmp rows merge three
+            // Dates are written as yyyyMMdd, which SQL Server reads the same whatever its
+            // language. The #VendasTmp rows merge three
             // sources: fiscal coupons, returns from PreVenda as negative quantity and value, and
             // LOGCAIXA rows. A PrecoTotal equal to quantity times 0.01 is replaced by quantity
             // times unit price; for example 3 units recorded as 0.03 become 3 x unit price.
@@ -95,8 +95,8 @@ namespace EvveTia.Classes.Geral
             // with no deliveries or no stock rows in the period returns no totals row.
             var query = $@" 
 declare @CodEmpresa int = {codEmpresa}
-declare @DataInicial date = '{dataInicial}'
-declare @DataFinal date = '{dataFinal}'
+declare @DataInicial date = '{dataInicial.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)}'
+declare @DataFinal date = '{dataFinal.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)}'
 
 
 

@@ -215,10 +215,10 @@ namespace EvveTia.Classes.Gestao
         {
             DateTime Data = DateTime.Now;
             StringBuilder sb = new StringBuilder();
-            // The date is written with the current culture's ToString format, so the server must
-            // parse that format. The update only matches a row that still has the given status.
+            // The date is written as yyyyMMdd HH:mm:ss, which the server reads the same whatever
+            // its language. The update only matches a row that still has the given status.
             sb.Append(
-                " UPDATE SolicitaCompra Set Quantidade = " + Quant.ToString() + ", Data = '" + Data.ToString() + "' WHERE CodEmpresa =" + Sol.CodEmpresa.ToString() + " AND CodProduto = " + Sol.CodProduto.ToString() + " and Id=" + Sol.Id.ToString() + " AND Status =" + Sol.Status.ToString()
+                " UPDATE SolicitaCompra Set Quantidade = " + Quant.ToString() + ", Data = '" + Data.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "' WHERE CodEmpresa =" + Sol.CodEmpresa.ToString() + " AND CodProduto = " + Sol.CodProduto.ToString() + " and Id=" + Sol.Id.ToString() + " AND Status =" + Sol.Status.ToString()
                 );
             new DbHelper().ExecuteNonQuery(DbHelper.CriarComando(sb.ToString()));
         }
@@ -229,7 +229,7 @@ namespace EvveTia.Classes.Gestao
             StringBuilder sb = new StringBuilder();
             // Sets the new status and today's date. It matches without checking the old status.
             sb.Append(
-                $" UPDATE SolicitaCompra Set Status = {Sol.Status}, Data = '{Data}' WHERE CodEmpresa = {Sol.CodEmpresa} AND CodProduto = {Sol.CodProduto} and Id= {Sol.Id}");
+                $" UPDATE SolicitaCompra Set Status = {Sol.Status}, Data = '{Data.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)}' WHERE CodEmpresa = {Sol.CodEmpresa} AND CodProduto = {Sol.CodProduto} and Id= {Sol.Id}");
             new DbHelper().ExecuteNonQuery(DbHelper.CriarComando(sb.ToString()));
         }
 
