@@ -513,7 +513,7 @@ namespace EvveTia.Forms.CAIXA
                 // empty string first.
                 if (Operadora == null) Operadora = "";
 
-                if (Rec.DadosProdutos.operadoras.operadora.FindIndex((i) => i.nomeOperadora.ToUpper() == Operadora.ToUpper() && i.estadosAtuantes.estadoOperadora.Contains(DDDUfs[Index].Descricao)) < 0)
+                if (Rec.DadosProdutos.operadoras.operadora.FindIndex((i) => i.nomeOperadora.ToUpper() == Operadora.ToUpper() && (i.estadosAtuantes.estadoOperadora.Contains(DDDUfs[Index].Descricao) || i.estadosAtuantes.estadoOperadora.Count == 0)) < 0)
                 {
                     Geral.Message.Show("A operadora selecionada não trabalha nesse DDD, selecione outra.");
                     CarregarOperadoras(DDDUfs[Index].Descricao);
@@ -747,6 +747,11 @@ namespace EvveTia.Forms.CAIXA
                         ValorSel = Convert.ToDouble(txtValRec.Text);
                         ValorVar = true;
 
+                    }
+                    else
+                    {
+                        Geral.Message.Show("Selecione algum valor");
+                        return;
                     }
                 }
                 else
