@@ -232,7 +232,7 @@ namespace EvveTia.Forms
             else
             {
 
-                DAL.ExecuteNonQuerySR(CommandSql.Select("INSERT INTO CAIXA..Impressoes(Relatorio,Status,Data) VALUES('" + cp.ToString().Replace("'", "''") + "',0,'" + DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + "')"));
+                DAL.ExecuteNonQuerySR(CommandSql.Select("SET DATEFORMAT DMY;INSERT INTO CAIXA..Impressoes(Relatorio,Status,Data) VALUES('" + cp.ToString().Replace("'", "''") + "',0,'" + DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + "')"));
             }
         }
         /// <summary>
@@ -410,7 +410,7 @@ namespace EvveTia.Forms
             {
                 // Prefixing "0" turns a null or empty scalar into "0", giving 0; a count of 5
                 // becomes "05", which is still 5.
-                int Qtd = Convert.ToInt32("0"+DAL.ExecuteScalar(CommandSql.Select("SELECT COUNT(*) from CAIXA..Entregas where Data_ent between '" + dtDataIni.Value.ToString("dd/MM/yyyy 00:00:00") + "' and '" + dtData.Value.ToString("dd/MM/yyyy 23:59:59") + "' And CodOperador_ent =" + CodOp)));
+                int Qtd = Convert.ToInt32("0"+DAL.ExecuteScalar(CommandSql.Select("SET DATEFORMAT DMY; SELECT COUNT(*) from CAIXA..Entregas where Data_ent between '" + dtDataIni.Value.ToString("dd/MM/yyyy 00:00:00") + "' and '" + dtData.Value.ToString("dd/MM/yyyy 23:59:59") + "' And CodOperador_ent =" + CodOp)));
                 if (Qtd <=0 )
                 {
                     Geral.Message.Show("Operador não tem entregas para esse periodo", TipoMensagem.Erro);
@@ -422,7 +422,7 @@ namespace EvveTia.Forms
 
                     // Change (code -1) is summed negated and shown as "TROCO". Rows come ordered
                     // by courier, so the header check below prints each courier name once.
-                    IDataReader drFPagto = DAL.GetDataReader(CommandSql.Select("select Data_ent,CodOperador_ent,CodFPagto_cfp,case when CodFPagto_cfp =-1 THEN 'TROCO' ELSE Descricao_fp END,Entregador_ent,COALESCE(SUM(Valor_cfp * (case when CodFPagto_cfp =-1 THEN -1 ELSE 1 END)),0)AS Total,count(distinct nrocupom_cfp) as Qtd" +
+                    IDataReader drFPagto = DAL.GetDataReader(CommandSql.Select("SET DATEFORMAT DMY; select Data_ent,CodOperador_ent,CodFPagto_cfp,case when CodFPagto_cfp =-1 THEN 'TROCO' ELSE Descricao_fp END,Entregador_ent,COALESCE(SUM(Valor_cfp * (case when CodFPagto_cfp =-1 THEN -1 ELSE 1 END)),0)AS Total,count(distinct nrocupom_cfp) as Qtd" +
                         " from CAIXA..entregas left join CAIXA..CupomFormaPagto on NroEcf_cfp = NroEcf_ent and NumCupom_ent = NroCupom_cfp" +
                         " left join CAIXA..FormaPagto on CodFPagto_cfp = Codigo_fp" +
                         " where Data_Ent between '" + dtDataIni.Value.ToString("dd/MM/yyyy 00:00:00") + "' and '" + dtData.Value.ToString("dd/MM/yyyy 23:59:59") + "' And CodOperador_ent =" + CodOp + " group by Data_ent,CodOperador_ent,CodFPagto_cfp,Entregador_ent,descricao_fp ORDER BY Entregador_ent,CodFPagto_cfp"));
@@ -484,7 +484,7 @@ namespace EvveTia.Forms
             else
             {
 
-                DAL.ExecuteNonQuerySR(CommandSql.Select("INSERT INTO CAIXA..Impressoes(Relatorio,Status,Data) VALUES('" + txtImpressao.Text.Replace("'", "''") + "',0,'" + DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + "')"));
+                DAL.ExecuteNonQuerySR(CommandSql.Select("SET DATEFORMAT DMY;INSERT INTO CAIXA..Impressoes(Relatorio,Status,Data) VALUES('" + txtImpressao.Text.Replace("'", "''") + "',0,'" + DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + "')"));
             }
             pnImprmir.Visible = false;
         }
@@ -501,7 +501,7 @@ namespace EvveTia.Forms
             if (ConfigPermissao.Validar("ENTREGA", "AGRUPAR", out Msg))
             {
                 // The "0" prefix makes a missing MAX become 0.
-                int Agrupador = Convert.ToInt32("0" + DAL.ExecuteScalar(CommandSql.Select("SELECT MAX(Agrupador_ent) FROM CAIXA..Entregas where CodEmpresa_ent =" + Geral.NumeroLoja)));
+                int Agrupador = Convert.ToInt32("0" + DAL.ExecuteScalar(CommandSql.Select("SELECT MAX(Agrupador_ent) FROM CAIXA..Entregas where CodEmpresa_ent =" + Geral.NumeroLoja))) + 1;
 
                 for (int i = 0; i < dgEntregas.Rows.Count; i++)
                 {
@@ -697,7 +697,7 @@ namespace EvveTia.Forms
             else
             {
 
-                DAL.ExecuteNonQuerySR(CommandSql.Select("INSERT INTO CAIXA..Impressoes(Relatorio,Status,Data) VALUES('" + cp.ToString().Replace("'", "''") + "',0,'" + DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + "')"));
+                DAL.ExecuteNonQuerySR(CommandSql.Select("SET DATEFORMAT DMY;INSERT INTO CAIXA..Impressoes(Relatorio,Status,Data) VALUES('" + cp.ToString().Replace("'", "''") + "',0,'" + DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + "')"));
             }
         }
         /// <summary>
