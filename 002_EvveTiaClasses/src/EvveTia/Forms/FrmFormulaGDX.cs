@@ -171,6 +171,12 @@ namespace EvveTia.Forms
                 }
             }
 
+            if (Dw[2] == DBNull.Value)
+            {
+                Geral.Message.Show("Coluna Inválida!");
+                return;
+            }
+
             Dw[3] = this.RetornaColunasUsadas(this.txtFormula.Text);
 
             this.DtFormula.Rows.Add(Dw);
@@ -304,7 +310,7 @@ namespace EvveTia.Forms
                 Geral.Message.Show("Valor Inválido!");
                 return;
             }
-            if (Convert.ToInt32(this.txtPercValor.Text) < 0)
+            if (Convert.ToDouble(this.txtPercValor.Text) < 0)
             {
                 Geral.Message.Show("Valor Inválido!");
                 return;
