@@ -126,6 +126,8 @@ namespace EvveTia
                     var leituraChaveNFe =  frm.GetType().GetMethod("LeituraChaveNFe", BindingFlags.Public | BindingFlags.Instance);
                   
                     frm.Load += (obj,eve) => {
+                        if (dgConsulta.CurrentRow == null || !(dgConsulta.CurrentRow.Cells["ChaveNfe"].Value is string))
+                            return;
                         txtChave.Text = (string)dgConsulta.CurrentRow.Cells["ChaveNfe"].Value;
                         leituraChaveNFe.Invoke(frm, null);
                     };
