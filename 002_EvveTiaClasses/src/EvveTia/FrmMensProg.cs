@@ -11,6 +11,7 @@ namespace EvveTia
         Thread trd;
         AtualizarLabel Atl;
         bool blnFim;
+        bool blnErro;
         object Refer;
         string Metodo;
         object[] Parametros;
@@ -69,7 +70,9 @@ namespace EvveTia
             }
             catch(Exception e)
             {
-                Geral.Message.Show(e.Message);
+                Exception erro = e is System.Reflection.TargetInvocationException && e.InnerException != null ? e.InnerException : e;
+                Geral.Message.Show(erro.Message);
+                blnErro = true;
                 blnFim = true;
             }
         }
@@ -92,6 +95,10 @@ namespace EvveTia
         {
             if (blnFim)
             {
+                if (blnErro)
+                {
+                    DialogResult = DialogResult.Abort;
+                }
                 Close();
             }
         }
