@@ -106,9 +106,8 @@ namespace EvveTia
         /// </summary>
         public static bool ExistsForeignKey<T>(T objectType)
         {
-            // A null scalar is treated as 0. Convert.ToInt16 overflows if the count is above
-            // 32767.
-            int intRetorno = Convert.ToInt16(DAL.ExecuteScalar(CommandSql.ExistsForeignKey(objectType)) ?? (object)0);
+            // A null scalar is treated as 0.
+            int intRetorno = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.ExistsForeignKey(objectType)) ?? (object)0);
             return (intRetorno > 0 ? true : false);
           
         }
@@ -459,8 +458,9 @@ namespace EvveTia
         public static Dictionary<string,string> BuscaConfigGeral()
         {
             Dictionary<string, string> retorno = new Dictionary<string, string>();
-            IDataReader SQLDATA = DAL.GetDataReader(CommandSql.Select("select chave_Cfg,Valor_Cfg from detnew..configgeral where chave_Cfg not like'W_PerfComp_%'"));
-            // The reader is never disposed here, so it stays open after this method returns.
+            using (IDataReader SQLDATA = DAL.GetDataReader(CommandSql.Select("select chave_Cfg,Valor_Cfg from detnew..configgeral where chave_Cfg not like'W_PerfComp_%'")))
+            {
+            // The reader is disposed when this block ends.
             while (SQLDATA.Read())
             {
                 // Duplicate keys keep the first value read. Keys starting with W_PerfComp_ are
@@ -469,6 +469,7 @@ namespace EvveTia
                 {
                     retorno.Add(Convert.ToString(SQLDATA.GetValue(0)), Convert.ToString(SQLDATA.GetValue(1)));
                 }
+            }
             }
             return retorno;
         }
@@ -518,11 +519,11 @@ namespace EvveTia
         /// </summary>
         public static void GravarConfigGeralRe(int CodEmpresa, string Chave, string Valor)
         {
-            string valor_antigo = Convert.ToString(DAL.ExecuteScalar(ComandoChave("SELECT Valor_Cfg FROM SoldarenNEW..ConfigGeral WHERE Chave_Cfg =@Chave", Chave, null)));
+            object valor_antigo = DAL.ExecuteScalar(ComandoChave("SELECT Valor_Cfg FROM SoldarenNEW..ConfigGeral WHERE Chave_Cfg =@Chave", Chave, null));
 
-            // An existing key whose stored value is empty also takes the INSERT path. That can add
-            // a second row for the same key instead of updating it.
-            if (string.IsNullOrEmpty(valor_antigo))
+            // Only a missing key takes the INSERT path; an existing key is updated even when its
+            // stored value is empty.
+            if (valor_antigo == null)
             {
                 // Both writes go to the company given by CodEmpresa, but the existence check above
                 // reads through the default ExecuteScalar connection.
@@ -541,9 +542,9 @@ namespace EvveTia
         /// </summary>
         public static void GravarConfigGeral(string Chave, string Valor)
         {
-            string valor_antigo = Convert.ToString(DAL.ExecuteScalar(ComandoChave("SELECT Valor_Cfg FROM SoldarenNEW..ConfigGeral WHERE Chave_Cfg =@Chave", Chave, null)));
+            object valor_antigo = DAL.ExecuteScalar(ComandoChave("SELECT Valor_Cfg FROM SoldarenNEW..ConfigGeral WHERE Chave_Cfg =@Chave", Chave, null));
 
-            if (string.IsNullOrEmpty(valor_antigo))
+            if (valor_antigo == null)
             {
                 // The lookup uses ExecuteScalar, but the write goes through ExecuteNonQuerySR.
                 DAL.ExecuteNonQuerySR(ComandoChave("INSERT INTO SoldarenNEW..ConfigGeral(Chave_cfg,Valor_Cfg) VALUES(@Chave,@Valor)", Chave, Valor));
@@ -579,7 +580,7 @@ namespace EvveTia
                 }
                 else
                 {
-                    sql = "UPDATE DETNEW..ConfigIMG SET Imagem = @IMG WHERE Chave =@Chave";
+                    sql = "UPDATE SoldarenNEW..ConfigIMG SET Imagem = @IMG WHERE Chave =@Chave";
                 }
                 IDbCommand cmd = DAL.ObjectCommand();
                 cmd.CommandText = sql;//o comando recebe o comando sql com os parametros
@@ -593,9 +594,9 @@ namespace EvveTia
 
         public static void GravarConfigGeralALL(string Chave, string Valor)
         {
-            string valor_antigo = Convert.ToString(DAL.ExecuteScalar(ComandoChave("SELECT Valor_Cfg FROM SoldarenNEW..ConfigGeral WHERE Chave_Cfg =@Chave", Chave, null)));
+            object valor_antigo = DAL.ExecuteScalar(ComandoChave("SELECT Valor_Cfg FROM SoldarenNEW..ConfigGeral WHERE Chave_Cfg =@Chave", Chave, null));
 
-            if (string.IsNullOrEmpty(valor_antigo))
+            if (valor_antigo == null)
             {
                 // The check runs only against the local database, while the write is sent to all
                 // stores. A store that lacks the key still receives an UPDATE when the local value
@@ -643,9 +644,9 @@ namespace EvveTia
 
         public static void GravarConfigXML(string Chave, string Valor)
         {
-            string valor_antigo = Convert.ToString(DAL.ExecuteScalar(ComandoChave("SELECT XML_cxml FROM SoldarenNEW..ConfigXML WHERE Chave_cxml =@Chave", Chave, null)));
+            object valor_antigo = DAL.ExecuteScalar(ComandoChave("SELECT XML_cxml FROM SoldarenNEW..ConfigXML WHERE Chave_cxml =@Chave", Chave, null));
 
-            if (string.IsNullOrEmpty(valor_antigo))
+            if (valor_antigo == null)
             {
                 DAL.ExecuteNonQuery(ComandoChave("INSERT INTO SoldarenNEW..ConfigXML(Chave_cxml,XML_cxml) VALUES(@Chave,@Valor)", Chave, Valor));
             }
