@@ -88,7 +88,7 @@ namespace EvveTia.NFe
 
                 // The delete is queued before the insert for every new item, so rows for that key
                 // are cleared even when the insert below is left out.
-                System.Data.IDbCommand cmdDelete = DbHelper.CriarComando("delete from DETNEW..NFeDestinadas where CodEmpresa = @CodEmpresa and chNFe = @chNFe", 120, System.Data.CommandType.Text);
+                System.Data.IDbCommand cmdDelete = DbHelper.CriarComando("delete from SoldarenNew..NFeDestinadas where CodEmpresa = @CodEmpresa and chNFe = @chNFe", 120, System.Data.CommandType.Text);
                 cmdDelete.AddParametros("@CodEmpresa", codEmpresa);
                 cmdDelete.AddParametros("@chNFe", item.chNFe);
                 lstCommands.Add(cmdDelete);
