@@ -92,14 +92,13 @@ namespace EvveTia
         {
             PrintDocument document = new PrintDocument();
             Graphics graphics = frm.CreateGraphics();
-            Size tamanho = frm.Size;
-            // The bitmap is width x height, but the copy below uses the form's size and a 10,10
-            // offset. Anything beyond the bitmap is clipped.
+            // The bitmap is width x height, and the copy below fills it from the origin with the
+            // same area taken from the screen at left, top.
             Bitmap memoryImage = new Bitmap(width, height, graphics);
             Graphics memoryGraphics = Graphics.FromImage(memoryImage);
             // Copies screen pixels, not the form's own drawing, so whatever covers the form at
             // that moment is captured too.
-            memoryGraphics.CopyFromScreen(left, top, 10, 10, tamanho);
+            memoryGraphics.CopyFromScreen(left, top, 0, 0, new Size(width, height));
 
             document.PrintPage += delegate(object sender, PrintPageEventArgs e) 
             {
