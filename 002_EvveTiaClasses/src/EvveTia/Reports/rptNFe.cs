@@ -327,7 +327,7 @@ namespace EvveTia.Reports
     /// </summary>
     private void rptNFe_AfterPrint(object sender, EventArgs e)
     {
-      if (nF.Status != "C")
+      if (nF != null && nF.Status != "C")
         Watermark.Text = string.Empty;
     }
 
