@@ -281,6 +281,7 @@ namespace EvveTia.Classes.Financeiro
         private static void GerarArqFrebraban(EmpresaNf Empresa, List<ContasAPagar> Titulos, DadosBancarios Banco)
         {
             int Seq = 0;
+            int LotesGravados = 0;
             Pessoa Fornecedor = new Pessoa();
             List<ContasAPagar> TituloBkp = new List<ContasAPagar>();
             TituloBkp.AddRange(Titulos);
@@ -319,6 +320,7 @@ namespace EvveTia.Classes.Financeiro
                 if (Titulos.Count > 0)
                 {
                     //Header Lote
+                    LotesGravados++;
                     Linha.Append(Function.FormatNumeric(Banco.NumBanco, 3) + "000" + (Lote + 1).ToString() + "1");
                     Linha.Append("C01" + Function.FormatNumeric(Reg, 2) + "030");
                     Linha.Append(" ");
@@ -341,7 +343,7 @@ namespace EvveTia.Classes.Financeiro
                     }
                     Linha.Append(Function.FormatNumeric(Banco.NumBanco, 3) + "000" + (Lote + 1).ToString() + "5");
                     Linha.Append(Function.FormatString("", 9, 0));
-                    Linha.Append(Function.FormatNumeric(Titulos.Count, 6) + Function.FormatNumeric(Titulos.Sum(i => i.ValorLiquido).ToString("F"), 18) + Function.FormatNumeric(Titulos.Count, 13) + "00000" + Function.FormatNumeric(0, 6) + Function.FormatString("", 175, 0));
+                    Linha.Append(Function.FormatNumeric(Titulos.Count + 2, 6) + Function.FormatNumeric(Titulos.Sum(i => i.ValorLiquido).ToString("F"), 18) + Function.FormatNumeric(Titulos.Count, 13) + "00000" + Function.FormatNumeric(0, 6) + Function.FormatString("", 175, 0));
                     SW.WriteLine(Linha.ToString());
                     Linha.Remove(0, Linha.Length);
                 }
@@ -352,10 +354,10 @@ namespace EvveTia.Classes.Financeiro
             int TotalTitu = 0;
             if (Banco.NumBanco == 399)
                 TotalTitu = TituloBkp.Count;
-            // The file trailer counts TituloBkp.Count + 4 records. Here that means one record per
-            // slip plus file header, file trailer, one lot header and one lot trailer. Only bank
+            // The file trailer counts one record per slip, two per lot written (header and
+            // trailer), plus file header and file trailer. Only bank
             // 399 fills the slip count field; everyone else gets zero.
-            Linha.Append(Function.FormatNumeric(1, 6) + Function.FormatNumeric(TituloBkp.Count + 4, 6) + Function.FormatNumeric(TotalTitu, 6) + Function.FormatString("", 205, 0));
+            Linha.Append(Function.FormatNumeric(LotesGravados, 6) + Function.FormatNumeric(TituloBkp.Count + (LotesGravados * 2) + 2, 6) + Function.FormatNumeric(TotalTitu, 6) + Function.FormatString("", 205, 0));
             SW.WriteLine(Linha.ToString());
             Linha.Remove(0, Linha.Length);
             SW.Close();
@@ -381,10 +383,9 @@ namespace EvveTia.Classes.Financeiro
 
             string servicoCef = Function.FormatString(Banco.ConvenioPag, 6, 0) + "00P    0000   ";
 
-            // The file sequence number comes from configuration. An empty or zero value becomes 1.
-            // The same number is stored back after the file is closed, so nothing here increments
-            // it.
-            int NumArqGerado = Convert.ToInt32("0" + ConfiguracaoGeral.W_ARQGERADOCAIXA);
+            // The file sequence number is the stored configuration value plus one, so an empty or
+            // zero value becomes 1. The number used is stored back after the file is closed.
+            int NumArqGerado = Convert.ToInt32("0" + ConfiguracaoGeral.W_ARQGERADOCAIXA) + 1;
             if (NumArqGerado == 0)
                 NumArqGerado = 1;
             string Banco_Descricao = DadosBancarios.BuscarBanco(Empresa.CodEmpresa).Find(i => i.CodEnum == Banco.NumBanco.ToString()).Descricao;
