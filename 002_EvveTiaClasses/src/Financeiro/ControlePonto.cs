@@ -61,7 +61,7 @@ namespace EvveTia.Classes.Financeiro
             Dictionary<Int64, double> dic = new Dictionary<Int64, double>();
             Int64 codFunc = 0;
             double horas = 0;
-            string Query = "SELECT  CodFuncionario, SUM(CASE WHEN HorasExtras > 0 THEN HorasExtras ELSE 0 END) as AcumHorasExtra,"
+            string Query = "SET DATEFORMAT DMY;SELECT  CodFuncionario, SUM(CASE WHEN HorasExtras > 0 THEN HorasExtras ELSE 0 END) as AcumHorasExtra,"
             +"SUM(CASE WHEN MtvFalta = 9 THEN HorasExtras*-1 ELSE 0 END) As HorasExtrasComp,"
             + "   MAX(HorasMesAnt) as HorasMesAnt   "
        + "from "
@@ -84,7 +84,8 @@ namespace EvveTia.Classes.Financeiro
        + "WHERE cast(Data as date) Between '" + Data.ToString("dd/MM/yyyy") + " 00:00:00' AND '" + DataFinal.ToString("dd/MM/yyyy") + " 23:59:59' ";
             Query += Filtro;
             Query += " ) as res  group by CodFuncionario,MtvFalta,data )as resu group by CodFuncionario";
-            var dr = new DbHelper().GetDataReader(DbHelper.CriarComando(Query,120,System.Data.CommandType.Text),false);
+            using (var dr = new DbHelper().GetDataReader(DbHelper.CriarComando(Query,120,System.Data.CommandType.Text),false))
+            {
             while (dr.Read())
             {
                 codFunc = Convert.ToInt64(dr.GetValue(0));
@@ -94,6 +95,7 @@ namespace EvveTia.Classes.Financeiro
                     dic.Add(codFunc, horas);
                 }
                 
+            }
             }
             return dic;
 
@@ -174,7 +176,8 @@ namespace EvveTia.Classes.Financeiro
             b.Append("order by codfuncionario");
             var cmd = AcessoDados.DAL.ObjectCommand();
             cmd.CommandText = b.ToString();
-            var dr = AcessoDados.DAL.GetDataReader(cmd);
+            using (var dr = AcessoDados.DAL.GetDataReader(cmd))
+            {
             while (dr.Read())
             {
                 DiasTrab = Convert.ToInt32(dr.GetValue(2));
@@ -197,9 +200,10 @@ namespace EvveTia.Classes.Financeiro
 
             }
 
+            }
             b.Clear();
 
-            b.Append("select funcionario.CodFuncionario, nome, case when coalesce(entrada, '00:00:00.0') <> '00:00:00.0' then 1 else 0 end as Trabalhou, ");
+            b.Append("SET DATEFORMAT DMY;select funcionario.CodFuncionario, nome, case when coalesce(entrada, '00:00:00.0') <> '00:00:00.0' then 1 else 0 end as Trabalhou, ");
             b.Append("case when MtvFalta > 1 THEN 1 ELSE 0 END as Faltou, ");
             b.Append("case when MtvFalta = 1 THEN 1 ELSE 0 END as Folga, ");
             b.Append("case when coalesce(entrada,'00:00:00.0')='00:00:00.0' and COALESCE(MtvFalta,0) =0 then 1 else 0 end as SemPonto,");
@@ -215,9 +219,10 @@ namespace EvveTia.Classes.Financeiro
             b.Append("Order by CodFuncionario,Data");
             cmd = AcessoDados.DAL.ObjectCommand();
             cmd.CommandText = b.ToString();
-            dr = AcessoDados.DAL.GetDataReader(cmd);
             int cont = 0, trab = 0;
             Int64 codFunc = 0;
+            using (var dr = AcessoDados.DAL.GetDataReader(cmd))
+            {
             while (dr.Read())
             {
                 cont++;
@@ -237,6 +242,7 @@ namespace EvveTia.Classes.Financeiro
 
             }
             
+            }
             return lst;
         }
         public static void LancarHorario(Int64 CodFuncionario, DateTime DataAtual, int CodLocal)
@@ -266,7 +272,7 @@ namespace EvveTia.Classes.Financeiro
             {
                 DataBaseHelper dt = new DataBaseHelper();
                 dt.LimparParametros();
-                dt.ExecuteNonQuery(query, eTipoReplicacao.LIVRE_BANCO_LOCAL);
+                dt.ExecuteNonQuery("SET DATEFORMAT DMY;" + query, eTipoReplicacao.LIVRE_BANCO_LOCAL);
             }
 
         }
