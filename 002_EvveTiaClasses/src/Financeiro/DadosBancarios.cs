@@ -145,6 +145,7 @@ namespace EvveTia.Classes.Financeiro
         private static List<DadosBancarios> CarregarDadosBancarios(IDataReader dr)
         {
             List<DadosBancarios> lstRet = new List<DadosBancarios>();
+            using (dr)
             while (dr.Read())
             {
                 lstRet.Add(
