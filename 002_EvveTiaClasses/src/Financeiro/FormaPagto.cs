@@ -133,9 +133,9 @@ namespace EvveTia.Classes.Financeiro
         public static List<FormaPagto> ListaFormaPagtoAtivas()
         {
             StringBuilder cmdsql = new StringBuilder();
-            // The columns must stay in the order CarregarFormasPagto reads by index. coalesce with
-            // 0 first always yields 0, so IsCarteiraDigital is read as false here.
-            cmdsql.Append("Select  Codigo_fp as Codigo,Descricao_fp as Descricao,   NroFPECF_fp as NroEcf,Prazo_fp,TipoTef_fp,Taxa_fp,CodBand_fp,BandeiraCartaoSitef, IsAtiva, PermiteParcelamento, TipoPagto, coalesce(0,IsCarteiraDigital) as IsCarteiraDigital  From Caixa..FormaPagto WHERE IsAtiva = 1");
+            // The columns must stay in the order CarregarFormasPagto reads by index. coalesce
+            // reads a null IsCarteiraDigital as false here.
+            cmdsql.Append("Select  Codigo_fp as Codigo,Descricao_fp as Descricao,   NroFPECF_fp as NroEcf,Prazo_fp,TipoTef_fp,Taxa_fp,CodBand_fp,BandeiraCartaoSitef, IsAtiva, PermiteParcelamento, TipoPagto, coalesce(IsCarteiraDigital,0) as IsCarteiraDigital  From Caixa..FormaPagto WHERE IsAtiva = 1");
 
             return CarregarFormasPagto(cmdsql.ToString());
         }
@@ -164,10 +164,10 @@ namespace EvveTia.Classes.Financeiro
                             Taxa = Convert.ToDouble("0" + rd.GetValue(5)?.ToString()),
                             CodBand = Convert.ToInt32("0" + rd.GetValue(6)?.ToString()),
                             BandeiraCartaoSitef = (rd.GetValue(7)?.ToString().Length <= 0) ? "99999" : rd.GetValue(7)?.ToString(),
-                            IsAtiva = Convert.ToBoolean(rd.GetValue(8) ?? true),
-                            PermiteParcelamento = Convert.ToBoolean(rd.GetValue(9) ?? false),
+                            IsAtiva = rd.IsDBNull(8) ? true : Convert.ToBoolean(rd.GetValue(8)),
+                            PermiteParcelamento = rd.IsDBNull(9) ? false : Convert.ToBoolean(rd.GetValue(9)),
                             TipoPagto = Convert.ToInt32("0" + rd.GetValue(10)?.ToString()),
-                            IsCarteiraDigital = Convert.ToBoolean(rd.GetValue(11) ?? true)
+                            IsCarteiraDigital = rd.IsDBNull(11) ? true : Convert.ToBoolean(rd.GetValue(11))
                         });
                     }
                 }
