@@ -18,7 +18,7 @@ namespace EvveTia.Classes.Financeiro
             DBHelper.LimparParametros();
             // The procedure name is joined straight into the command, so only the fixed names from
             // the methods below are passed.
-            DBHelper.ExecuteNonQuery("EXEC DETNEW.." + procedure, eTipoReplicacao.DEFAULT, null, true, System.Data.CommandType.StoredProcedure);
+            DBHelper.ExecuteNonQuery("DETNEW.." + procedure, eTipoReplicacao.DEFAULT, null, true, System.Data.CommandType.StoredProcedure);
         }
 
         #endregion
