@@ -88,7 +88,7 @@ namespace EvveTia.Classes.Geral
             else if (TipoDoc == "CUPOM" && tipoConsulta == 1)
             {
                 sql.Append("And cast(CP.NroCupom_cf as varchar(20)) Like @numCupom ");
-                sql.Append("and CP.NroECF_cf LIKE 'NFCE%'  ");
+                sql.Append("and CP.NroECF_cf NOT LIKE 'NFCE%'  ");
             }
             sql.Append("And CP.CodEmpresa_cf = @codEmpresa ");
             // Only lines with status 'F' are listed.
