@@ -30,7 +30,7 @@ namespace EvveTia.Classes.Geral
             cmdSql.Append("From Historico..CustoOperacional ");
             cmdSql.Append("Where CodEmpresa = @1 ");
             cmdSql.Append("And Ano = (Select Max(Ano) From Historico..CustoOperacional Where CodEmpresa = @1) ");
-            cmdSql.Append("And Mes = (Select Max(Mes) From Historico..CustoOperacional Where CodEmpresa = @1) ");
+            cmdSql.Append("And Mes = (Select Max(Mes) From Historico..CustoOperacional Where CodEmpresa = @1 And Ano = (Select Max(Ano) From Historico..CustoOperacional Where CodEmpresa = @1)) ");
 
             IDbCommand cmd = DAL.ObjectCommand();
             cmd.CommandText = cmdSql.ToString();
