@@ -23,7 +23,7 @@ namespace EvveTia.Classes.Geral
             DataTable dataTable = new DbHelper().GetDataTable(
                 DbHelper.CriarComando("SELECT [CodUf], [Nome], [Sigla], AliqIcmsInterEsta,AliquotaFCP FROM [DETNEW].[dbo].[EstadosUF] order by Sigla asc", 120, CommandType.Text), false);
 
-            return dataTable.Rows.Cast<DataRow>().Select(r => new EstadoUf { UF = r["Sigla"].ToString(), Nome = r["Nome"].ToString(), CodEstado = Convert.ToInt32(r["CodUf"]), AliqIcmsInterEsta = Convert.ToDecimal(r["AliqIcmsInterEsta"], CultureInfo.InvariantCulture) }).ToList();
+            return dataTable.Rows.Cast<DataRow>().Select(r => new EstadoUf { UF = r["Sigla"].ToString(), Nome = r["Nome"].ToString(), CodEstado = Convert.ToInt32(r["CodUf"]), AliqIcmsInterEsta = Convert.ToDecimal(r["AliqIcmsInterEsta"], CultureInfo.InvariantCulture), AliquotaFCP = Convert.ToDecimal(r["AliquotaFCP"], CultureInfo.InvariantCulture) }).ToList();
         }
 
         public static EstadoUf GetEstado(string uf)
