@@ -260,8 +260,8 @@ namespace EvveTia.Classes.Geral
                 sbVendaResumo.Append(")Tmp ");
 
                 var objVendaRes = DAL.ObjectCommand(sbVendaResumo.ToString());
-                objVendaRes.Parameters.Add(DAL.ObjectParameter("@dataInicial", data));
-                objVendaRes.Parameters.Add(DAL.ObjectParameter("@dataFinal", data));
+                objVendaRes.Parameters.Add(DAL.ObjectParameter("@dataInicial", data.Date));
+                objVendaRes.Parameters.Add(DAL.ObjectParameter("@dataFinal", data.Date));
                 if (!_parametrosGeracaoArquivos.GerarArquivosDeTodasLojas)
                     objVendaRes.Parameters.Add(DAL.ObjectParameter("@numeroLoja", Geral.NumeroLoja));
                 DataTable dtVendaResumo = DAL.GetDataTable(objVendaRes);
