@@ -120,8 +120,10 @@ namespace EvveTia.Classes.Geral
                 QuantLocFisica = default(int)
             };
             var lstLocaDesalocaLotes = Function.CreateListT(modeloVarLote);
-            lstItensSeparacao.ForEach(itemSeparacao =>
+            lstItensSeparacao.GroupBy(x => x.Lote).ToList().ForEach(grupoLote =>
             {
+                var itemSeparacao = grupoLote.First();
+                var quantItensSeparacao = grupoLote.Sum(x => x.Quantidade);
                 // The total covers every changed row with the same batch number, so a batch split
                 // across several rows is compared as one sum. Example: old row batch A qty 10, new
                 // rows A 6 and A 4, sum 10, so no stock change.
@@ -132,13 +134,13 @@ namespace EvveTia.Classes.Geral
                 // A positive difference adds to QuantLocFisica and a negative one subtracts.
                 // Example: old A 10, new A 6 gives -4. A batch missing from the changed list sums
                 // to 0 and releases its whole old quantity.
-                if (quantLotesAlterados != itemSeparacao.Quantidade)
+                if (quantLotesAlterados != quantItensSeparacao)
                     lstLocaDesalocaLotes.Add(new
                     {
                         CodEmpresa = itemSeparacao.CodEmpresa,
                         CodProduto = itemSeparacao.CodProduto,
                         Lote = itemSeparacao.Lote,
-                        QuantLocFisica = quantLotesAlterados - itemSeparacao.Quantidade
+                        QuantLocFisica = quantLotesAlterados - quantItensSeparacao
                     });
             });
 
