@@ -16,13 +16,13 @@ namespace EvveTia.Classes.Geral
 
         /// <summary>
         /// Filters again in memory after the query. When Depart is null or empty, the query does
-        /// not filter by department, but this comparison still keeps only rows whose department
-        /// equals Depart.
+        /// not filter by department, and this comparison then keeps rows of every
+        /// department.
         /// </summary>
         public static List<MensDepart> Busca(int CodEmp, string Depart, int UltId)
         {
             List<MensDepart> list = AtualizarMensagens(CodEmp, Depart, UltId);
-            return list.FindAll(i => i.CodEmpresa == CodEmp & i.Departamento == Depart & i.Id > UltId);
+            return list.FindAll(i => i.CodEmpresa == CodEmp & (string.IsNullOrEmpty(Depart) || i.Departamento == Depart) & i.Id > UltId);
         }
 
         private static List<MensDepart> AtualizarMensagens(int CodEmpresa, string Departamento, int UltId)
@@ -32,7 +32,7 @@ namespace EvveTia.Classes.Geral
             // Only rows newer than UltId are read, so the caller passes the last Id it has seen.
             StringBuilder sqlString = new StringBuilder("SELECT Id,CodEmpresa,Departamento,Mensagem,Tela FROM DETNEW..MensDepart WHERE Id >" + UltId.ToString() + " and CodEmpresa =" + CodEmpresa.ToString() + " " + (string.IsNullOrEmpty(Departamento) ? "" : " AND Departamento ='" + Departamento.Replace("'", "''") + "' "));
 
-            System.Data.IDataReader ds = AcessoDados.DAL.GetDataReader(AcessoDados.CommandSql.Select(sqlString.ToString()));
+            using (System.Data.IDataReader ds = AcessoDados.DAL.GetDataReader(AcessoDados.CommandSql.Select(sqlString.ToString())))
 
             while (ds.Read())
             {
