@@ -81,14 +81,20 @@ namespace EvveTia.Classes.Geral
 
         /// <summary>
         /// Tries an insert, then an update of the same key, so the record ends up saved whether or
-        /// not the row already existed. Any exception from either call is swallowed and reported as
-        /// false.
+        /// not the row already existed. A failed insert (the row exists) is ignored; an exception
+        /// from the update is swallowed and reported as false.
         /// </summary>
         public bool SaveCurrentVersion(PcCurrentVersion currentVersion)
         {
             try
             {
-                new DbHelper().ExecuteNonQueryObjeto(currentVersion, eTipoPersistencia.Salvar, eTipoReplicacao.SemReplicacao, null, true);
+                try
+                {
+                    new DbHelper().ExecuteNonQueryObjeto(currentVersion, eTipoPersistencia.Salvar, eTipoReplicacao.SemReplicacao, null, true);
+                }
+                catch (Exception)
+                {
+                }
                 new DbHelper().ExecuteNonQueryObjeto(currentVersion, eTipoPersistencia.Atualizar, eTipoReplicacao.SemReplicacao, null, true);
                 return true;
             }
