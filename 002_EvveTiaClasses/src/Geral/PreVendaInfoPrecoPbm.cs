@@ -41,7 +41,7 @@ namespace EvveTia.Classes.Geral
                     // identifier but not re-sent are lost.
                     DeletaPorIdentificador(preVendaInfoPrecoPbm.Identificador);
 
-                    new DbHelper().ExecuteNonQueryObjeto<PreVendaInfoPrecoPbm>(preVendaInfoPrecoPbm, persistencia, eTipoReplicacao.Normal, null, true);
+                    new DbHelper().ExecuteNonQueryObjeto<PreVendaInfoPrecoPbm>(preVendaInfoPrecoPbm, eTipoPersistencia.Incluir, eTipoReplicacao.Normal, null, true);
                     return preVendaInfoPrecoPbm;
 
                 case eTipoPersistencia.Incluir:
