@@ -555,7 +555,7 @@ namespace EvveTia.Classes.Geral
                                                     update detnew..CFOPCad set CodigoPlanoConta='1'  where CFOP = '5156';
                                                     update detnew..CFOPCad set CodigoPlanoConta='1'  where CFOP = '5200';
                                                     update detnew..CFOPCad set CodigoPlanoConta='1'  where CFOP = '5201';
-                                                    update detnew..CFOPCad set CodigoPlanoConta='3.1.1.02.0001'  where CFOP = '5202';
+                                                    update detnew..CFOPCad set CodigoPlanoConta='3.2.1.02.0001'  where CFOP = '5202';
                                                     update detnew..CFOPCad set CodigoPlanoConta='1'  where CFOP = '5205';
                                                     update detnew..CFOPCad set CodigoPlanoConta='1'  where CFOP = '5206';
                                                     update detnew..CFOPCad set CodigoPlanoConta='1'  where CFOP = '5207';
