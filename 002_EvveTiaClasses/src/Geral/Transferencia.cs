@@ -90,10 +90,9 @@ namespace EvveTia.Classes.Geral
                 comando.Append((CodOrigem > 0 | CodDestino > 0 ? " AND " : " WHERE ") + "Transferencia.Status = " + Status.ToString());
             else
                 comando.Append((CodOrigem > 0 | CodDestino > 0 ? " AND " : " WHERE ") + "Transferencia.Status < 3");
-            // This clause uses the same test as the status clause, so it is joined with WHERE only
-            // when no store filter was given, even though the status clause already opened the
-            // WHERE.
-            comando.Append((CodOrigem > 0 | CodDestino > 0 ? " AND " : " WHERE ") + "Transferencia.Demanda " + (Tipo == 0 ? "=" : ">") + " 0");
+            // This clause always follows the status clause, which already opened the WHERE, so it
+            // is always joined with AND.
+            comando.Append(" AND " + "Transferencia.Demanda " + (Tipo == 0 ? "=" : ">") + " 0");
             return Gerenciador.ListTServ<Transferencia>(comando);
         }
 
