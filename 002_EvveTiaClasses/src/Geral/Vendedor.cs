@@ -163,16 +163,16 @@ namespace EvveTia.Classes.Geral
             string sql = @"select CodEmpresa_cf as CoEmpresa,RazaoSocial," + 
                 "SUM(Quantidade_Cf * PrecoUnitario_Cf) as ValorTotal " +
                 " from( select codempresa_cf,NroCupom_cf,nrovendedor_cf,codproduto_cf,Quantidade_Cf,(PrecoTotal_cf / Quantidade_cf) as PrecoUnitario_cf,DataHora_Cf,Status_Cf,1 as Tipo from caixa..cupomfiscal " +
-                " where CodEmpresa_cf =[EMP] and Status_cf IN('F','N') and DataHora_Cf between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' " +
+                " where Status_cf IN('F','N') and DataHora_Cf between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' " +
                 " UNION ALL  select Prevenda.CodEmpresa,PreVenda.NumPrevenda, PreVendaProd.CodVendedor as NumVendedor, CodProduto,QuantSol,Preco*-1,Data,'F',2 " +
                 " from DETNEW..PreVenda inner join DETNEW..PreVendaProd on PreVendaProd.NumPrevenda = PreVenda.NumPrevenda and PrevendaProd.CodEmpresa = Prevenda.CodEmpresa " +
-                "where Prevenda.CodEmpresa =[EMP] AND Status ='D'   and Data between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' " +
+                "where Status ='D'   and Data between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' " +
                 " UNION ALL select codempresa_Lc,Numero_Lc,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_Lc)) as int)," +
                     "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar)," +
                     "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int)," +
-                    "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2))," +
+                    "(cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2))/cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int))," +
                     "DataHora_Lc,'N',1 as Tipo from caixa..LogCaixa " +
-                    " where CodEmpresa_Lc =[EMP] AND DataHora_Lc between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' " +
+                    " where DataHora_Lc between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' " +
                 ") as Vendas " +
                 "LEFT JOIN EmpresaNf on EmpresaNf.CodEmpresa = CodEmpresa_cf " +
                 "group by CodEmpresa_cf,RazaoSocial ";
@@ -222,7 +222,7 @@ namespace EvveTia.Classes.Geral
                 sql += @" UNION ALL select codempresa_Lc,Numero_Lc,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_Lc)) as int)," +
                     "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar)," +
                     "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int)," +
-                    "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2))," +
+                    "(cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2))/cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int))," +
                     "DataHora_Lc,'N',1 as Tipo from caixa..LogCaixa " +
                     " where CodEmpresa_Lc =[EMP] AND DataHora_Lc between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' ";
             sql += @") as Vendas " +
@@ -249,7 +249,7 @@ namespace EvveTia.Classes.Geral
             sql += @" UNION ALL select codempresa_Lc,Numero_Lc,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_Lc)) as int)," +
                     "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar)," +
                     "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int)," +
-                    "cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2))," +
+                    "(cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2))/cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int))," +
                     "DataHora_Lc,'N',1 as Tipo from caixa..LogCaixa " +
                     " where CodEmpresa_Lc =[EMP] AND DataHora_Lc between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' ";
             sql += @") as Vendas " +
