@@ -65,14 +65,14 @@ namespace EvveTia.Classes.Geral
                 // procura se coluna existe
                 for (int c = 0; c < Colunas.Length; c++)
                 {
-                    // The name match ignores case. Header cells follow the reader's field order,
-                    // while data cells follow the order of Colunas.
+                    // The name match ignores case. Header cells follow the order of Colunas, as
+                    // data cells do.
                     if (Data.GetName(i).ToUpper() == Colunas[c].ToUpper())
                     {
                         d[Colunas[c]] = i;
                         col++;
                         // grava nome da coluna
-                        oSheet.Cells[l, col] = Data.GetName(i);
+                        oSheet.Cells[l, c + 1] = Data.GetName(i);
                     }
                 }
             }
@@ -289,12 +289,12 @@ namespace EvveTia.Classes.Geral
 
             for (int i =0; i < Data.RootTable.Columns.Count; i++)
             {
-                // Grid columns bound to the same DataMember are exported once. Cells are still
-                // read by position, so they follow the grid column order.
+                // Grid columns bound to the same DataMember are exported once. Cells are read
+                // from the first grid column bound to it.
                 if (!(d.ContainsKey(Data.RootTable.Columns[i].DataMember)))
                 {
                     cp.Add(Data.RootTable.Columns[i].DataMember);
-                    d.Add(Data.RootTable.Columns[i].DataMember, 0);
+                    d.Add(Data.RootTable.Columns[i].DataMember, i);
                 }
             }
            
@@ -314,7 +314,6 @@ namespace EvveTia.Classes.Geral
             // colunas
             for (int i = 0; i < cp.Count; i++)
             {
-                d[cp[i]] = i;
                 col++;
                 // grava nome da coluna
                 oSheet.Cells[l, col] = cp[i];
@@ -345,7 +344,7 @@ namespace EvveTia.Classes.Geral
                 for (int i = 0; i < cp.Count; i++)
                 {
                     // The raw cell value is written, not text. Column A keeps its text format.
-                    oSheet.Cells[col, i + 1] = Data.CurrentRow.Cells[i].Value;
+                    oSheet.Cells[col, i + 1] = Data.CurrentRow.Cells[d[cp[i]]].Value;
                 }
                 col++;
             }
@@ -420,9 +419,13 @@ namespace EvveTia.Classes.Geral
                 linha++;
             }
 
-            // Returns without closing the workbook or quitting Excel when no header row is found.
+            // Closes the workbooks and quits Excel before returning when no header row is found.
             if (LinhaInicio == 0)
+            {
+                oExcel.Workbooks.Close();
+                oExcel.Quit();
                 return ret;
+            }
 
             // procura os campos na linha do cabecalho
             for(int cel=1;cel <15; cel++)
@@ -437,7 +440,11 @@ namespace EvveTia.Classes.Geral
             // A missing value column returns an empty list. ColStart can still be zero if Coluna1
             // is found only in column A by the scan above but not in this range.
             if (ColInicio == 0)
+            {
+                oExcel.Workbooks.Close();
+                oExcel.Quit();
                 return ret;
+            }
 
 
             // acessa as linhas
@@ -474,7 +481,7 @@ namespace EvveTia.Classes.Geral
                 conexao = "Provider=Microsoft.Jet.OLEDB.4.0; Data Source =" + diretorio + "; Extended Properties = 'Excel 8.0;HDR=YES'";
             }else if(extensao == ".xlsx")
             {
-                conexao = "Provider=Microsoft.ACE.OLEDB.12.0; Data Source =" + diretorio +  "; Extended Properties = 'Excel 8.0;HDR=YES'";
+                conexao = "Provider=Microsoft.ACE.OLEDB.12.0; Data Source =" + diretorio +  "; Extended Properties = 'Excel 12.0 Xml;HDR=YES'";
             }
             OleDbConnection connection = new OleDbConnection(conexao);
             OleDbCommand Comando = new OleDbCommand();
@@ -514,7 +521,7 @@ namespace EvveTia.Classes.Geral
             }
             else if (extensao == ".xlsx")
             {
-                conexao = "Provider=Microsoft.ACE.OLEDB.12.0; Data Source =" + diretorio + "; Extended Properties = 'Excel 8.0;HDR=YES'";
+                conexao = "Provider=Microsoft.ACE.OLEDB.12.0; Data Source =" + diretorio + "; Extended Properties = 'Excel 12.0 Xml;HDR=YES'";
             }
             OleDbConnection connection = new OleDbConnection(conexao);
             OleDbCommand Comando = new OleDbCommand();
@@ -573,17 +580,28 @@ namespace EvveTia.Classes.Geral
             StringBuilder sb = new StringBuilder();
             sb.Append("INSERT INTO DETNEW..TEMP ([Chave], [Chave2], [Chave3]) VALUES ");
 
+            int n = 0;
             foreach (DataRow dr in tabela.Rows)
             {
                 // Decimal commas in the two price columns become points before ValorSql sees them,
                 // so "12,50" matches as a number and is sent as 12.50. Only the first three
                 // columns of each row are read, by position.
-                sb.Append(string.Format("({0}, {1},{2}),", ValorSql(dr[0]), ValorSql(dr[1].ToString().Replace(',', '.')), ValorSql(dr[2].ToString().Replace(',', '.'))));
+                sb.Append(string.Format("({0}, {1},{2}),", "'" + Convert.ToString(dr[0]).Replace("'", "''") + "'", ValorSql(dr[1].ToString().Replace(',', '.')), ValorSql(dr[2].ToString().Replace(',', '.'))));
+                n++;
+                if (n % 1000 == 0)
+                {
+                    DB.ExecuteNonQuery(sb.ToString().Remove(sb.Length - 1, 1));
+                    sb.Clear();
+                    sb.Append("INSERT INTO DETNEW..TEMP ([Chave], [Chave2], [Chave3]) VALUES ");
+                }
             }
 
             //remove breaker da insert
-            sql = sb.ToString().Remove(sb.Length - 1, 1);
-            DB.ExecuteNonQuery(sql);
+            if (n % 1000 != 0)
+            {
+                sql = sb.ToString().Remove(sb.Length - 1, 1);
+                DB.ExecuteNonQuery(sql);
+            }
         }
 
         public static DataTable CapturaTabelaAlteracoesImportExcel()
