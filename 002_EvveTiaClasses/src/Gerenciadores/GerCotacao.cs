@@ -204,8 +204,9 @@ namespace EvveTia.Classes.Gerenciadores
             {
                 email.EnviarEmail(RetornaEmailDist(Distribuidoras), Assunto, Mensagem, "C:\\SOLDAREN\\Cotacao" + strChaveCotacao + ".xlsx");
             }
-            catch (Exception)
+            catch (Exception Erro)
             {
+                Geral.Geral.Message.Show("Os seguintes emails não foram enviados:\n" + RetornaEmailDist(Distribuidoras) + " - " + Erro.Message);
             }
         }
 
