@@ -74,12 +74,12 @@ namespace EvveTia.Classes.Gerenciadores
                 for (int x = 0; x < Colunas.Length; x++)
                 {
                     // Names are compared upper-cased, so the match ignores case. Headings are
-                    // written in the reader's field order.
+                    // written in Colunas order.
                     if (Data.GetName(i).ToUpper() == Colunas[x].ToUpper())
                     {
                         NColunas[Colunas[x]] = i;
                         linha++;
-                        ws.Cells[linhaver, linha] = Data.GetName(i);
+                        ws.Cells[linhaver, x + 1] = Data.GetName(i);
                     }
                 }
             }
@@ -309,7 +309,7 @@ namespace EvveTia.Classes.Gerenciadores
                 if (!NColunas.ContainsKey(Data.RootTable.Columns[i].DataMember))
                 {
                     ColunasExiste.Add(Data.RootTable.Columns[i].DataMember);
-                    NColunas.Add(Data.RootTable.Columns[i].DataMember, 0);
+                    NColunas.Add(Data.RootTable.Columns[i].DataMember, i);
                 }
 
 
@@ -326,10 +326,9 @@ namespace EvveTia.Classes.Gerenciadores
                         
             ((EXCEL.Range)ws.Cells[1, 1]).set_Value(Type.Missing, Cabecalho);
 
-            // The heading position i is also the cell index used for each row below.
+            // NColunas keeps the grid column index used for each row below.
             for (int i = 0; i < ColunasExiste.Count; i++)
             {
-                NColunas[ColunasExiste[i]] = i;
                 linha++;
                 ws.Cells[linhaver, linha] = ColunasExiste[i];
             }
@@ -358,7 +357,7 @@ namespace EvveTia.Classes.Gerenciadores
                 for (int i = 0; i < ColunasExiste.Count; i++)
                 {
                     
-                        ((EXCEL.Range)ws.Cells[linha, i + 1]).set_Value(Type.Missing, Data.CurrentRow.Cells[i].Value);
+                        ((EXCEL.Range)ws.Cells[linha, i + 1]).set_Value(Type.Missing, Data.CurrentRow.Cells[NColunas[ColunasExiste[i]]].Value);
 
 
                 }
