@@ -88,8 +88,8 @@ namespace EvveTia.Classes.Gestao
 
         /// <summary>
         /// Despite its name, this seeds ComissaoLucro rather than ComissaoVendedor, and it takes
-        /// pricing tables from ProdLoja. With the left join, a company with no ProdLoja rows gives
-        /// a null CodPrecificacao, which the NOT NULL column rejects.
+        /// pricing tables from ProdLoja. With the inner join, a company with no ProdLoja rows
+        /// seeds no rows.
         /// </summary>
         public void RestaurarComissaoVendedor()
         {
@@ -112,7 +112,7 @@ select distinct ProdLoja.CodPrecificacao,
 
 from DETNEW..EmpresaNf
 inner join DETNEW..Vendedor on Vendedor.CodEmpresa = EmpresaNf.CodEmpresa
-left join DETNEW..ProdLoja on ProdLoja.CodEmpresa = EmpresaNf.CodEmpresa
+inner join DETNEW..ProdLoja on ProdLoja.CodEmpresa = EmpresaNf.CodEmpresa
 ) as Restult ");
 IDbCommand dbCommand = DAL.ObjectCommand();
 dbCommand.CommandText = sb.ToString();
