@@ -63,11 +63,12 @@ namespace EvveTia.Classes.Gestao
             List<string> Tipos = new List<string>();
 
 
-            IDataReader reader = EvveTia.Classes.AcessoDados.DAL.GetDataReader(CommandSql.Select("Select distinct Tipo FRom DETNEW..GrupoMeta Where CodGrupoMeta=" + CodGrupoMeta.ToString()));
-
-            while (reader.Read())
+            using (IDataReader reader = EvveTia.Classes.AcessoDados.DAL.GetDataReader(CommandSql.Select("Select distinct Tipo FRom DETNEW..GrupoMeta Where CodGrupoMeta=" + CodGrupoMeta.ToString())))
             {
-                Tipos.Add(Convert.ToString(reader.GetValue(0)));
+                while (reader.Read())
+                {
+                    Tipos.Add(Convert.ToString(reader.GetValue(0)));
+                }
             }
 
 
