@@ -63,17 +63,19 @@ namespace EvveTia.Classes.Gestao
        
         public static Image BuscarImagem(string CPF, long Id)
         {
-            IDataReader reader = DAL.GetDataReader(CommandSql.Select("SELECT Imagem FROM SNGPC..ImgFPopular Where CPF ='" + Texto(CPF) + "' and Id =" + Id.ToString()));
-            if (reader.Read())
+            using (IDataReader reader = DAL.GetDataReader(CommandSql.Select("SELECT Imagem FROM SNGPC..ImgFPopular Where CPF ='" + Texto(CPF) + "' and Id =" + Id.ToString())))
             {
-                byte[] data = (byte[])reader.GetValue(0);
-                MemoryStream ms = new MemoryStream(data);
-                Image img = Image.FromStream(ms);
-                return img;
-            }
-            else
-            {
-                return null;
+                if (reader.Read())
+                {
+                    byte[] data = (byte[])reader.GetValue(0);
+                    MemoryStream ms = new MemoryStream(data);
+                    Image img = Image.FromStream(ms);
+                    return img;
+                }
+                else
+                {
+                    return null;
+                }
             }
         
         }
@@ -81,10 +83,12 @@ namespace EvveTia.Classes.Gestao
         {
             List<ImgFPopular> ListaImg = new List<ImgFPopular>();
             ImgFPopular img = new ImgFPopular();
-            IDataReader reader = DAL.GetDataReader(CommandSql.Select("SELECT CodEmpresa,Id,CPF,Data,Autorizacoes,Tipo FROM SNGPC..ImgFPopular Where DATALENGTH(imagem) >" + Tamanho.ToString()));
-            while(reader.Read()){
-                img = new ImgFPopular() { CodEmpresa = Convert.ToInt32(reader.GetValue(0)), Id = Convert.ToInt32(reader.GetValue(1)), CPF = Convert.ToString(reader.GetValue(2)), Data = Convert.ToDateTime(reader.GetValue(3)), Autorizacoes = Convert.ToString(reader.GetValue(4)), Tipo = (TipoDocumento)reader.GetValue(5) };
-                ListaImg.Add(img);
+            using (IDataReader reader = DAL.GetDataReader(CommandSql.Select("SELECT CodEmpresa,Id,CPF,Data,Autorizacoes,Tipo FROM SNGPC..ImgFPopular Where DATALENGTH(imagem) >" + Tamanho.ToString())))
+            {
+                while(reader.Read()){
+                    img = new ImgFPopular() { CodEmpresa = Convert.ToInt32(reader.GetValue(0)), Id = Convert.ToInt32(reader.GetValue(1)), CPF = Convert.ToString(reader.GetValue(2)), Data = Convert.ToDateTime(reader.GetValue(3)), Autorizacoes = Convert.ToString(reader.GetValue(4)), Tipo = (TipoDocumento)reader.GetValue(5) };
+                    ListaImg.Add(img);
+                }
             }
             return ListaImg;
         
@@ -94,11 +98,13 @@ namespace EvveTia.Classes.Gestao
         {
             List<ImgFPopular> ListaImg = new List<ImgFPopular>();
             ImgFPopular img = new ImgFPopular();
-            IDataReader reader = DAL.GetDataReader(CommandSql.Select("SELECT CodEmpresa,Id,CPF,Data,Autorizacoes,Tipo FROM SNGPC..ImgFPopular Where CPF ='" + Texto(CPF) + "'"));
-            while (reader.Read())
+            using (IDataReader reader = DAL.GetDataReader(CommandSql.Select("SELECT CodEmpresa,Id,CPF,Data,Autorizacoes,Tipo FROM SNGPC..ImgFPopular Where CPF ='" + Texto(CPF) + "'")))
             {
-                img = new ImgFPopular() { CodEmpresa = Convert.ToInt32(reader.GetValue(0)), Id = Convert.ToInt32(reader.GetValue(1)), CPF = Convert.ToString(reader.GetValue(2)), Data = Convert.ToDateTime(reader.GetValue(3)), Autorizacoes = Convert.ToString(reader.GetValue(4)), Tipo = (TipoDocumento)reader.GetValue(5) };
-                ListaImg.Add(img);
+                while (reader.Read())
+                {
+                    img = new ImgFPopular() { CodEmpresa = Convert.ToInt32(reader.GetValue(0)), Id = Convert.ToInt32(reader.GetValue(1)), CPF = Convert.ToString(reader.GetValue(2)), Data = Convert.ToDateTime(reader.GetValue(3)), Autorizacoes = Convert.ToString(reader.GetValue(4)), Tipo = (TipoDocumento)reader.GetValue(5) };
+                    ListaImg.Add(img);
+                }
             }
             return ListaImg;
         
