@@ -3,6 +3,7 @@ using System;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
+using System.Globalization;
 using System.Linq;
 using EvveTia.Classes.Tabelas;
 using EvveTia.Classes.Config;
@@ -88,7 +89,7 @@ select distinct  CodPrecificacao,Comissao from detnew..ProdPrecificacaoFaixaCom 
 	select codempresa_cf,Cliente_cf ,nrovendedor_cf,codproduto_cf,Quantidade_Cf,PrecoUnitario_Cf,(CASE WHEN PrecoTotal_cf = (Quantidade_cf *0.01) THEN  (Quantidade_Cf * PrecoUnitario_Cf) ELSE PrecoTotal_cf END) as PrecoTotal_cf ,DataHora_Cf,Status_Cf,PrecoCad_cf,COALESCE(Prevenda_cf,0) as Prevenda_cf from caixa..cupomfiscal 
     where Status_cf IN('F','N') and CAST(DataHora_Cf as date) between cast(@Data as date)  and cast(@Data as date)  and CodEmpresa_cf = @CodEmpresa
     UNION ALL 
-    select prevenda.codempresa,CodPessoa,prevenda.NumVendedor,CodProduto,QuantSol,Preco*-1,(QuantSol *Pliquido)*-1,Data,'F',PrecoCad,PRevenda.NumPrevenda  from DETNEW..PreVenda 
+    select prevenda.codempresa,CodPessoa,prevenda.NumVendedor,CodProduto,QuantSol * -1,Preco*-1,(QuantSol *Pliquido)*-1,Data,'F',PrecoCad,PRevenda.NumPrevenda  from DETNEW..PreVenda 
     inner join DETNEW..PreVendaProd on PreVendaProd.NumPrevenda = PreVenda.NumPrevenda and PrevendaProd.CodEmpresa = Prevenda.CodEmpresa 
     where Status ='D'  and cast(Data as date) between cast(@Data as date)  and cast(@Data as date)   AND Prevenda.CodEmpresa = @CodEmpresa 
     union all
@@ -335,10 +336,11 @@ ORDER BY NomeVendedor
 		 drop table #Vendas2
          drop table #Vendas_atual";
 
-            // The two values are formatted into the text with the current culture's default
-            // formats.
-            IDataReader reader = dbHelper.GetDataReader(string.Format(Query, CodEmpresa, data), false, CommandType.Text);
+            // The store code is formatted with the current culture's default format and the
+            // date as invariant yyyyMMdd.
+            IDataReader reader = dbHelper.GetDataReader(string.Format(Query, CodEmpresa, data.ToString("yyyyMMdd", CultureInfo.InvariantCulture)), false, CommandType.Text);
             List<MargemContribVendedor> retorno = new List<MargemContribVendedor>();
+            using (reader)
             while (reader.Read())
             {
                 // The indexes 0..9 follow the final SELECT's column order. Every column there is
@@ -370,7 +372,7 @@ ORDER BY NomeVendedor
 				@CodEmpresa int = {CodEmpresa},
 				@CodVendedor int = {CodVendedor}
 		
-			declare @Data date = '{data}'
+			declare @Data date = '{data.ToString("yyyyMMdd", CultureInfo.InvariantCulture)}'
 			declare @PrimeiroDiaMes date = DATEADD(month, DATEDIFF(month, -1, @Data) - 1, 0)
 			declare @ultimoData date = DATEADD(ss, -1, DATEADD(month, DATEDIFF(month, 0, @Data) + 1, 0))
 			
@@ -595,6 +597,7 @@ ORDER BY NomeVendedor
 
             List<VendaDiaVendedor> retorno = new List<VendaDiaVendedor>();
             IDataReader reader = dbHelper.GetDataReader(Query, false, CommandType.Text);
+            using (reader)
             while (reader.Read())
             {
 
@@ -630,7 +633,7 @@ ORDER BY NomeVendedor
             string Query = $@"declare
 @CodEmpresa int = {Codempresa}
 
-declare @Data date = '{Data}'
+declare @Data date = '{Data.ToString("yyyyMMdd", CultureInfo.InvariantCulture)}'
 
 declare @Mes int= month(@Data)
 declare @ano int= year(@Data)
@@ -775,6 +778,7 @@ end
 
             List<VendaVendedorG2> retorno = new List<VendaVendedorG2>();
             IDataReader reader = dbHelper.GetDataReader(Query, false, CommandType.Text);
+            using (reader)
             while (reader.Read())
             {
 
