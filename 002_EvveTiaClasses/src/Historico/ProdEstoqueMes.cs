@@ -137,7 +137,7 @@ where estoque.Quantidade > 0 and cab.Status = 'F' and cab.DataEmissao between DA
 
             if (!string.IsNullOrEmpty(CodProdutoExclusao))
             {
-                SQl = "update Historico..tmpEstoqueMes set Valor = cast((Valor " + ((fatorMenorUm > 0) ? "+" : "") + " " + fatorMenorUm.ToString("F").Replace(",", ".") + ") as Numeric(18,2) )  where CodEmpresa =" + codEmpresa.ToString() + " AND CodProduto =" + CodProdutoExclusao;
+                SQl = "update Historico..tmpEstoqueMes set Valor = cast((Valor " + ((fatorMenorUm >= 0) ? "+" : "") + " " + fatorMenorUm.ToString("F").Replace(",", ".") + ") as Numeric(18,2) )  where CodEmpresa =" + codEmpresa.ToString() + " AND CodProduto =" + CodProdutoExclusao;
                 DbHelper.ExecuteNonQuery(DbHelper.CriarComando(SQl));
             }
             else
@@ -148,7 +148,7 @@ where estoque.Quantidade > 0 and cab.Status = 'F' and cab.DataEmissao between DA
                 {
                     // Fallback spreads the difference over the whole line of the lowest-quantity
                     // product worth more than it.
-                    SQl = "update Historico..tmpEstoqueMes set Valor = cast((((Valor * Quantidade)  " + ((fatorMenorUm > 0) ? "+" : "") + " " + fatorMenorUm.ToString("F").Replace(",", ".") + ")/Quantidade) as Numeric(18,2) )  where  CodEmpresa =" + codEmpresa.ToString() + " AND CodProduto =" + CodProdutoExclusao;
+                    SQl = "update Historico..tmpEstoqueMes set Valor = cast((((Valor * Quantidade)  " + ((fatorMenorUm >= 0) ? "+" : "") + " " + fatorMenorUm.ToString("F").Replace(",", ".") + ")/Quantidade) as Numeric(18,2) )  where  CodEmpresa =" + codEmpresa.ToString() + " AND CodProduto =" + CodProdutoExclusao;
                     DbHelper.ExecuteNonQuery(DbHelper.CriarComando(SQl));
                 }
 
