@@ -44,9 +44,9 @@ namespace EvveTia.Classes.Integracoes.ClienteMelhorCompra
             {
                 string senha = DataBaseExtensoes.GetConfiguracaoGeral("W_CLIENTEMELHORCOMPRASENHA");
                 string usuario =  EmpresaNf.ConsultarCnpjDaEmpresaPeloCodigo(codEmpresa);
-                // Sign-in runs only when the stored password is empty. With a password set and no
-                // token, the empty token makes the caller stop.
-                if (string.IsNullOrEmpty(senha))
+                // Sign-in runs only when a password is stored. With no password and no token, the
+                // empty token makes the caller stop.
+                if (!string.IsNullOrEmpty(senha))
                 {
                     RetornoApiToken retorno = Internet.PostClienteMelhorCompra<RetornoApiToken>(_url[0],null, usuario, senha, "");
                     // Caching the token means later runs skip sign-in. A stored token that has
