@@ -39,7 +39,7 @@ namespace EvveTia.Classes.Integracoes
             try
             {
                 // The whole JSON is sent as the value of a single form field named dados.
-                byte[] parameters = Encoding.UTF8.GetBytes($"dados={dados}");
+                byte[] parameters = Encoding.UTF8.GetBytes($"dados={WebUtility.UrlEncode(dados)}");
 
                 var request = WebRequest.CreateHttp(url);
 
@@ -122,7 +122,7 @@ namespace EvveTia.Classes.Integracoes
                         };
                     }
 
-                    parameters = Encoding.UTF8.GetBytes($"cnpj={cnpj}&password={password}");
+                    parameters = Encoding.UTF8.GetBytes($"cnpj={WebUtility.UrlEncode(cnpj)}&password={WebUtility.UrlEncode(password)}");
                 }
                 else
                 {
@@ -176,7 +176,7 @@ namespace EvveTia.Classes.Integracoes
             {
                 return new RetornoApiToken()
                 {
-                    status = (int)e.Status,
+                    status = e.Response is HttpWebResponse ? (int)((HttpWebResponse)e.Response).StatusCode : (int)e.Status,
                     mensage = e.Message
                 };
             }

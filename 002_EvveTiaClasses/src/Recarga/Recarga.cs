@@ -70,7 +70,7 @@ namespace EvveTia.Classes.Recarga
             {
                 // Transaction 1 asks the provider for the product catalogue using the store's
                 // credentials.
-                string p = $"codigo_transacao=1&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}";
+                string p = $"codigo_transacao=1&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}";
                 string dados = Comunicacao.RealizaSolicitacao(Url, p);
                 cellcard c = cellcard.Deserialize(dados);
                 // The provider signals failure with codigoTransacao 0 plus an erro element. A zero
@@ -131,7 +131,7 @@ namespace EvveTia.Classes.Recarga
                 // is also sent to the provider as the purchase number, so the local row and the
                 // provider sale share the same id.
                 int nroProx = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.Select($"SELECT COALESCE(MAX(Id),0)+1 FROM CAIXA..Recargas where CodEmpresa = {Geral.NumeroLoja}")));
-                string p = $"codigo_transacao=3&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&compra={nroProx}&produto={codProduto}&uf_terminal={Uf}&id_terminal={nroTerminal}&bitBoleto=0&usuario_local={nroOperador}";
+                string p = $"codigo_transacao=3&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&compra={nroProx}&produto={codProduto}&uf_terminal={Uf}&id_terminal={nroTerminal}&bitBoleto=0&usuario_local={nroOperador}";
                 string dados = Comunicacao.RealizaSolicitacao(Url, p);
                 cellcard c = cellcard.Deserialize(dados);
                 if (c.codigoTransacao == 0)
@@ -172,7 +172,7 @@ namespace EvveTia.Classes.Recarga
                 int nroProx = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.Select($"SELECT COALESCE(MAX(Id),0)+1 FROM CAIXA..Recargas where CodEmpresa = {Geral.NumeroLoja}")));
                 // The variable amount parameter is sent only when valorVar is positive. Products
                 // with a fixed price pass 0 to leave it out.
-                string p = $"codigo_transacao=5&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&compra={nroProx}&produto={codProduto}{(valorVar > 0 ? "&valor=" + valorVar.ToString("F").Replace(",", ".") : "")}&ddd={dddCli}&fone={fone}&codigoAssinante={codAssinante}&id_terminal={nroTerminal}&bitBoleto=0&usuario_local={nroOperador}";
+                string p = $"codigo_transacao=5&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&compra={nroProx}&produto={codProduto}{(valorVar > 0 ? "&valor=" + valorVar.ToString("F").Replace(",", ".") : "")}&ddd={dddCli}&fone={fone}&codigoAssinante={codAssinante}&id_terminal={nroTerminal}&bitBoleto=0&usuario_local={nroOperador}";
                 string dados = Comunicacao.RealizaSolicitacao(Url, p);
                 cellcard c = cellcard.Deserialize(dados);
                 if (c.codigoTransacao == 0)
@@ -204,7 +204,7 @@ namespace EvveTia.Classes.Recarga
         {
             try
             {
-                string p = $"codigo_transacao=5&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&compra={nroProx}&produto={codProduto}{(valorVar > 0 ? "&valor=" + valorVar.ToString("F").Replace(",", ".") : "")}&ddd={dddCli}&fone={fone}&id_terminal={nroTerminal}&bitBoleto=0&usuario_local={nroOperador}";
+                string p = $"codigo_transacao=5&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&compra={nroProx}&produto={codProduto}{(valorVar > 0 ? "&valor=" + valorVar.ToString("F").Replace(",", ".") : "")}&ddd={dddCli}&fone={fone}&id_terminal={nroTerminal}&bitBoleto=0&usuario_local={nroOperador}";
                 string dados = Comunicacao.RealizaSolicitacao(Url, p);
                 cellcard c = cellcard.Deserialize(dados);
                 if (c.codigoTransacao == 0)
@@ -256,7 +256,7 @@ namespace EvveTia.Classes.Recarga
 
             // nroProx is computed but not used in this method.
             int nroProx = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.Select($"SELECT COALESCE(MAX(Id),0)+1 FROM CAIXA..Recargas where CodEmpresa = {Geral.NumeroLoja}")));
-            string p = $"codigo_transacao=6&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&compra={id}";
+            string p = $"codigo_transacao=6&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&compra={id}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcard c = cellcard.Deserialize(dados);
             if (c.codigoTransacao == 0)
@@ -307,7 +307,7 @@ namespace EvveTia.Classes.Recarga
         {
             string result = "";
             int nroProx = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.Select($"SELECT COALESCE(MAX(Id),0)+1 FROM CAIXA..Recargas where CodEmpresa = {Geral.NumeroLoja}")));
-            string p = $"codigo_transacao=6&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&cod_online={idInt}";
+            string p = $"codigo_transacao=6&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&cod_online={idInt}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcard c = cellcard.Deserialize(dados);
             if (c.codigoTransacao == 0)
@@ -353,7 +353,7 @@ namespace EvveTia.Classes.Recarga
         public bool ConfirmCanc(string id, int confCanc)
         {
             int nroProx = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.Select($"SELECT COALESCE(MAX(Id),0)+1 FROM CAIXA..Recargas where CodEmpresa = {Geral.NumeroLoja}")));
-            string p = $"codigo_transacao=7&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&compra={id}&cod_retorno={confCanc}";
+            string p = $"codigo_transacao=7&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&compra={id}&cod_retorno={confCanc}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcard c = cellcard.Deserialize(dados);
             if (c.codigoTransacao == 0)
@@ -375,7 +375,7 @@ namespace EvveTia.Classes.Recarga
         /// </summary>
         public cellcardPendentes ConsultaPendentes(DateTime data)
         {
-            string p = $"codigo_transacao=8&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
+            string p = $"codigo_transacao=8&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcard c = cellcard.Deserialize(dados);
             if (c.codigoTransacao == 0)
@@ -394,7 +394,7 @@ namespace EvveTia.Classes.Recarga
         /// </summary>
         public double ConsultaLimite()
         {
-            string p = $"codigo_transacao=9&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}";
+            string p = $"codigo_transacao=9&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcard c = cellcard.Deserialize(dados);
             if (c.codigoTransacao == 0)
@@ -414,7 +414,7 @@ namespace EvveTia.Classes.Recarga
         /// </summary>
         public System.Collections.Generic.List<cellcardBolBoleto> ConsultaBoletos()
         {
-            string p = $"codigo_transacao=10&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}";
+            string p = $"codigo_transacao=10&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             // The provider always answers with a root named cellcard. Renaming the tags to
             // cellcardBol lets the boleto class deserialize the response. The match on "cellcard>"
@@ -431,7 +431,7 @@ namespace EvveTia.Classes.Recarga
         }
         public cellcardBol ConsultaBoleto(int codBoleto)
         {
-            string p = $"codigo_transacao=11&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&boleto={codBoleto}";
+            string p = $"codigo_transacao=11&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&boleto={codBoleto}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcardBol c = cellcardBol.Deserialize(dados.Replace("cellcard>", "cellcardBol>"));
             if (c.codigoTransacao == 0)
@@ -445,7 +445,7 @@ namespace EvveTia.Classes.Recarga
         }
         public cellcardBol EmitirBolAnt(double valor)
         {
-            string p = $"codigo_transacao=12&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&valor={valor.ToString("F").Replace(",", ".")}";
+            string p = $"codigo_transacao=12&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&valor={valor.ToString("F").Replace(",", ".")}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcardBol c = cellcardBol.Deserialize(dados.Replace("cellcard>", "cellcardBol>"));
             if (c.codigoTransacao == 0)
@@ -462,7 +462,7 @@ namespace EvveTia.Classes.Recarga
         /// </summary>
         public cellcardR ConsultaTotalDia(DateTime data)
         {
-            string p = $"codigo_transacao=13&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
+            string p = $"codigo_transacao=13&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             // Same root rename as for boletos, here aimed at the cellcardR summary type.
             cellcardR c = cellcardR.Deserialize(dados.Replace("cellcard>", "cellcardR>"));
@@ -480,7 +480,7 @@ namespace EvveTia.Classes.Recarga
         /// </summary>
         public cellcardRVendas ConsultaDetalheDia(DateTime data)
         {
-            string p = $"codigo_transacao=15&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
+            string p = $"codigo_transacao=15&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcardR c = cellcardR.Deserialize(dados.Replace("cellcard>", "cellcardR>"));
             if (c.codigoTransacao == 0)
@@ -494,7 +494,7 @@ namespace EvveTia.Classes.Recarga
         }
         public cellcardRVendas ConsultaResumoDia(DateTime data)
         {
-            string p = $"codigo_transacao=16&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
+            string p = $"codigo_transacao=16&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcardR c = cellcardR.Deserialize(dados.Replace("cellcard>", "cellcardR>"));
             if (c.codigoTransacao == 0)
@@ -512,7 +512,7 @@ namespace EvveTia.Classes.Recarga
         /// </summary>
         public cellcardRVendas Relvendas(DateTime data)
         {
-            string p = $"codigo_transacao=17&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={SenhaUsr}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
+            string p = $"codigo_transacao=17&loja_primaria={LoginEmpresa}&nome_primario={LoginUsr}&senha_primaria={System.Net.WebUtility.UrlEncode(SenhaUsr)}&versao={Versao}&dataConsulta={data.ToString("yyyyMMdd")}";
             string dados = Comunicacao.RealizaSolicitacao(Url, p);
             cellcardR c = cellcardR.Deserialize(dados.Replace("cellcard>", "cellcardR>"));
             if (c.codigoTransacao == 0)
