@@ -45,7 +45,7 @@ WHERE (NFCeCab.CodEmpresa = {0}) AND
  (NFCeCab.StatusNFCe = 'I')", idLoja)));
 
             // Only a subset of the selected columns is copied to each item; the others stay at
-            // their defaults. AliquotaFCP is read from the NumLanc column here.
+            // their defaults.
             return dt.Rows.Cast<DataRow>().Select(r => new CorrecaoNfceNaoEnviadaProduto
             {
                 CodEmpresa = r["CodEmpresa"].ToInt32(),
@@ -56,7 +56,7 @@ WHERE (NFCeCab.CodEmpresa = {0}) AND
                 CodProduto = r["CodProduto"].ToInt32(),
                 DescricaoProduto = r["DescricaoProduto"].ToString(),
                 Status = r["Status"].ToString(),
-                AliquotaFCP = r["NumLanc"].ToInt32(),
+                AliquotaFCP = r["AliquotaFCP"].ToFloat(),
                 AliquotaIcms = r["AliquotaIcms"].ToFloat(),
                 AliquotaIcmsSubstTrib = r["AliquotaIcmsSubstTrib"].ToFloat(),
                 CEST = r["CEST"].ToString(),
