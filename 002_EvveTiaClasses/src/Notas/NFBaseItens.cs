@@ -300,7 +300,7 @@ namespace EvveTia.Classes.Notas
         }
         public override int GetHashCode()
         {
-            return (NumNF == null ? 0 : NumNF.GetHashCode())+NumLanc.GetHashCode();
+            return (NumNF == null ? 0 : NumNF.GetHashCode())+CodProduto.GetHashCode();
         }
     }
 }
