@@ -141,8 +141,8 @@ namespace EvveTia.Classes.Notas.NFE.FuncoesDiversas
         }
 
         /// <summary>
-        /// The caller's XML is spliced in as raw text, so it must parse inside envEvento or LoadXml
-        /// throws XmlException.
+        /// The root element of the caller's XML is spliced in as raw text, so its XML declaration
+        /// is left out.
         /// </summary>
         public static XmlDocument GeraLoteEventoNFe(XmlDocument xmlEventos, int numLote)
         {
@@ -152,7 +152,7 @@ namespace EvveTia.Classes.Notas.NFE.FuncoesDiversas
             builder.Append("<envEvento versao =\"1.00\" xmlns=\"http://www.portalfiscal.inf.br/nfe\">");
             // The batch number is zero-padded to 15 digits, so 42 becomes "000000000000042".
             builder.AppendFormat("<idLote>{0}</idLote>", numLote.ToString("000000000000000"));
-            builder.Append(xmlEventos.OuterXml);
+            builder.Append(xmlEventos.DocumentElement.OuterXml);
             builder.Append("</envEvento>");
 
             var document = new XmlDocument();
@@ -230,7 +230,7 @@ namespace EvveTia.Classes.Notas.NFE.FuncoesDiversas
                     tpAmb = configNFe.TipoAmbiente,
                     xServ = "INUTILIZAR",
                     cUF = codigoUF,
-                    ano = DateTime.Now.ToString("yy"),
+                    ano = inut.Ano.ToString(),
                     CNPJ = cnpjEmpresa,
                     mod = inut.ModeloNf,
                     serie = inut.Serie.ToString(),
