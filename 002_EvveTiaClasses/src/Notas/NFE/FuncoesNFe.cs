@@ -164,7 +164,7 @@ namespace EvveTia.Classes.Notas.NFE
             // Pads the batch number to 15 digits, so 42 becomes "000000000000042". A negative
             // number keeps its minus sign.
             strXML.AppendFormat("<idLote>{0}</idLote>", numLote.ToString("000000000000000"));
-            strXML.Append(xmlEventos.OuterXml);
+            strXML.Append(xmlEventos.DocumentElement.OuterXml);
             strXML.Append("</envEvento>");
             XmlDocument xmlRet = new System.Xml.XmlDocument();
             xmlRet.LoadXml(strXML.ToString());
