@@ -110,8 +110,8 @@ namespace EvveTia.Classes.Notas.NFE
 
         /// <summary>
         /// Replaces the row for the company and terminal: the existing row is deleted, then the
-        /// object is inserted. The two statements run on their own, so a failed insert leaves no
-        /// row.
+        /// object is inserted. Both statements run in one transaction, so a failed insert keeps
+        /// the previous row.
         /// </summary>
         public static void Gravar(NFeConfig config)
         {
@@ -129,9 +129,7 @@ namespace EvveTia.Classes.Notas.NFE
 
             comando.CommandText = sql.ToString();
 
-            db.ExecuteNonQuery(comando);
-
-            db.ExecuteNonQueryObjeto(config, DalviZa.Db.eTipoPersistencia.Inserir, DalviZa.Db.eTipoReplicacao.Nenhum);
+            db.ExecuteNonQueryListaComandos(new[] { comando, config.GerarComando(DalviZa.Db.eTipoPersistencia.Inserir) }, DalviZa.Db.eTipoReplicacao.Nenhum);
         }
     }
 }
