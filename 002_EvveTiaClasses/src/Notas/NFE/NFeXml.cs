@@ -876,8 +876,9 @@ namespace EvveTia.Classes.Notas.NFE
         }
 
         /// <summary>
-        /// A positive PIS value goes out as PISAliq. Otherwise CSTs 04 to 09 and 99 go out as PISNT
-        /// with their own CST, and any other CST goes out as PISNT with "07".
+        /// A positive PIS value goes out as PISAliq. Otherwise CSTs 04 to 09 go out as PISNT
+        /// with their own CST, "99" goes out as PISAliq with all zeros, and any other CST goes out
+        /// as PISNT with "07".
         /// </summary>
         private static void MontarTagSoldarenImpostoPis(NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao.imposto impostoItem, NFBaseItens itemNF)
         {
@@ -896,7 +897,7 @@ namespace EvveTia.Classes.Notas.NFE
             }
             else
             {
-                if (itemNF.PisCST.IN(new[] { "04", "05", "06", "07", "08", "09", "99" }))
+                if (itemNF.PisCST.IN(new[] { "04", "05", "06", "07", "08", "09" }))
                 {
                     impostoItem.PIS = new NFeLib.NFE.BaseNF.Informacoes.Detalhes.Tributacao.PIS
                     {
