@@ -44,12 +44,13 @@ namespace EvveTia.Classes.Notas.NFE
 
                 try
                 {
-                    // A schema that fails to load is ignored here, so the document is then read
-                    // without that schema.
+                    // A schema that fails to load ends validation, and its message is returned.
                     settings.Schemas.Add("http://www.portalfiscal.inf.br/nfe", SchemaNf);
                 }
-                catch
+                catch (Exception ex)
                 {
+                    reader.Close();
+                    return ex.Message;
                 }
 
                 XmlReader validador = XmlReader.Create(reader, settings);
