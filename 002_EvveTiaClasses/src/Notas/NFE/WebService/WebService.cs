@@ -132,7 +132,7 @@ namespace EvveTia.Classes.Notas.NFE.WebService
             var retAutorizacao = new NFeRetAutorizacao(numRecibo)
             {
                 CertificadoDigital = certificate,
-                ConfigServico = _configWsUrls,
+                ConfigServico = configWsUrls,
                 Timeout = _timeoutWS
             };
             return retAutorizacao.RetornoSefaz;
@@ -178,7 +178,7 @@ namespace EvveTia.Classes.Notas.NFE.WebService
                 string msgErro = ex.Message;
                   return null; 
             }
-            return null;
+            return consNFeDest;
         }
 
 
