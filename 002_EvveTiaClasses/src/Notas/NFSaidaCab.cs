@@ -1001,7 +1001,7 @@ namespace EvveTia.Classes.Notas
             // The filter is appended after the shared base query with the note table name put in
             // place of its placeholder.
             dbCmd.CommandText = BaseQuery.Replace("[TABELA_NOTA]", "NFSaidaCab") + cmd;
-            var dr = new DbHelper().GetDataReader(dbCmd);
+            using (var dr = new DbHelper().GetDataReader(dbCmd))
             // Only the first row is mapped; with no row an empty NFSaidaCab is returned, never
             // null.
             while (dr.Read())
@@ -1010,8 +1010,8 @@ namespace EvveTia.Classes.Notas
                 {
                     CodEmpresa = dr["CodEmpresa"].ToInt32(),
                     CodPessoa = dr["CodPessoa"].ToInt32(),
-                    NomePessoa = dr["empresa"].ToString(),
-                    NomeEmpresa = dr["pessoa"].ToString(),
+                    NomePessoa = dr["pessoa"].ToString(),
+                    NomeEmpresa = dr["empresa"].ToString(),
                     ChaveNFE = dr["ChaveNFE"].ToString(),
                     NumLanc = dr["NumLanc"].ToInt64(),
                     NumNF = dr["NumNF"].ToString(),

@@ -567,7 +567,7 @@ namespace EvveTia.Classes.Notas
             cmd.AddParametros("@p1", codEmpresa);
             var where = new StringBuilder(" where cab.ChaveNFE = @p0 and cab.CodEmpresa = @p1");
             cmd.CommandText = BaseQuery.Replace("[TABELA_NOTA]", nameof(NfEntradaCab)) + where;
-            IDataReader dr = new DbHelper().GetDataReader(cmd);
+            using (IDataReader dr = new DbHelper().GetDataReader(cmd))
             while (dr.Read())
             {
                 return new NfEntradaCab()
