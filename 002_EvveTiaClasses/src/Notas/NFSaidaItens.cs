@@ -279,10 +279,10 @@ namespace EvveTia.Classes.Notas
             vSql.Append("                 pcc.codproduto, ");
             vSql.Append("                 sum(pcc.Quant) as Quant, ");
             vSql.Append("                 sum(pcc.PrecoTotal) as PrecoTotal, ");
-            // The unit price is the sum of per-row unit prices, each rounded to 2 places; two rows
-            // of 10.00 for 3 units give 3.33 + 3.33 = 6.66, while Quant is 6 and PrecoTotal is
+            // The unit price is the group's total divided by its quantity, rounded to 2 places;
+            // two rows of 10.00 for 3 units give 20.00 / 6 = 3.33, with Quant 6 and PrecoTotal
             // 20.00.
-            vSql.Append("                 sum(cast(pcc.PrecoTotal / pcc.Quant as numeric(18, 2))) as ValorUnitario ");
+            vSql.Append("                 cast(sum(pcc.PrecoTotal) / sum(pcc.Quant) as numeric(18, 2)) as ValorUnitario ");
             vSql.Append("          from historico..comprasconvenio as cc ");
             vSql.Append("          inner join historico..prodcomprasconv as pcc on pcc.autorizacao = cc.autorizacao ");
             vSql.Append("          and pcc.codempresa = cc.codempresa ");
@@ -379,7 +379,7 @@ namespace EvveTia.Classes.Notas
             vSql.Append("                 pcc.codproduto, ");
             vSql.Append("                 sum(pcc.Quant) as Quant, ");
             vSql.Append("                 sum(pcc.PrecoTotal) as PrecoTotal, ");
-            vSql.Append("                 sum(cast(pcc.PrecoTotal / pcc.Quant as numeric(18, 2))) as ValorUnitario ");
+            vSql.Append("                 cast(sum(pcc.PrecoTotal) / sum(pcc.Quant) as numeric(18, 2)) as ValorUnitario ");
             vSql.Append("          from historico..comprasconvenio as cc ");
             vSql.Append("          inner join historico..prodcomprasconv as pcc on pcc.autorizacao = cc.autorizacao ");
             vSql.Append("          and pcc.codempresa = cc.codempresa ");
