@@ -83,7 +83,7 @@ namespace EvveTia.Classes.Notas
             string retorno = "";
             // Counts outgoing invoices whose number falls inside the range, both ends included.
             int quantNfsNo_Intervalo = DAL.ExecuteScalar(CommandSql.Select(string.Format("SELECT COUNT(*) FROM DETNEW..NfSaidaCab WHERE NumNF BETWEEN {0} AND {1} AND CodEmpresa = {2}", nfe.NumInicial, nfe.NumFinal, nfe.CodLoja))).ToInt32();
-            int quantNfsNao_Inutilizadas = DAL.ExecuteScalar(CommandSql.Select(string.Format("SELECT COUNT(*) FROM DETNEW..NFeInutilizadas WHERE NumInicial < {0} AND {1} AND CodLoja = {2}", nfe.NumInicial, nfe.NumFinal, nfe.CodLoja))).ToInt32();
+            int quantNfsNao_Inutilizadas = DAL.ExecuteScalar(CommandSql.Select(string.Format("SELECT COUNT(*) FROM DETNEW..NFeInutilizadas WHERE NumInicial <= {1} AND NumFinal >= {0} AND CodLoja = {2}", nfe.NumInicial, nfe.NumFinal, nfe.CodLoja))).ToInt32();
 
             if (quantNfsNo_Intervalo > 0)
                 retorno += "Existem notas fiscais de saida com esta numeração, não pode ser inutilizada.";
