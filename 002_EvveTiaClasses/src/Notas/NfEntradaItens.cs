@@ -449,11 +449,11 @@ namespace EvveTia.Classes.Notas
             if (incluiUltCusto)
             {
                 cmd.Append(",(SELECT TOP 1 AP.ValorAntigo FROM #Virtual AP WHERE AP.CodProduto = PP.CodProduto ORDER BY AP.DataHora desc) AS UltPrecoCusto ");
-                // rank() numbers each product's rows by acceptance time, newest first. The outer
-                // filter rank = 1 keeps the latest invoice's rows for each product, and rows tied
-                // on DataHoraAceiteNF all keep rank 1.
-                cmd.Append(",DataHoraAceiteNF,rank() OVER(PARTITION BY PP.CodProduto ORDER BY DataHoraAceiteNF desc) as rank, NI.SeqItem");
             }
+            // rank() numbers each product's rows by acceptance time, newest first. The outer
+            // filter rank = 1 keeps the latest invoice's rows for each product, and rows tied
+            // on DataHoraAceiteNF all keep rank 1.
+            cmd.Append(",DataHoraAceiteNF,rank() OVER(PARTITION BY PP.CodProduto ORDER BY DataHoraAceiteNF desc) as rank, NI.SeqItem");
             cmd.Append(" From Produto PP ");
             cmd.Append(" Inner Join ProdLoja PL ON PP.CodProduto = PL.CodProduto");
             cmd.Append(" Inner Join ProdFabricante PF ON PP.CodFabricante = PF.CodFabricante ");
@@ -468,6 +468,8 @@ namespace EvveTia.Classes.Notas
             cmd.Append("Where CAST(CAST(DataHoraAceiteNF as datetime) as date) BETWEEN '" + DataIni.ToString("dd/MM/yyyy") + "' AND '" + DataFim.ToString("dd/MM/yyyy") + "'");
             if (exibArqCanc)
                 cmd.Append(" AND PP.Status <>'C'  ");
+            if (temZona)
+                cmd.Append(" AND NC.CodEmpresa in(" + empZonas.ToStringIn() + ") ");
             cmd.Append(") as result ");
             cmd.Append("  where rank = 1 ");
             cmd.Append("Order by SeqItem ");
@@ -718,15 +720,15 @@ namespace EvveTia.Classes.Notas
                             // ContExpre can still be zero here.
                             row["MargemVendaPerc"] = ContExpre == 0 ? 0 : ((DecExpre / ContExpre) * 100).RoundDecimal();
 
-                            if (Convert.ToDouble(row["PrecoVenda2"]) > 0)
+                            if (Convert.ToDouble(row["PrecoVenda2"]) > 0 && ContExpre != 0)
                             {
                                 row["MargemVenda2Perc"] = (Convert.ToDecimal((Convert.ToDouble(row["PrecoVenda2"]) - Convert.ToDouble(ContExpre)) * (RefPrecoCalculo == "PrecoMaximo" ? -1 : 1)) / ContExpre * 100).RoundDecimal();
                             }
-                            if (Convert.ToDouble(row["PrecoVenda3"]) > 0)
+                            if (Convert.ToDouble(row["PrecoVenda3"]) > 0 && ContExpre != 0)
                             {
                                 row["MargemVenda3Perc"] = (Convert.ToDecimal((Convert.ToDouble(row["PrecoVenda3"]) - Convert.ToDouble(ContExpre)) * (RefPrecoCalculo == "PrecoMaximo" ? -1 : 1)) / ContExpre * 100).RoundDecimal();
                             }
-                            if (Convert.ToDouble(row["PrecoVenda4"]) > 0)
+                            if (Convert.ToDouble(row["PrecoVenda4"]) > 0 && ContExpre != 0)
                             {
                                 row["MargemVenda4Perc"] = (Convert.ToDecimal((Convert.ToDouble(row["PrecoVenda4"]) - Convert.ToDouble(ContExpre)) * (RefPrecoCalculo == "PrecoMaximo" ? -1 : 1)) / ContExpre * 100).RoundDecimal();
                             }
@@ -991,10 +993,10 @@ namespace EvveTia.Classes.Notas
             lstAltPrecoMaximo = new List<ProdPreco>();
             lstMaiorPrecoGrupo = new List<ProdPreco>();
             // frete is the freight as a share of the invoice total, and totalFrete turns it back
-            // into an amount equal to valorFrete up to rounding. Each item's cost then adds that
-            // whole amount before dividing by its own quantity: freight 50.00, TotalItem 100.00
-            // and 10 units give CustoSugerido 15.00. TotalNF must be non-zero whenever valorFrete
-            // is positive.
+            // into an amount equal to valorFrete up to rounding. Each item's cost then adds its
+            // share of that amount (frete times TotalItem) before dividing by its own quantity:
+            // freight 50.00 on a total of 500.00, TotalItem 100.00 and 10 units give CustoSugerido
+            // 11.00. TotalNF must be non-zero whenever valorFrete is positive.
             decimal frete = valorFrete > 0 ? (valorFrete / (decimal)nfCab.TotalNF) : 0;
             decimal totalFrete = ((frete * (decimal)nfCab.TotalNF)).RoundDecimal();
 
@@ -1015,10 +1017,11 @@ namespace EvveTia.Classes.Notas
                 row["Venda2Sugerido"] = 0;
                 row["Venda3Sugerido"] = 0;
                 row["Venda4Sugerido"] = 0;
-                row["ValorFrete"] = totalFrete;
+                decimal freteItem = (frete * row["TotalItem"].ToDecimal()).RoundDecimal();
+                row["ValorFrete"] = freteItem;
                 // Stored as a plain value rather than an expression, so later changes to TotalItem
                 // or ValorFrete in the table do not recompute it.
-                row["CustoSugerido"] = ((row["TotalItem"].ToDecimal() + totalFrete) / row["Quantidade"].ToDecimal()).RoundDecimal();
+                row["CustoSugerido"] = ((row["TotalItem"].ToDecimal() + freteItem) / row["Quantidade"].ToDecimal()).RoundDecimal();
                 string RefPrecoCalculo = string.Empty;
 
                 switch (row["PrecoReferencia"].ToString())
@@ -1524,17 +1527,17 @@ namespace EvveTia.Classes.Notas
                         {
                             decimal ContExpre = row[row["PrecoReferencia"].ToString()].ToDecimal();
                             decimal DecExpre = row["MargemVendaValor"].ToDecimal();
-                            row["MargemVendaPerc"] = (DecExpre / ContExpre * 100).RoundDecimal();
+                            row["MargemVendaPerc"] = ContExpre == 0 ? 0 : (DecExpre / ContExpre * 100).RoundDecimal();
 
-                            if (Convert.ToDouble(row["PrecoVenda2"]) > 0)
+                            if (Convert.ToDouble(row["PrecoVenda2"]) > 0 && ContExpre != 0)
                             {
                                 row["MargemVenda2Perc"] = (Convert.ToDecimal((Convert.ToDouble(row["PrecoVenda2"]) - Convert.ToDouble(ContExpre)) * (RefPrecoCalculo == "PrecoMaximo" ? -1 : 1)) / ContExpre * 100).RoundDecimal();
                             }
-                            if (Convert.ToDouble(row["PrecoVenda3"]) > 0)
+                            if (Convert.ToDouble(row["PrecoVenda3"]) > 0 && ContExpre != 0)
                             {
                                 row["MargemVenda3Perc"] = (Convert.ToDecimal((Convert.ToDouble(row["PrecoVenda3"]) - Convert.ToDouble(ContExpre)) * (RefPrecoCalculo == "PrecoMaximo" ? -1 : 1)) / ContExpre * 100).RoundDecimal();
                             }
-                            if (Convert.ToDouble(row["PrecoVenda4"]) > 0)
+                            if (Convert.ToDouble(row["PrecoVenda4"]) > 0 && ContExpre != 0)
                             {
                                 row["MargemVenda4Perc"] = (Convert.ToDecimal((Convert.ToDouble(row["PrecoVenda4"]) - Convert.ToDouble(ContExpre)) * (RefPrecoCalculo == "PrecoMaximo" ? -1 : 1)) / ContExpre * 100).RoundDecimal();
                             }
