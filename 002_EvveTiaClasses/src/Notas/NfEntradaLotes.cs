@@ -306,10 +306,11 @@ namespace EvveTia.Classes.Notas
             // as the maximum the new note gets 6, and an empty table gives 1.
             id = Convert.ToInt32("0" + new DbHelper().ExecuteScalar(DbHelper.CriarComando($"select coalesce(MAX(Id_Not),0) from SNGPC..Notas where Loja_Not =" + loja))?.ToString()) + 1;
 
-            // DataLanc is written through its default ToString, so the text placed in the SQL
-            // depends on the process culture.
-            var comandoInsercao = DbHelper.CriarComando($"INSERT INTO SNGPC..[Notas]([Loja_Not],[Id_Not],[Chave_Not],[Numero_Not],[Fornecedor_Not],[Data_Not],[TipoOper_Not]) VALUES ({loja}, {id}, @ChaveNFE, {lote.NumNF}, {lote.CodPessoa}, '{lote.DataLanc}', {1})");
+            // DataLanc is passed as a parameter, so the stored date does not depend on the
+            // process culture.
+            var comandoInsercao = DbHelper.CriarComando($"INSERT INTO SNGPC..[Notas]([Loja_Not],[Id_Not],[Chave_Not],[Numero_Not],[Fornecedor_Not],[Data_Not],[TipoOper_Not]) VALUES ({loja}, {id}, @ChaveNFE, {lote.NumNF}, {lote.CodPessoa}, @DataLanc, {1})");
             comandoInsercao.AddParametros("@ChaveNFE", lote.ChaveNFE ?? string.Empty);
+            comandoInsercao.AddParametros("@DataLanc", lote.DataLanc);
             new DbHelper().ExecuteNonQuery(comandoInsercao, eTipoReplicacao.Replica_SQL, new[] { loja });
             return id;
         }
@@ -331,10 +332,11 @@ namespace EvveTia.Classes.Notas
                     // writes, so the register and the invoice rows match.
                     command.AddParametros($"@NumLote{indice}", lote.NumLote.ToUpper());
                     command.AddParametros($"@CodProdAnvisa{indice}", lote.CodProdAnvisa ?? string.Empty);
+                    command.AddParametros($"@DataMov{indice}", DateTime.Today);
                     // Each row's ID_Mov is computed inside its own INSERT as the current maximum
                     // plus one, so rows in the same batch get consecutive ids: with 10 existing,
                     // three batches get 11, 12 and 13.
-                    comandoSql += $"INSERT INTO sngpc..[Movimentacoes]([Loja_Mov],[Tipo_Mov],[Data_Mov],[NumDocumento_Mov],[CodProd_Mov],[Lote_Mov],[Quantidade_Mov],[Status_Mov],[AConfirm_Mov],[ID_Mov],[Obs_Mov],[UsoProlo_Mov], [NumRegistroMs_Mov]) VALUES({loja},{1},'{DateTime.Now:d}',{id},{lote.CodProduto},@NumLote{indice},{lote.QuantLote.ToInt32()},0,0,(select coalesce(MAX(ID_Mov),0)+1 from SNGPC..[Movimentacoes]),'','', @CodProdAnvisa{indice});";
+                    comandoSql += $"INSERT INTO sngpc..[Movimentacoes]([Loja_Mov],[Tipo_Mov],[Data_Mov],[NumDocumento_Mov],[CodProd_Mov],[Lote_Mov],[Quantidade_Mov],[Status_Mov],[AConfirm_Mov],[ID_Mov],[Obs_Mov],[UsoProlo_Mov], [NumRegistroMs_Mov]) VALUES({loja},{1},@DataMov{indice},{id},{lote.CodProduto},@NumLote{indice},{lote.QuantLote.ToInt32()},0,0,(select coalesce(MAX(ID_Mov),0)+1 from SNGPC..[Movimentacoes]),'','', @CodProdAnvisa{indice});";
                 }
                 command.CommandText = comandoSql;
 
@@ -427,15 +429,16 @@ namespace EvveTia.Classes.Notas
         {
             var Sql = new System.Text.StringBuilder();
 
-            Sql.Append("Select L.NumLanc,L.CodEmpresa,L.ChaveNFE,L.SeqItem, ");
+            Sql.Append("Select distinct L.NumLanc,L.CodEmpresa,L.ChaveNFE,L.SeqItem, ");
             Sql.Append("L.NumNF,L.CodProdFornec,L.CodProduto, ");
             Sql.Append("L.CodBarra,L.NumLote,L.QuantLote, ");
             Sql.Append("L.DataValidade,L.DataFabr, L.CodProdAnvisa,");
             Sql.Append("P.DescricaoProduto,P.MedControlado,L.PrecoMaximo ");
             Sql.Append("From NfSaidaProdLotes L ");
-            // Unlike the incoming query, this join does not match on company.
+            // Like the incoming query, this join matches on company and DISTINCT removes repeats.
             Sql.Append("Inner join NfSaidaItens N ");
             Sql.Append("On L.NumLanc = N.NumLanc ");
+            Sql.Append("And L.CodEmpresa = N.CodEmpresa ");
             Sql.Append("And L.CodProduto = N.CodProduto ");
             Sql.Append("Inner Join Produto P ");
             Sql.Append("On L.CodProduto = P.CodProduto ");
@@ -494,7 +497,7 @@ namespace EvveTia.Classes.Notas
                         "pe inner join DETNEW..Produto p on pe.CodProd_Est=p.CodProduto " +
                         $"WHERE Loja_est ={CodEmpresa} and CodProd_est ='{CodProduto}' and Quantidade_est >0");
 
-                IDataReader reader = new DbHelper().GetDataReader(DbHelper.CriarComando(Sql.ToString()));
+                using (IDataReader reader = new DbHelper().GetDataReader(DbHelper.CriarComando(Sql.ToString())))
                 while (reader.Read())
                 {
                     lstProdLotesSngpc.Add(new NfSaidaProdLotes
