@@ -943,9 +943,9 @@ namespace EvveTia.Classes.Notas
             cmd.Append("PP.CodFabricante, ");
             cmd.Append("PE.PrecoCusto,PE.PrecoVenda,PE.PrecoFabrica, ");
             // Invoice maximum per unit of the purchase pack: 120.00 with Quantidade 24 and
-            // QtdComer 2 gives 12 units per pack and 10.00. Quantidade must be at least QtdComer,
-            // otherwise the integer quotient is 0 and the division fails.
-            cmd.Append("cast(((NI.PrecoMaximo) / cast((ni.quantidade / cast(ni.QtdComer as int)) as int)) as decimal(18, 2)) as PMCNF,PE.PrecoVenda2,PE.PrecoMaximo, ");
+            // QtdComer 2 gives 12 units per pack and 10.00. When Quantidade is below QtdComer the
+            // integer quotient is 0 and PMCNF is NULL, as for an invoice with no maximum.
+            cmd.Append("cast(((NI.PrecoMaximo) / NULLIF(cast((ni.quantidade / cast(ni.QtdComer as int)) as int), 0)) as decimal(18, 2)) as PMCNF,PE.PrecoVenda2,PE.PrecoMaximo, ");
             cmd.Append("PE.PrecoVenda3,PE.PrecoVenda4,PE.PrecoPromocao, PE.MarkupFixo, ");
             cmd.Append("PPR.ValorArredondamento, PPR.CodPrecificacao, PPR.PrecoReferencia,");
             cmd.Append("PPR.AlteraPreco,PPR.TipoMargem,PPR.AbaixarPreco,PPR.MargemLucro, cast((NI.Quantidade/cast(ni.QtdComer as int))as int) as QuantidadeTratada,");

@@ -117,8 +117,8 @@ namespace EvveTia.Classes.Notas
             var sql = new StringBuilder();
             sql.Append("Select IP.CodEmpresa,cast(IP.NumPedido as int)NumPedido, ");
             sql.Append("IP.CodProduto,PD.DescricaoProduto,IP.QuantAtual Quantidade,");
-            // NI is not joined in this query.
-            sql.Append("cast(NI.SeqItem as bigint)IdItem ");
+            // No invoice item is joined here, so IdItem is 0.
+            sql.Append("cast(0 as bigint)IdItem ");
             sql.Append("from DETNEW..PedidoRetornos IP ");
             sql.Append("Inner Join DETNEW..Produto PD ");
             sql.Append("On IP.CodProduto = PD.CodProduto ");
@@ -360,7 +360,7 @@ namespace EvveTia.Classes.Notas
                         // For each specific price, this drops the other invoice items of the same
                         // group, so only the product carrying the specific price is priced for
                         // that group. Its group members get their rows later through grupoPrecos.
-                        lNfe.RemoveAll(b => b.QuantPedido == pAlterar.PPromMultiplo && b.CodProduto != pAlterar.CodProduto);
+                        lNfe.RemoveAll(b => b.QuantPedido == pAlterar.PPromMultiplo && grupoPrecos.Exists(g => g.CodProduto == b.CodProduto) && b.CodProduto != pAlterar.CodProduto);
                     }
                     #endregion
                 }
@@ -380,10 +380,10 @@ namespace EvveTia.Classes.Notas
                         ? valorFrete / (decimal)nfCab.TotalNF
                         : 0;
 
-                    // This multiplies the fraction back by TotalNF, which gives the freight itself
-                    // rounded to 2 places. Using the example above, 0.05 × 1000 = 50.00. That full
-                    // amount is used for each item below.
-                    decimal freteCalculado = Extension.RoundDecimal(fretePorItem * (decimal)nfCab.TotalNF, 2);//Use somente das casas decimais
+                    // This multiplies the fraction by the item's TotalItem, which gives the item's
+                    // share of the freight rounded to 2 places. Using the example above, an item
+                    // totalling 200 gets 0.05 × 200 = 10.00.
+                    decimal freteCalculado = Extension.RoundDecimal(fretePorItem * (decimal)itemNF.TotalItem, 2);//Use somente das casas decimais
 
                     var posProdRev = precosRevenda.FindIndex(b => b.CodProduto == itemNF.CodProduto);
                     ProdPreco bascPreco = ProdPreco.BuscarPrecoProdutoPorLoja(itemNF.CodProduto, nfCab.CodEmpresa);
@@ -407,8 +407,8 @@ namespace EvveTia.Classes.Notas
 
                     // With PRECOHOSPITALAR set, cost is (ValorProd - ValorDesconto) / Quantidade,
                     // unrounded and without freight. Otherwise it is (TotalItem + freteCalculado)
-                    // / Quantidade, rounded to 2 places. For example, TotalItem 200, freight 50
-                    // and Quantidade 10 give 25.00.
+                    // / Quantidade, rounded to 2 places. For example, TotalItem 200, freight share 10
+                    // and Quantidade 10 give 21.00.
                     decimal precoCusto = ConfiguracaoGeral.PRECOHOSPITALAR.Length > 0
                           ? Convert.ToDecimal((itemNF.ValorProd - itemNF.ValorDesconto) / itemNF.Quantidade)
                           : Extension.RoundDecimal((((decimal)itemNF.TotalItem + freteCalculado)) / (decimal)itemNF.Quantidade, 2);//Somente valor total item + freteItem
@@ -421,8 +421,8 @@ namespace EvveTia.Classes.Notas
                         // The invoice maximum price is divided by the whole number of sale units
                         // per invoice unit. For example, PrecoMaximo 120 with Quantidade 24 and
                         // QtdComer 2 gives 12 units, so 10.00. The int cast truncates, and a ratio
-                        // below 1 becomes a zero divisor, which throws.
-                        if (itemNF.PrecoMaximo > 0)
+                        // below 1 keeps the stored maximum instead.
+                        if (itemNF.PrecoMaximo > 0 && (int)(itemNF.Quantidade / itemNF.QtdComer) > 0)
                             precoMaximo = (decimal)(itemNF.PrecoMaximo / (int)(itemNF.Quantidade / itemNF.QtdComer));
                         else
                             precoMaximo = bascPreco.PrecoMaximo.ToDecimal();
