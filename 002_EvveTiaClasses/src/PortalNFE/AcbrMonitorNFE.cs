@@ -55,9 +55,9 @@ namespace EvveTia.Classes.PortalNFE
             var msg = rd.ReadToEnd();
             rd.Close();
             File.Delete(DirAcbr + @"\SAINFE.TXT");
-            // Success here means the reply does not contain "REJEICAO:", compared in upper case so
-            // any casing of the word counts.
-            if (!msg.ToUpper().Contains("REJEICAO:"))
+            // Success here means the reply contains neither "ERRO:" nor "REJEICAO:", the latter
+            // compared in upper case so any casing of the word counts.
+            if (!msg.ToUpper().Contains("REJEICAO:") && !msg.Contains("ERRO:"))
                 return true;
             else
             {
