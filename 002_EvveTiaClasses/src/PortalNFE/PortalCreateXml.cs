@@ -69,9 +69,9 @@ namespace EvveTia.Classes.PortalNFE
             if (NfeCab != null)
                 infNfe.Add(CriarNoInfNFeNoinfAdic(ns, NfeCab));
 
-            if (!Directory.Exists(@"C:\Soldaren.CompNfe"))
+            if (!Directory.Exists(ConfiguracaoGeral.W_DIRETORIONFE + @"\ENT"))
             {
-                Directory.CreateDirectory(@"C:\Soldaren.CompNfe");
+                Directory.CreateDirectory(ConfiguracaoGeral.W_DIRETORIONFE + @"\ENT");
             }
 
             // The file is named by the access key, so reissuing the same invoice overwrites the
@@ -127,14 +127,14 @@ namespace EvveTia.Classes.PortalNFE
 
             var ide = new XElement(ns + "ide",
                 new XElement(ns + "cUF", Geral.Cidades.Buscar(Convert.ToInt32(nfeCab.CodMunicipio)).CodUf),
-                new XElement(ns + "cNF", nfeCab.NumNF.PadLeft(8, '0')),
+                new XElement(ns + "cNF", nfeCab.NumLanc.ToString().PadLeft(8, '0')),
                 new XElement(ns + "natOp", nfeCab.NatOperacao),
                 new XElement(ns + "indPag", 0),
                 new XElement(ns + "mod", 55),
                 new XElement(ns + "serie", nfeCab.SerieNF),
                 new XElement(ns + "nNF", nfeCab.NumNF),
-                new XElement(ns + "dEmi", nfeCab.DataEmissao),
-                new XElement(ns + "dSaiEnt", nfeCab.DataEmissao),
+                new XElement(ns + "dEmi", nfeCab.DataEmissao.ToString("yyyy-MM-dd")),
+                new XElement(ns + "dSaiEnt", nfeCab.DataEmissao.ToString("yyyy-MM-dd")),
                 new XElement(ns + "tpNF", nfeCab.TipoNF),
                 new XElement(ns + "cMunFG", nfeCab.CodMunicipio),
                 new XElement(ns + "tpImp", 1),
