@@ -181,7 +181,7 @@ namespace EvveTia.Classes.Produtos
         public static void DeleteAltPrecosAberto(int codEmpresa, long numLanc)
         {
             StringBuilder sql = new StringBuilder();
-            sql.Append("Delete From NfEntradaCab ");
+            sql.Append("Delete From Historico..AlteracoesProd ");
             sql.Append("Where NumLanc = @NumLanc ");
             sql.Append("And CodEmpresa = @CodEmpresa ");
             System.Data.IDbCommand cmd = DAL.ObjectCommand();
