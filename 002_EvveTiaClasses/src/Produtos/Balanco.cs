@@ -431,8 +431,8 @@ drop table #Temp", CodEmpresa);
             Dados.Load(DAL.GetDataReader(CommandSql.Select(cmdSqlAmostra)));
 
             // The trailing semicolon ends up at the end of the INSERT built by MontaInsert. If the
-            // sample is empty, the clause is "IN()", which the server rejects as invalid.
-            return "PRODUTO.CODPRODUTO IN(" + string.Join(",", Dados.Rows.OfType<DataRow>().Select(x => x.Field<int>("CodProduto")).ToList()) + ");";
+            // sample is empty, the clause is "IN(NULL)", which matches no product.
+            return "PRODUTO.CODPRODUTO IN(" + (Dados.Rows.Count == 0 ? "NULL" : string.Join(",", Dados.Rows.OfType<DataRow>().Select(x => x.Field<int>("CodProduto")).ToList())) + ");";
         }
 
         public static void Aplicar(Balanco Bal, string UsrAprovou)
