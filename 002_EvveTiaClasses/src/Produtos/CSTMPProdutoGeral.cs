@@ -173,7 +173,7 @@ namespace EvveTia.Classes.Produtos
             // The tail of the column list depends on ContEstoqLote. Estoque is selected only
             // without lot control, as ordinal 38, before CstPis. CstPis is read by name because
             // its position moves between the two layouts.
-            sql.Append("End CFOP,coalesce(NCM.PercImposto,32.06),PP.EmbVendaTipo,PRe.PrecoVenda4,COALESCE(PP.CodCEST,''),COALESCE(PP.ListNegPos,'')" + (Geral.Geral.ContEstoqLote ? ", PT.CstPis" : " , COALESCE(PESTO.Quantidade,0) as Estoque, PT.CstPis "));
+            sql.Append("End CFOP,coalesce(NCM.PercImposto,32.06),PP.EmbVendaTipo,PRe.PrecoVenda4,COALESCE(PP.CodCEST,''),COALESCE(PP.ListNegPos,'')" + (Geral.Geral.ContEstoqLote ? ", PT.CstPis " : " , COALESCE(PESTO.Quantidade,0) as Estoque, PT.CstPis "));
             sql.Append("From Produto PP ");
             sql.Append("Inner Join ProdLoja PL ");
             sql.Append("ON PP.CodProduto = PL.CodProduto ");
@@ -232,7 +232,7 @@ namespace EvveTia.Classes.Produtos
                     Classe = Convert.ToString(objDataReader.GetValue(7)),
                     CodSecao = Convert.ToString(objDataReader.GetValue(8)),
                     CodPrecificacao = (objDataReader[9] != System.DBNull.Value ? objDataReader.GetInt32(9) : 0),
-                    Demanda = Convert.ToDecimal(objDataReader[10]),
+                    Demanda = (objDataReader[10] != System.DBNull.Value ? Convert.ToDecimal(objDataReader[10]) : (decimal?)null),
                     PrecoFabrica = Convert.ToDecimal(objDataReader[13]),
                     PrecoCusto = Convert.ToDecimal(objDataReader[14]),
                     PrecoVenda = Convert.ToDecimal(objDataReader[15]),

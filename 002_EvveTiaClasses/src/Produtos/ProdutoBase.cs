@@ -477,7 +477,7 @@ namespace EvveTia.Classes.Produtos
                                 Classe = dr.GetString(7),
                                 CodSecao = dr.GetString(8),
                                 CodPrecificacao = dr.GetInt32(9),
-                                Demanda = Convert.ToSingle(dr.GetDecimal(10))
+                                Demanda = dr[10] != DBNull.Value ? Convert.ToSingle(dr.GetDecimal(10)) : 0
                             },
                             BProdRevisoes = new ProdRevisoes
                             {
@@ -1551,7 +1551,7 @@ namespace EvveTia.Classes.Produtos
                                 Classe = dr.GetString(7),
                                 CodSecao = dr.GetString(8),
                                 CodPrecificacao = dr.GetInt32(9),
-                                Demanda = Convert.ToSingle(dr.GetDecimal(10))
+                                Demanda = dr[10] != DBNull.Value ? Convert.ToSingle(dr.GetDecimal(10)) : 0
                             },
                             BProdRevisoes = new ProdRevisoes
                             {
