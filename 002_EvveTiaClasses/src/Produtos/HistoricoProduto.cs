@@ -128,9 +128,9 @@ namespace EvveTia.Classes.Produtos
         //historico produto para pedido
         public static DataTable BuscaProdMovMensalAvaliacaoPedidoFilia(int CodEmpresa, long CodProduto)
         {
-            // Ordering puts Ano ascending before Mes descending, so TOP (6) takes months from the
-            // earliest years first.
-            return DAL.GetDataTable(CommandSql.Select(String.Format(@"select top (6) SUM(TotalEntradas) as ENTRADAS, SUM(TotalSaidas) as SAIDAS , MES, ANO from HISTORICO..ProdMovMensal where CodProduto = {0} and CodEmpresa = {1}  group by Mes, Ano order by Ano , Mes desc",CodProduto,CodEmpresa)));
+            // Ordering puts Ano descending before Mes descending, so TOP (6) takes the most
+            // recent months.
+            return DAL.GetDataTable(CommandSql.Select(String.Format(@"select top (6) SUM(TotalEntradas) as ENTRADAS, SUM(TotalSaidas) as SAIDAS , MES, ANO from HISTORICO..ProdMovMensal where CodProduto = {0} and CodEmpresa = {1}  group by Mes, Ano order by Ano desc, Mes desc",CodProduto,CodEmpresa)));
 
         }
         
