@@ -68,7 +68,7 @@ namespace EvveTia.Classes.Produtos {
             }
             else
             {
-                int Numero = Convert.ToInt32(db.ExecuteScalar(DbHelper.CriarComando("SELECT COALESCE(MAX(COALESCE(Numero_inv,0))+1,0) from SNGPC..Inventario ", 120, CommandType.Text), false));
+                int Numero = Convert.ToInt32(db.ExecuteScalar(DbHelper.CriarComando("SELECT COALESCE(MAX(COALESCE(Numero_inv,0)),0)+1 from SNGPC..Inventario ", 120, CommandType.Text), false));
                 db.ExecuteNonQuery(DbHelper.CriarComando("set Dateformat dmy; INSERT INTO SNGPC..Inventario(Loja_Inv,Numero_Inv,Data_Inv,CodProduto_Inv,Lote_Inv,Quantidade_Inv,Status_Inv) select Loja_Est," + Numero.ToString() + ",'" + DateTime.Now.ToString("dd/MM/yyyy") + "',CodProd_Est,Lote_Est,Quantidade_Est,0 from SNGPC..Prod_Estoque where Quantidade_Est > 0 and Loja_Est = " + Loja.ToString(), 120, CommandType.Text));
                 return Numero;
             }
@@ -85,7 +85,7 @@ namespace EvveTia.Classes.Produtos {
         {
             List<Inventario> Lista = new List<Inventario>();
             Inventario Pr = new Inventario();
-            IDataReader rs = new DbHelper().GetDataReader(DbHelper.CriarComando("Select CodProd_est,Lote_est,Quantidade_est,DescricaoProduto, NumRegistroMs_Est from SNGPC..Prod_Estoque LEFT JOIN DETNEW..Produto On Produto.CodProduto = CodProd_est  Where Loja_est = " + Loja.ToString() + " AND CodProd_Est = " + CodProduto.ToString(), 120,CommandType.Text), false);
+            using (IDataReader rs = new DbHelper().GetDataReader(DbHelper.CriarComando("Select CodProd_est,Lote_est,Quantidade_est,DescricaoProduto, NumRegistroMs_Est from SNGPC..Prod_Estoque LEFT JOIN DETNEW..Produto On Produto.CodProduto = CodProd_est  Where Loja_est = " + Loja.ToString() + " AND CodProd_Est = " + CodProduto.ToString(), 120,CommandType.Text), false))
             while (rs.Read())
             {
                 Pr = new Inventario
@@ -104,7 +104,7 @@ namespace EvveTia.Classes.Produtos {
         {
             List<Inventario> Lista = new List<Inventario>();
             Inventario Pr = new Inventario();
-            IDataReader rs = new DbHelper().GetDataReader(DbHelper.CriarComando("Select Numero_Inv,Data_Inv,CodProduto_Inv,DescricaoProduto, Lote_Inv,Quantidade_Inv,Status_Inv,Produto.NumRegistroMs from SNGPC..inventario  left join DETNEW..Produto on CodProduto = Codproduto_Inv Where Loja_Inv = " + Loja.ToString() + " AND Numero_Inv = " + Numero.ToString()+ " order by descricaoproduto", 120,CommandType.Text), false);
+            using (IDataReader rs = new DbHelper().GetDataReader(DbHelper.CriarComando("Select Numero_Inv,Data_Inv,CodProduto_Inv,DescricaoProduto, Lote_Inv,Quantidade_Inv,Status_Inv,Produto.NumRegistroMs from SNGPC..inventario  left join DETNEW..Produto on CodProduto = Codproduto_Inv Where Loja_Inv = " + Loja.ToString() + " AND Numero_Inv = " + Numero.ToString()+ " order by descricaoproduto", 120,CommandType.Text), false))
             while (rs.Read())
             {
                 Pr = new Inventario
