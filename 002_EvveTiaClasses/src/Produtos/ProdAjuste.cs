@@ -38,18 +38,26 @@ namespace EvveTia.Classes.Produtos
             System.Data.IDataReader dtrLeitura = cmd.ExecuteReader(System.Data.CommandBehavior.CloseConnection);
             Produtos.ProdAjuste pro = new Produtos.ProdAjuste();
 
-            if (dtrLeitura != null)
+            try
             {
-                while (dtrLeitura.Read())
+                if (dtrLeitura != null)
                 {
-                    pro.CodEmpresa = Convert.ToInt32(dtrLeitura.GetValue(0));
-                    pro.CodProduto = Convert.ToInt64(dtrLeitura.GetValue(1));
-                    pro.CodBarra = dtrLeitura.GetValue(2).ToString();
-                    // Convert.ToInt32 throws on a NULL or fractional Quantidade.
-                    pro.QuantidadeNoEstoque = Convert.ToInt32(dtrLeitura.GetValue(3));
-                    pro.MedControlado = dtrLeitura.GetValue(4).ToString();
-                    pro.NumRegistroMS = dtrLeitura.GetValue(5).ToString();
+                    while (dtrLeitura.Read())
+                    {
+                        pro.CodEmpresa = Convert.ToInt32(dtrLeitura.GetValue(0));
+                        pro.CodProduto = Convert.ToInt64(dtrLeitura.GetValue(1));
+                        pro.CodBarra = dtrLeitura.GetValue(2).ToString();
+                        // Convert.ToInt32 throws on a NULL or fractional Quantidade.
+                        pro.QuantidadeNoEstoque = Convert.ToInt32(dtrLeitura.GetValue(3));
+                        pro.MedControlado = dtrLeitura.GetValue(4).ToString();
+                        pro.NumRegistroMS = dtrLeitura.GetValue(5).ToString();
+                    }
                 }
+            }
+            finally
+            {
+                if (dtrLeitura != null)
+                    dtrLeitura.Dispose();
             }
 
             return pro;
