@@ -80,7 +80,7 @@ namespace EvveTia.Classes.Produtos
                 cmd.CommandText = sql.ToString();
                 cmd.CommandTimeout = 60;
                 cmd.Connection = DAL.ActiveConnection();
-                IDataReader reader = cmd.ExecuteReader(CommandBehavior.CloseConnection);
+                using (IDataReader reader = cmd.ExecuteReader(CommandBehavior.CloseConnection))
 
                 if (reader != null)
                 {
@@ -107,7 +107,7 @@ namespace EvveTia.Classes.Produtos
             cmd.AddParametros("@Lote", Lotes ?? string.Empty);
             try
             {
-                IDataReader reader = new DbHelper().GetDataReader(cmd, false);
+                using (IDataReader reader = new DbHelper().GetDataReader(cmd, false))
 
                 if (reader != null)
                 {
@@ -132,7 +132,7 @@ namespace EvveTia.Classes.Produtos
             IDbCommand cmd = DbHelper.CriarComando("select CodEmpresa,ProdEstoque.CodProduto,lote,Quantidade as Quantidade,QuantLocFisica as QuantLocFisica from DETNEW..ProdEstoque inner join DETNEW..Produto on Produto.CodProduto = ProdEstoque.CodProduto  where ProdEstoque.CodEmpresa =" + CodEmpresa.ToString() + " AND ProdEstoque.CodProduto =" + CodProduto.ToString(), 120, CommandType.Text);
             try
             {
-                IDataReader reader = new DbHelper().GetDataReader(cmd, false);
+                using (IDataReader reader = new DbHelper().GetDataReader(cmd, false))
 
                 if (reader != null)
                 {
@@ -225,7 +225,7 @@ namespace EvveTia.Classes.Produtos
         public static int Estoque(long codProduto, int codEmpresa, string lote = "")
         {
             var sql = new StringBuilder();
-            sql.Append("Select Isnull(Quantidade,0) From DETNEW..ProdEstoque where CodProduto = @codProduto And CodEmpresa = @codEmpresa ");
+            sql.Append("Select Isnull(Sum(Quantidade),0) From DETNEW..ProdEstoque where CodProduto = @codProduto And CodEmpresa = @codEmpresa ");
             if (lote.Length > 0) sql.Append("And Lote = @lote");
 
             var cmd = DbHelper.CriarComando(sql.ToString(), 120, CommandType.Text);
