@@ -48,8 +48,8 @@ namespace EvveTia.Classes.Produtos
             DataBaseHelper dbHelper = new DataBaseHelper();
             dbHelper.LimparParametros();
             dbHelper.AddParametros("@CodFabricante", codFabricante);
-            IDataReader dr = dbHelper.GetDataReader("SELECT CodFabricante,RazaoSocial,NomeFantasia,Contato,Email,cast(Desconto as decimal(18,2)) as Desconto FROM ProdFabricante WHERE CodFabricante = @CodFabricante;", false, CommandType.Text);
             ProdFabricante prodFabricante = new ProdFabricante();
+            using (IDataReader dr = dbHelper.GetDataReader("SELECT CodFabricante,RazaoSocial,NomeFantasia,Contato,Email,cast(Desconto as decimal(18,2)) as Desconto FROM ProdFabricante WHERE CodFabricante = @CodFabricante;", false, CommandType.Text))
             while (dr.Read())
             {
                 prodFabricante.CodFabricante = Convert.ToInt32(dr["CodFabricante"]);
