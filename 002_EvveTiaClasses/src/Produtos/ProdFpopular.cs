@@ -57,9 +57,8 @@ namespace EvveTia.Classes.Produtos
             string query = "Select CodProduto, UN, QuantEmb, Preco, emp.CodEmpresa,emp.RazaoSocial, emp.Cnpj From DETNEW..ProdFpopular pf inner join detnew..empresanf emp on pf.CodEmpresa = emp.CodEmpresa Where CodProduto = @1 ";
             IDbCommand dbCommand = DbHelper.CriarComando(query);
             dbCommand.AddParametros("@1", codProduto);
-            IDataReader dr = new DbHelper().GetDataReader(dbCommand);
-
             List<ProdFpopular> lstRetorno = new List<ProdFpopular>();
+            using (IDataReader dr = new DbHelper().GetDataReader(dbCommand))
             while (dr.Read())
             {
                 lstRetorno.Add(
