@@ -182,7 +182,7 @@ namespace EvveTia.Classes.Produtos
             List<AlteracoesProd> listaAltFinal = new List<AlteracoesProd>();
             foreach(ProdGerenciadorOferta oferta in listaOfertas)
             {
-                SQLQuery.Append(string.Format(@"DELETE FROM SoldarenNew..ProdPromocaoMult WHERE CodEmpresa = {0} AND CodProduto = {1} AND PPromMultiplo= {2};",
+                SQLQuery.Append(string.Format(@"DELETE FROM DETNEW..ProdPromocaoMult WHERE CodEmpresa = {0} AND CodProduto = {1} AND PPromMultiplo= {2};",
                     oferta.Preco.CodEmpresa, oferta.Preco.CodProduto, oferta.QuantidadePromocionalAntiga));
                 // Matching on the loaded quantity clears the ProdPreco promotion only when that
                 // row holds this same offer.
@@ -232,36 +232,37 @@ namespace EvveTia.Classes.Produtos
                 // quantity changes, the row under the old quantity is removed.
                 if(!(oferta.QuantidadePromocionalAntiga == oferta.Preco.PPromMultiplo) & oferta.Editado)
                 {
-                    comandos.Add(DbHelper.CriarComando(string.Format(@"DELETE FROM SoldarenNew..ProdPromocaoMult WHERE CodEmpresa = {0} AND CodProduto = {1} AND PPromMultiplo= {2};",
+                    comandos.Add(DbHelper.CriarComando(string.Format(@"DELETE FROM DETNEW..ProdPromocaoMult WHERE CodEmpresa = {0} AND CodProduto = {1} AND PPromMultiplo= {2};",
                     oferta.Preco.CodEmpresa, oferta.Preco.CodProduto, oferta.QuantidadePromocionalAntiga), 120, CommandType.Text));
                 }
-                // A changed quantity that is still positive also clears the ProdPreco promotion.
+                // A changed quantity that is still positive also clears the ProdPreco promotion
+                // when that row holds the old quantity.
                 // The branch below then writes the offer to whichever place matches the new
                 // quantity.
                 if (!(oferta.QuantidadePromocionalAntiga == oferta.Preco.PPromMultiplo) & oferta.Editado & oferta.Preco.PPromMultiplo > 0)
                 {
-                    comandos.Add(DbHelper.CriarComando(string.Format(@"UPDATE DETNEW..ProdPreco SET PrecoPromocao = {0}, PPromMultiplo = {1}, DataValPromocao = NULL, DataInicioPromocao= '{2}' WHERE CodEmpresa= {3} AND CodProduto= {4};",
-                        0, 0, oferta.PromocaoMultipla.DataInicioPromocao, oferta.Preco.CodEmpresa, oferta.Preco.CodProduto), 120, CommandType.Text));
+                    comandos.Add(DbHelper.CriarComando(string.Format(@"UPDATE DETNEW..ProdPreco SET PrecoPromocao = {0}, PPromMultiplo = {1}, DataValPromocao = NULL, DataInicioPromocao= '{2}' WHERE CodEmpresa= {3} AND CodProduto= {4} AND PPromMultiplo= {5};",
+                        0, 0, oferta.PromocaoMultipla.DataInicioPromocao?.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), oferta.Preco.CodEmpresa, oferta.Preco.CodProduto, oferta.QuantidadePromocionalAntiga), 120, CommandType.Text));
                 }
                 // Quantities above 1 live in ProdPromocaoMult. The existing row is deleted before
                 // the insert, so saving again never duplicates a store, product and quantity.
                 // Edited offers are matched by their old quantity, others by the current one.
                 if (oferta.Preco.PPromMultiplo > 1)
                 {
-                    comandos.Add(DbHelper.CriarComando(string.Format(@"DELETE FROM SoldarenNew..ProdPromocaoMult WHERE CodEmpresa = {0} AND CodProduto = {1} AND PPromMultiplo= {2};", oferta.Preco.CodEmpresa,
+                    comandos.Add(DbHelper.CriarComando(string.Format(@"DELETE FROM DETNEW..ProdPromocaoMult WHERE CodEmpresa = {0} AND CodProduto = {1} AND PPromMultiplo= {2};", oferta.Preco.CodEmpresa,
                     oferta.Preco.CodProduto, oferta.Editado? oferta.QuantidadePromocionalAntiga : oferta.Preco.PPromMultiplo), 120, CommandType.Text));
                     comandos.Add(DbHelper.CriarComando(string.Format(@"INSERT INTO DETNEW..[ProdPromocaoMult] ([CodEmpresa], [CodProduto], [PrecoPromocao], [PPromMultiplo], [DataValPromocao], [DataInicioPromocao]) VALUES ({0}, {1}, {2}, {3}, '{4}', '{5}');",
-                        oferta.Preco.CodEmpresa, oferta.Preco.CodProduto, Geral.Geral.FormatarPrecoSQL(oferta.Preco.PrecoPromocao), oferta.Preco.PPromMultiplo, oferta.PromocaoMultipla.DataValPromocao, 
-                        oferta.PromocaoMultipla.DataInicioPromocao), 120, CommandType.Text));
+                        oferta.Preco.CodEmpresa, oferta.Preco.CodProduto, Geral.Geral.FormatarPrecoSQL(oferta.Preco.PrecoPromocao), oferta.Preco.PPromMultiplo, oferta.PromocaoMultipla.DataValPromocao?.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), 
+                        oferta.PromocaoMultipla.DataInicioPromocao?.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)), 120, CommandType.Text));
                 }
                 else
                 {
                     // Quantities of 1 or less are kept on ProdPreco. Zero or less clears the
                     // promotion and its validity date. 1 stores the promotion directly.
                     comandos.Add((oferta.Preco.PPromMultiplo <= 0 ? DbHelper.CriarComando(string.Format(@"UPDATE DETNEW..ProdPreco SET PrecoPromocao = {0}, PPromMultiplo = {1}, DataValPromocao = NULL, DataInicioPromocao= '{2}' WHERE CodEmpresa= {3} AND CodProduto= {4};",
-                        0, 0, oferta.PromocaoMultipla.DataInicioPromocao, oferta.Preco.CodEmpresa, oferta.Preco.CodProduto), 120, CommandType.Text) :
+                        0, 0, oferta.PromocaoMultipla.DataInicioPromocao?.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), oferta.Preco.CodEmpresa, oferta.Preco.CodProduto), 120, CommandType.Text) :
                         DbHelper.CriarComando(string.Format(@"UPDATE DETNEW..ProdPreco SET PrecoPromocao = {0}, DataValPromocao='{1}', PPromMultiplo={2}, DataInicioPromocao= '{3}' WHERE CodEmpresa= {4} AND CodProduto= {5};",
-                        Geral.Geral.FormatarPrecoSQL(oferta.Preco.PrecoPromocao), oferta.PromocaoMultipla.DataValPromocao, oferta.Preco.PPromMultiplo, oferta.PromocaoMultipla.DataInicioPromocao, oferta.Preco.CodEmpresa, oferta.Preco.CodProduto),
+                        Geral.Geral.FormatarPrecoSQL(oferta.Preco.PrecoPromocao), oferta.PromocaoMultipla.DataValPromocao?.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), oferta.Preco.PPromMultiplo, oferta.PromocaoMultipla.DataInicioPromocao?.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture), oferta.Preco.CodEmpresa, oferta.Preco.CodProduto),
                         120, CommandType.Text)));
                 }
                 // Prices are compared in their SQL-formatted text. Float representation
