@@ -27,6 +27,7 @@ namespace EvveTia.Classes.Produtos
                     Descricao = Reader["Descricao"].ToString(),
                     CodGrupo = Reader["CodGrupo"].ToInt32()
                 });
+            Reader.Close();
             return List;
         }
         public static List<ProdGrupo> Buscar(string where)
@@ -41,6 +42,7 @@ namespace EvveTia.Classes.Produtos
                     Descricao = Reader["Descricao"].ToString(),
                     CodGrupo = Reader["CodGrupo"].ToInt32()
                 });
+            Reader.Close();
             return List;
         }
         public static int MaxCodigo()
@@ -71,6 +73,7 @@ namespace EvveTia.Classes.Produtos
                 obj.Descricao = Reader["Descricao"].ToString();
                 obj.CodGrupo = Reader["CodGrupo"].ToInt32();
             }
+            Reader.Close();
             return obj;
         }
 
