@@ -28,7 +28,8 @@ namespace EvveTia.Classes.Produtos
         {
             DataBaseHelper dbHelper = new DataBaseHelper();
             dbHelper.LimparParametros();
-            IDataReader leitor = dbHelper.GetDataReader("SELECT CodGrupoPreco, Descricao FROM ProdGrupoPreco");
+            using (IDataReader leitor = dbHelper.GetDataReader("SELECT CodGrupoPreco, Descricao FROM ProdGrupoPreco"))
+            {
             List<ProdGrupoPreco> lstRetorno = new List<ProdGrupoPreco>();
             while (leitor.Read())
                 lstRetorno.Add(new ProdGrupoPreco()
@@ -37,12 +38,14 @@ namespace EvveTia.Classes.Produtos
                     CodGrupoPreco = leitor["CodGrupoPreco"].ToInt32(),                    
                 });
             return lstRetorno;
+            }
         }
         public static List<ProdGrupoPreco> Buscar(string where)
         {
             DataBaseHelper dbHelper = new DataBaseHelper();
             dbHelper.LimparParametros();
-            IDataReader leitor = dbHelper.GetDataReader("SELECT CodGrupoPreco, Descricao FROM ProdGrupoPreco " + where);
+            using (IDataReader leitor = dbHelper.GetDataReader("SELECT CodGrupoPreco, Descricao FROM ProdGrupoPreco " + where))
+            {
             List<ProdGrupoPreco> lstRetorno = new List<ProdGrupoPreco>();
             while (leitor.Read())
                 lstRetorno.Add(new ProdGrupoPreco()
@@ -51,13 +54,15 @@ namespace EvveTia.Classes.Produtos
                     CodGrupoPreco = leitor["CodGrupoPreco"].ToInt32(),                    
                 });
             return lstRetorno;
+            }
         }
         public static ProdGrupoPreco Buscar(int codGrupoPreco)
         {
             DataBaseHelper dbHelper = new DataBaseHelper();
             dbHelper.LimparParametros();
             dbHelper.AddParametros("@CodGrupoPreco", codGrupoPreco);
-            IDataReader leitor = dbHelper.GetDataReader("SELECT CodGrupoPreco, Descricao FROM ProdGrupoPreco where CodGrupoPreco = @CodGrupoPreco;");
+            using (IDataReader leitor = dbHelper.GetDataReader("SELECT CodGrupoPreco, Descricao FROM ProdGrupoPreco where CodGrupoPreco = @CodGrupoPreco;"))
+            {
             ProdGrupoPreco _ProdGrupoPreco = new ProdGrupoPreco();
             while (leitor.Read())
             {
@@ -65,6 +70,7 @@ namespace EvveTia.Classes.Produtos
                 _ProdGrupoPreco.CodGrupoPreco = leitor["CodGrupoPreco"].ToInt32();
             }
             return _ProdGrupoPreco;
+            }
         }
         public static int ContaDependentes(int codGrupoPreco)
         {
