@@ -110,7 +110,8 @@ namespace EvveTia.Classes.Produtos
             if (codLinha.Length>0)
                 where += "WHERE CodLinha in (" + string.Join(",", codLinha.Split(',').Select(s => int.Parse(s.Trim()))) + ")";
 
-            var dr = DAL.GetDataReader(CommandSql.Select("Select CodLinha, Descricao, GenericoSimilar From ProdLinha " + where + ";"));
+            using (var dr = DAL.GetDataReader(CommandSql.Select("Select CodLinha, Descricao, GenericoSimilar From ProdLinha " + where + ";")))
+            {
             List<ProdLinha> lst = new List<ProdLinha>();
             // Passing 0 loads the details for all lines once, and they are then split by CodLinha
             // in memory.
@@ -127,13 +128,15 @@ namespace EvveTia.Classes.Produtos
                     });
             }
             return lst;
+            }
         }
         /// <summary>
         /// When no row matches, this returns an empty ProdLinha with CodLinha 0 rather than null.
         /// </summary>
         public static ProdLinha BuscarLinha(int CodLinha)
         {
-            var dr = DAL.GetDataReader(CommandSql.Select(string.Format("Select CodLinha, Descricao, GenericoSimilar From ProdLinha WHERE CodLinha = {0}" , CodLinha)));
+            using (var dr = DAL.GetDataReader(CommandSql.Select(string.Format("Select CodLinha, Descricao, GenericoSimilar From ProdLinha WHERE CodLinha = {0}" , CodLinha))))
+            {
             ProdLinha pLin = new ProdLinha();
             List<ProdLinhaSoldaren> lstLinhaSoldaren = ProdLinhaSoldaren.GetLinhaDetalhes(CodLinha);
             while (dr.Read())
@@ -144,6 +147,7 @@ namespace EvveTia.Classes.Produtos
                 pLin.ProdLinhaDetalhes = lstLinhaSoldaren.FindAll(o => o.CodLinha == CodLinha);
             }
             return pLin;
+            }
         }
     }
 }
