@@ -75,6 +75,7 @@ namespace EvveTia.Classes.Produtos
                     RazaoSocial = reader["RazaoSocial"].ToString()
                 });
             }
+            reader.Close();
             return list;
         }
         public static List<ProdLinhaPedidoEmpresa> GetLinhaPedidoEmpresasPedido(string empresas)
@@ -100,6 +101,7 @@ namespace EvveTia.Classes.Produtos
                     RazaoSocial = reader["RazaoSocial"].ToString()
                 });
             }
+            reader.Close();
             return list;
         }
         public static List<ProdLinhaPedidoEmpresa> GetLinhaPedidoEmpresasPerfil(string linhas, string empresas)
@@ -125,6 +127,7 @@ namespace EvveTia.Classes.Produtos
                     LimiteCompra = reader["LimiteCompra"].ToDecimal()
                 });
             }
+            reader.Close();
             return list;
         }
         public static List<ProdLinhaPedidoEmpresa> Buscar(bool distintasPorLinha = false)
@@ -170,6 +173,7 @@ namespace EvveTia.Classes.Produtos
                     });
                 }
             }
+            reader.Close();
             return list;
         }
     }
