@@ -224,9 +224,9 @@ namespace EvveTia.Classes.Produtos
                     RevisaoA = dataReader["RevisaoA"].ToInt32(),
                     RevisaoB = dataReader["RevisaoB"].ToInt32(),
                     RevisaoC = dataReader["RevisaoC"].ToInt32(),
-                    NivelServicoA = dataReader["NivelServicoA"].ToInt32(),
-                    NivelServicoB = dataReader["NivelServicoB"].ToInt32(),
-                    NivelServicoC = dataReader["NivelServicoC"].ToInt32(),
+                    NivelServicoA = dataReader["NivelServicoA"].ToDecimal(),
+                    NivelServicoB = dataReader["NivelServicoB"].ToDecimal(),
+                    NivelServicoC = dataReader["NivelServicoC"].ToDecimal(),
                     Comprador = dataReader["Comprador"].ToString(),
                     PrazoEntrega = dataReader["PrazoEntrega"].ToInt32()
                 });
