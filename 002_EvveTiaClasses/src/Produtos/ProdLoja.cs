@@ -82,7 +82,7 @@ namespace EvveTia.Classes.Produtos
             sql.Append("Where CodEmpresa =  " + CodEmpresa);
             Dictionary<long,ProdLoja> dc =new Dictionary<long, ProdLoja>();
             StringBuilder Texto = new StringBuilder();
-            IDataReader dr = DAL.GetDataReader(CommandSql.Select(sql.ToString()));
+            using (IDataReader dr = DAL.GetDataReader(CommandSql.Select(sql.ToString())))
             while (dr.Read())
             {
                 dc.Add(Convert.ToInt64(dr[1]),new ProdLoja()
@@ -103,14 +103,13 @@ namespace EvveTia.Classes.Produtos
 
         }
         /// <summary>
-        /// codEmpresa is placed in where and param, but neither is passed to the query, which
-        /// selects every row.
+        /// Returns the rows of the given codEmpresa.
         /// </summary>
         public static List<ProdLoja> Buscar(int codEmpresa)
         {
             var where = new StringBuilder("CodEmpresa");
             var param = new List<object>() { codEmpresa };
-            return Gerenciador.ListT<ProdLoja>(CommandSql.SelectObjectToFieldsSql(new ProdLoja()));
+            return Gerenciador.ListT<ProdLoja>(CommandSql.SelectObjectToFieldsSql(new ProdLoja()), where, param);
         }
 
         /// <summary>
@@ -135,13 +134,13 @@ namespace EvveTia.Classes.Produtos
             DAL.ExecuteNonQuery(cmd);
         }
         /// <summary>
-        /// The where and param values are not passed to Find.
+        /// Returns the row of the given codEmpresa and CodProduto, or null when none exists.
         /// </summary>
         public static ProdLoja Buscar(int codEmpresa, long CodProduto)
         {
             var where = new StringBuilder("CodEmpresa,CodProduto");
             var param = new List<object>() { codEmpresa, CodProduto };
-            return Gerenciador.Find<ProdLoja>(CommandSql.SelectObjectToFieldsSql(new ProdLoja()));
+            return Gerenciador.Find<ProdLoja>(CommandSql.SelectObjectToFieldsSql(new ProdLoja()), where, param);
         }
         public static int CountPrecificacao(int codPrecificacao)
         {
@@ -212,7 +211,7 @@ namespace EvveTia.Classes.Produtos
 
             List<Retorno5Chaves> lRetorno = new List<Retorno5Chaves>();
 
-            var dr = DAL.GetDataReader(CommandSql.Select(sql.ToString()));
+            using (var dr = DAL.GetDataReader(CommandSql.Select(sql.ToString())))
             while (dr.Read())
             {
                 lRetorno.Add(
