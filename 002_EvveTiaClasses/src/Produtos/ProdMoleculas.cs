@@ -17,10 +17,12 @@ namespace EvveTia.Classes.Produtos
         public Dictionary<long, ProdMoleculas> BuscarDic()
         {
             Dictionary<long, ProdMoleculas> listMol = new Dictionary<long, ProdMoleculas>();
-            var ret = DAL.GetDataReader(CommandSql.Select("select CodMolecula,Descricao from ProdMoleculas"));
-            while (ret.Read())
+            using (var ret = DAL.GetDataReader(CommandSql.Select("select CodMolecula,Descricao from ProdMoleculas")))
             {
-                listMol.Add((long)ret[0], new ProdMoleculas() { CodMolecula = (long)ret[0], Descricao = (string)ret[1] });
+                while (ret.Read())
+                {
+                    listMol.Add((long)ret[0], new ProdMoleculas() { CodMolecula = (long)ret[0], Descricao = (string)ret[1] });
+                }
             }
             return listMol;
         }
@@ -56,7 +58,7 @@ namespace EvveTia.Classes.Produtos
         public static List<ProdMoleculas> BuscarMoleculas(string Where)
         {
             System.Text.StringBuilder SQL = new System.Text.StringBuilder();
-            SQL.Append("select CodMolecula,Descricao from sagsystem..CadMoleculas");
+            SQL.Append("select CodMolecula,Descricao from sagsystem..CadMoleculas " + Where);
             return (List<ProdMoleculas>)AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
         }
     }
