@@ -25,7 +25,8 @@ namespace EvveTia.Classes.Produtos
             StringBuilder Texto = new StringBuilder();
             // Aggregates across orders, so there is at most one row. Pedido holds the highest
             // order number and QuantPedido holds the sum of the suggested quantities.
-            IDataReader dr = DAL.GetDataReader(CommandSql.Select("Select CodEmpresa,CodProduto,MAX(NumPedido),SUM(Sugestao) From PedidoItens where CodEmpresa = " + CodEmpresa.ToString() + " AND CodProduto =" + CodProduto.ToString() + " GROUP BY CodEmpresa,CodProduto"));
+            using (IDataReader dr = DAL.GetDataReader(CommandSql.Select("Select CodEmpresa,CodProduto,MAX(NumPedido),SUM(Sugestao) From PedidoItens where CodEmpresa = " + CodEmpresa.ToString() + " AND CodProduto =" + CodProduto.ToString() + " GROUP BY CodEmpresa,CodProduto")))
+            {
             while (dr.Read())
             {
                 lst.Add(new ProdPedido()
@@ -35,6 +36,7 @@ namespace EvveTia.Classes.Produtos
                     CodProduto = Convert.ToInt32(dr[1]),
                     QuantPedido = Convert.ToInt32(dr[3])
                 });
+            }
             }
             return lst;
         }
@@ -55,7 +57,8 @@ namespace EvveTia.Classes.Produtos
                 "From DETNEW..PedidoRetornos " +
                 (!string.IsNullOrEmpty(Codigos) ? " Where CodProduto IN(" + string.Join(",", Codigos.Split(',').Select(s => long.Parse(s.Trim()))) + ") " : "") +
                 " Group by CodEmpresa,CodProduto";
-            IDataReader dr = DAL.GetDataReader(CommandSql.Select(query));
+            using (IDataReader dr = DAL.GetDataReader(CommandSql.Select(query)))
+            {
 
             while (dr.Read())
             {
@@ -67,6 +70,7 @@ namespace EvveTia.Classes.Produtos
                     QuantPedido = Convert.ToInt32(dr.GetValue(3))
                 };
                 lst.Add(item);
+            }
             }
 
             return lst;
