@@ -158,6 +158,9 @@ namespace EvveTia.Classes.Produtos
             DiasMes = dataAtual.Day;
 
             List<GrupoMeta> Grupos = GrupoMeta.Listar();
+            string[] CamposTP = new string[Grupos.Count];
+            string[] CamposTPRecalc = new string[Grupos.Count];
+            string[] CamposMeta = new string[Grupos.Count];
             for (int i = 0; i < Grupos.Count; i++)
             {
                 // The three column builders are reset for each group. They are then filled with
@@ -196,11 +199,17 @@ namespace EvveTia.Classes.Produtos
                     StrCampoMeta.Append(",[MetaDia" + TipoNome + "]");
                     StrCampoMeta.Append(",[Projecao" + TipoNome + "]");
                 }
+                CamposTP[i] = StrCampoTP.ToString();
+                CamposTPRecalc[i] = StrCampoTPRecalc.ToString();
+                CamposMeta[i] = StrCampoMeta.ToString();
             }
-            // Second pass over the same groups. It relies on StrCampoTP, StrCampoTPRecalc and
-            // StrCampoMeta as they were left by the first loop.
+            // Second pass over the same groups. It restores StrCampoTP, StrCampoTPRecalc and
+            // StrCampoMeta as the first loop built them for each group.
             for (int i = 0; i < Grupos.Count; i++)
             {
+                StrCampoTP = new StringBuilder(CamposTP[i]);
+                StrCampoTPRecalc = new StringBuilder(CamposTPRecalc[i]);
+                StrCampoMeta = new StringBuilder(CamposMeta[i]);
                 // Store-wide sales total for the period, used as the denominator of %GERAL. It
                 // joins three sources. The first is till receipts with status F or N. The second
                 // is pre-sale returns (status D) with negated value, tagged 'F'. The third is the
@@ -254,7 +263,7 @@ namespace EvveTia.Classes.Produtos
                 + "                    inner join Vendedor on Vendedor.CodVendedor = NroVendedor_Cf"
                 + "                    inner join GrupoMeta on GrupoMeta.CodGrupoMeta = Vendedor.CodGrupoMeta and GrupoMeta.CodPrecificacao = ProdPrecificacao.CodPrecificacao"
                 + "                   where GrupoMeta.CodGrupoMeta =" + Grupos[i].CodGrupoMeta.ToString()
-                + " AND  Status_cf IN(\'F\',\'N\') and DataHora_Cf between \'[DATAI] 00:00:00\' and \'[DATAF] 23:59:59\' "
+                + " AND CodEmpresa_cf =[EMP] AND  Status_cf IN(\'F\',\'N\') and DataHora_Cf between \'[DATAI] 00:00:00\' and \'[DATAF] 23:59:59\' "
                 + "                    group by GrupoMeta.CodgrupoMeta "
                 + "                 ) as Res) as REs2";
                 SqlMeta = SqlMeta.Replace("[EMP]", CodEmpresa.ToString()).Replace("[DATAI]", DataIni.ToString("dd/MM/yyyy")).Replace("[DATAF]", DataFim.ToString("dd/MM/yyyy")).Replace("@senhaSoldaren", Geral.Geral.GetSenha("SENHA_PLACEHOLDER"));
@@ -283,7 +292,7 @@ namespace EvveTia.Classes.Produtos
                 + "                    inner join Vendedor on Vendedor.CodVendedor = NroVendedor_Cf"
                 + "                    inner join GrupoMeta on GrupoMeta.CodGrupoMeta = Vendedor.CodGrupoMeta and GrupoMeta.CodPrecificacao = ProdPrecificacao.CodPrecificacao"
                 + "                   where GrupoMeta.CodGrupoMeta =" + Grupos[i].CodGrupoMeta.ToString()
-                + " AND  Status_cf IN(\'F\',\'N\') and DataHora_Cf between \'[DATAI] 00:00:00\' and \'[DATAF] 23:59:59\' "
+                + " AND CodEmpresa_cf =[EMP] AND  Status_cf IN(\'F\',\'N\') and DataHora_Cf between \'[DATAI] 00:00:00\' and \'[DATAF] 23:59:59\' "
                 + "                    group by NroVendedor_Cf,Vendedor.NomeVendedor,GrupoMeta.CodgrupoMeta "
                 + "                 ) as Res) as REs2";
                 SqlMeta = SqlMeta.Replace("[EMP]", CodEmpresa.ToString()).Replace("[DATAI]", DataIni.ToString("dd/MM/yyyy")).Replace("[DATAF]", DataFim.ToString("dd/MM/yyyy")).Replace("@senhaSoldaren", Geral.Geral.GetSenha("SENHA_PLACEHOLDER"));
@@ -358,11 +367,11 @@ namespace EvveTia.Classes.Produtos
                    + "                    inner join GrupoMeta on GrupoMeta.CodGrupoMeta = Vendedor.CodGrupoMeta and GrupoMeta.CodPrecificacao = ProdPrecificacao.CodPrecificacao"
                    + "                  inner join MetaVenda on MetaVenda.CodGrupoMeta = GrupoMeta.CodGrupoMeta AND MetaVenda.Tipo = GrupoMeta.Tipo And MetaVenda.CodVendedor = Vendedor.CodVendedor "
                    + "                   where GrupoMeta.CodGrupoMeta =" + Grupos[i].CodGrupoMeta.ToString() + " AND GrupoMeta.Tipo =\'" + Convert.ToString(rs.GetValue(0)).Replace("'", "''") + "\'"
-                   + "                   AND  Status_cf IN(\'F\',\'N\') and DataHora_Cf between \'[DATAI] 00:00:00\' and \'[DATAF] 23:59:59\' "
+                   + "                   AND CodEmpresa_cf =[EMP] AND  Status_cf IN(\'F\',\'N\') and DataHora_Cf between \'[DATAI] 00:00:00\' and \'[DATAF] 23:59:59\' "
                    + "                    group by NroVendedor_Cf,Vendedor.NomeVendedor,MetaVenda.MetaG1,MetaVenda.MetaG2 "
                    + "                 ) as Res) as REs2";
-                    // Same token substitution as in MontaMetaAgrupado. This query uses only
-                    // [DATAI], [DATAF] and the pass phrase token.
+                    // Same token substitution as in MontaMetaAgrupado. This query uses
+                    // [EMP], [DATAI], [DATAF] and the pass phrase token.
                     sqlMes= sqlMes.Replace("[EMP]", CodEmpresa.ToString()).Replace("[DATAI]", DataIni.ToString("dd/MM/yyyy")).Replace("[DATAF]", DataFim.ToString("dd/MM/yyyy")).Replace("@senhaSoldaren", Geral.Geral.GetSenha("SENHA_PLACEHOLDER"));
                     dtResul.Load(DAL.GetDataReader(CommandSql.Select(sqlMes)));
                 }
@@ -567,9 +576,9 @@ namespace EvveTia.Classes.Produtos
                     if (E.Message.Contains("por zero"))
                     {
                         string strSql = ("select \'O produto :\'+ CAST(codproduto_cf as varchar) +\' - \' + Produto.DescricaoProduto +\' está com o preço de venda zero.\'  from ( "+
-                                        "select distinct CodProduto_Cf from CAIXA..cupomfiscal where PrecoCad_cf = 0 and CodEmpresa_cf = @CodEmpresa and DataHora_Cf between @DataIni and @DataFim "+
+                                        "select distinct CodProduto_Cf from CAIXA..cupomfiscal where PrecoCad_cf = 0 and CodEmpresa_cf = @CodEmpresa and cast(DataHora_Cf as date) between @DataIni and @DataFim "+
                                         "UNION select distinct cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col2_Lc)) as varchar) from CAIXA..LogCaixa where cast(convert(varchar(20), DECRYPTBYPASSPHRASE(@senhaSoldaren, Col4_Lc)) as numeric(18, 2)) = 0 and CodEmpresa_Lc = @CodEmpresa "+
-                                        "and DataHora_Lc between @DataIni and @DataFim ) as Venda inner join DETNEW..Produto on CodProduto_Cf = CodProduto UNION select \'A devolução da prevenda :\' + CAST(PreVenda.NumPrevenda as varchar) + \' tem um produto com quantidade zero.\'  from PreVenda "+
+                                        "and cast(DataHora_Lc as date) between @DataIni and @DataFim ) as Venda inner join DETNEW..Produto on CodProduto_Cf = CodProduto UNION select \'A devolução da prevenda :\' + CAST(PreVenda.NumPrevenda as varchar) + \' tem um produto com quantidade zero.\'  from PreVenda "+
                                         "inner join PreVendaProd on PreVendaProd.CodEmpresa = PreVenda.CodEmpresa and PreVendaProd.NumPrevenda = PreVenda.NumPrevenda where PreVendaProd.QuantSol = 0 and PreVenda.Status = \'D\' and Prevenda.CodEmpresa = @CodEmpresa and cast(PreVenda.Data as DATE) between " +
                                         "@DataIni and @DataFim ")
                             .Replace("@CodEmpresa", CodEmpresa.ToString())
@@ -608,7 +617,7 @@ namespace EvveTia.Classes.Produtos
             // This calls LimparDuplicidades, while MontaComissaoDataBaixa calls
             // LimparDuplicidadesTeste.
             Pdv.LimparDuplicidades(CodEmpresa, 0, DateTime.Now.ToString("dd/MM/yyyy"));
-            DataBase.ExecuteNonQuery("UPDATE DETNEW..PrevendaProd Set PrevendaProd.CodPrecificacao = 0 FROM DETNEW..PrevendaProd INNER JOIN DETNEW..PreVenda  ON Prevenda.NumPrevenda = PrevendaProd.NumPrevenda and Prevenda.CodEmpresa = PrevendaProd.CodEmpresa INNER JOIN DETNEW..ProdPrecificacao ON  ProdPrecificacao.CodPrecificacao = PrevendaProd.CodPrecificacao  WHere COALESCE(ProdPrecificacao.CodPrecificacao,0) =0  and CAST(Data as Date) between \'" + DataIni.ToString("dd/MM/yyyy") + "\' and \'" + DataFim.ToString("dd/MM/yyyy") + "\' ");
+            DataBase.ExecuteNonQuery("UPDATE DETNEW..PrevendaProd Set PrevendaProd.CodPrecificacao = 0 FROM DETNEW..PrevendaProd INNER JOIN DETNEW..PreVenda  ON Prevenda.NumPrevenda = PrevendaProd.NumPrevenda and Prevenda.CodEmpresa = PrevendaProd.CodEmpresa LEFT JOIN DETNEW..ProdPrecificacao ON  ProdPrecificacao.CodPrecificacao = PrevendaProd.CodPrecificacao  WHere COALESCE(ProdPrecificacao.CodPrecificacao,0) =0  and CAST(Data as Date) between \'" + DataIni.ToString("dd/MM/yyyy") + "\' and \'" + DataFim.ToString("dd/MM/yyyy") + "\' ");
             if (!PrecoCad)
                 DataBase.ExecuteNonQuery("UPDATE DETNEW..PrevendaProd Set PrecoCad = (CASE WHEN ProdPreco.PrecoPromocao >0   THEN (ProdPreco.PrecoPromocao / CASE WHEN COALESCE(ProdPreco.PPromMultiplo,0) <=1 THEN 1 ELSE ProdPreco.PPromMultiplo END ) ELSE ProdPreco.PrecoVenda END) FROM DETNEW..PrevendaProd INNER JOIN DETNEW..ProdPreco ON ProdPreco.CodEmpresa = PrevendaProd.CodEmpresa and ProdPreco.CodProduto = PrevendaProd.CodProduto  WHere PrevendaProd.PrecoCad is null Or PrevendaProd.PrecoCad =0");
             else
@@ -724,7 +733,7 @@ namespace EvveTia.Classes.Produtos
                         "      inner join DETNEW..PreVendaProd on PreVendaProd.NumPrevenda = PreVenda.NumPrevenda and PrevendaProd.CodEmpresa = Prevenda.CodEmpresa " +
                         "      where Prevenda.CodEmpresa = @CodEmpresa and Status =\'D\' and CAST(Data as date) between @DataIni and @DataFim " +
                         "   UNION ALL select codempresa_Lc,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_Lc)) as int),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int),(cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2)) / cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int)),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2)),DataHora_Lc,\'N\',cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col8_Lc)) as numeric(18,2)),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col7_Lc)) as int),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col9_Lc)) as int),cast((((((  cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2))  /cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int)) / cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col8_Lc)) as numeric(18,2)))*100)-100)*-1) as numeric(18,2)) from caixa..LogCaixa " +
-                        "  where CodEmpresa_Lc = @CodEmpresa AND DataHora_Lc between @DataIni and @DataFim " +
+                        "  where CodEmpresa_Lc = @CodEmpresa AND cast(DataHora_Lc as date) between @DataIni and @DataFim " +
                         "      " +
                         "  ) as InfoCupom   inner join detnew..produto on produto.codproduto = codproduto_cf   " +
                         "    inner join ProdLoja on ProdLoja.CodProduto = CodProduto_Cf AND ProdLoja.Codempresa = CodEmpresa_cf   " +
@@ -769,7 +778,7 @@ namespace EvveTia.Classes.Produtos
                     "     inner join DETNEW..PreVendaProd on PreVendaProd.NumPrevenda = PreVenda.NumPrevenda and PrevendaProd.CodEmpresa = Prevenda.CodEmpresa " +
                     "     where Status =\'D\' and CAST(Data as date) between @DataIni and @DataFim " +
                     "UNION ALL select codempresa_Lc,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_Lc)) as int),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2)) / cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2)),DataHora_Lc,\'N\',cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col8_Lc)) as numeric(18,2)),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col7_Lc)) as int) from caixa..LogCaixa " +
-                    "  where CodEmpresa_Lc = @CodEmpresa AND DataHora_Lc between @DataIni and @DataFim " +
+                    "  where CodEmpresa_Lc = @CodEmpresa AND cast(DataHora_Lc as date) between @DataIni and @DataFim " +
                     "      " +
                     "  ) as InfoCupom " +
                     "      inner join produto on Produto.CodProduto = CodProduto_cf  inner join ProdLoja on ProdLoja.CodProduto = CodProduto_Cf AND ProdLoja.Codempresa = CodEmpresa_cf " +
