@@ -48,9 +48,7 @@ namespace EvveTia.Classes.Produtos
 
         public bool SolicitaCredito(int CodEmpresa, decimal Valor)
         {
-            // Used is reset only on the 1st day of the month; if no request comes that day, the
-            // previous month's use carries over.
-            if (DateTime.Now.Day == 1)
+            // Used is reset on the first request made in a new month, whatever the day.
             {
                 DateTime dataUltDes = Convert.ToDateTime(new DbHelper().ExecuteScalar(DbHelper.CriarComando("Select DataUltDes from DETNEW..ProdPrecificacaoLmtDes Where CodEmpresa =" + CodEmpresa.ToString()),false));
                 // Example: last use on 31/12/2023 and now 01/01/2024: the month test fails but the
@@ -63,7 +61,7 @@ namespace EvveTia.Classes.Produtos
           
             // Remaining = LimiteDes - LimiteUti. With 500 - 320 a request of 200 is refused and
             // 180 is shown as the remainder.
-            Decimal valor= Convert.ToDecimal("0" + new DbHelper().ExecuteScalar(DbHelper.CriarComando("Select (LimiteDes - LimiteUti) from DETNEW..ProdPrecificacaoLmtDes Where CodEmpresa =" + CodEmpresa.ToString()), false)?.ToString());
+            Decimal valor= Convert.ToDecimal(("0" + new DbHelper().ExecuteScalar(DbHelper.CriarComando("Select (LimiteDes - LimiteUti) from DETNEW..ProdPrecificacaoLmtDes Where CodEmpresa =" + CodEmpresa.ToString()), false)?.ToString()).Replace("0-", "-"));
             if (valor < Valor)
             {
                 Geral.Geral.Message.Show("Desconto excede o limite mensal para a sua loja! Valor Restante R$ "+ valor.ToString("F"),TipoMensagem.Bloqueio);
