@@ -286,7 +286,7 @@ namespace EvveTia.Classes.Produtos
                     cmd.Append(linha.PrecoVenda4.ToDecimal().ToString(Function.NumberFormat) + ",");
                     cmd.Append(linha.PrecoDelimitador.ToDecimal().ToString(Function.NumberFormat) + "");
                     if (AltDataProm)
-                        cmd.Append("," + (string.IsNullOrEmpty(linha.DataValPromocao.ToString()) ? "NULL" : "'" + linha.DataValPromocao.ToString() + "'"));
+                        cmd.Append("," + (string.IsNullOrEmpty(linha.DataValPromocao.ToString()) ? "NULL" : "'" + linha.DataValPromocao.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'"));
 
                     cmd.Append(")" + sep);
                 }
@@ -358,8 +358,9 @@ namespace EvveTia.Classes.Produtos
                         cmd.Append(string.Format("UPDATE DETNEW..ProdPreco set [{0}] = '{1}' WHERE CodProduto = {2} and CodEmpresa = {3};",
                                        item.DescCampo?.Replace("]", "]]"), (item.ValorNovo.IsNumeric() ? item.ValorNovo.LimpaPrecoSql() : item.ValorNovo)?.Replace("'", "''"), item.CodProduto, item.CodEmpresa));
                     }
-                    // A page where every item was skipped adds an empty command string.
-                    lstCommTN.Add(cmd.ToString());
+                    // A page where every item was skipped adds no command.
+                    if (cmd.Length > 0)
+                        lstCommTN.Add(cmd.ToString());
                 }
                 try
                 {
@@ -483,6 +484,8 @@ namespace EvveTia.Classes.Produtos
 
                         foreach (ProdPreco item in lstProd)
                         {
+                            if (item.CodProduto == Convert.ToInt32(row2["CodProduto"]))
+                                continue;
                             // Group rows are appended after the edited row inside the same VALUES
                             // list. When the edited row is the last one in the page, its separator
                             // is a space, so a comma is prepended here. Because each group row
@@ -501,6 +504,7 @@ namespace EvveTia.Classes.Produtos
                             cmd.Append(row2["Venda3Sugerido"].ToDecimal().ToString(Function.NumberFormat) + ",");
                             cmd.Append(row2["PerCom"].ToDecimal().ToString(Function.NumberFormat) + ",");
                             cmd.Append(row2["Venda4Sugerido"].ToDecimal().ToString(Function.NumberFormat) + ",");
+                            cmd.Append(MarkupFixo.ToString(Function.NumberFormat) + ",");
                             cmd.Append(PrecoDelimitador.ToString(Function.NumberFormat));
                             cmd.Append(")" + sep);
 
@@ -615,7 +619,7 @@ namespace EvveTia.Classes.Produtos
                         }
                     }
                 }
-                cmd.Append(") Tmp (CodProduto, PrecoCusto, PrecoFabrica, PrecoVenda, PrecoMaximo, PrecoPromocao, PrecoVenda2, PrecoVenda3, percom, PrecoVenda4, PrecoDelimitador, MarkupFixo )");
+                cmd.Append(") Tmp (CodProduto, PrecoCusto, PrecoFabrica, PrecoVenda, PrecoMaximo, PrecoPromocao, PrecoVenda2, PrecoVenda3, percom, PrecoVenda4, MarkupFixo, PrecoDelimitador )");
 
                 cmd.Append(" ON PP.CodProduto = Tmp.CodProduto ");
                 cmd.Append("INNER JOIN soldarenNEW..ProdPrecificacaoSoldaren PD ON PD.CodEmpresa = PP.CodEmpresa ");
