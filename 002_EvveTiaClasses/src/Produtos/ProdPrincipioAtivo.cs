@@ -44,12 +44,13 @@ namespace EvveTia.Classes.Produtos
 
             List<ProdPrincipioAtivo> lstProdPrincipioAtivo = new List<ProdPrincipioAtivo>();
 
-            while (dr.Read())
-                lstProdPrincipioAtivo.Add(new ProdPrincipioAtivo
-                {
-                    Descricao = dr["Descricao"].ToString(),
-                    CodPrincipioAtivo = dr["CodPrincipioAtivo"].ToInt64()
-                });
+            using (dr)
+                while (dr.Read())
+                    lstProdPrincipioAtivo.Add(new ProdPrincipioAtivo
+                    {
+                        Descricao = dr["Descricao"].ToString(),
+                        CodPrincipioAtivo = dr["CodPrincipioAtivo"].ToInt64()
+                    });
 
             return lstProdPrincipioAtivo;
         }
@@ -63,12 +64,13 @@ namespace EvveTia.Classes.Produtos
 
             List<ProdPrincipioAtivo> lstProdPrincipioAtivo = new List<ProdPrincipioAtivo>();
 
-            while (dr.Read())
-                lstProdPrincipioAtivo.Add(new ProdPrincipioAtivo
-                {
-                    Descricao = dr["Descricao"].ToString(),
-                    CodPrincipioAtivo = dr["CodPrincipioAtivo"].ToInt64()
-                });
+            using (dr)
+                while (dr.Read())
+                    lstProdPrincipioAtivo.Add(new ProdPrincipioAtivo
+                    {
+                        Descricao = dr["Descricao"].ToString(),
+                        CodPrincipioAtivo = dr["CodPrincipioAtivo"].ToInt64()
+                    });
 
             return lstProdPrincipioAtivo;
         }
@@ -107,11 +109,12 @@ namespace EvveTia.Classes.Produtos
             IDataReader dr = dbHelper.GetDataReader(@"SELECT CodPrincipioAtivo, Descricao FROM ProdPrincipioAtivo WHERE CodPrincipioAtivo = @CodPrincipioAtivo;", false, CommandType.Text);
 
             ProdPrincipioAtivo obj = new ProdPrincipioAtivo();
-            while (dr.Read())
-            {
-                obj.Descricao = dr["Descricao"].ToString();
-                obj.CodPrincipioAtivo = dr["CodPrincipioAtivo"].ToInt64();
-            }
+            using (dr)
+                while (dr.Read())
+                {
+                    obj.Descricao = dr["Descricao"].ToString();
+                    obj.CodPrincipioAtivo = dr["CodPrincipioAtivo"].ToInt64();
+                }
 
             return obj;
         }
