@@ -68,7 +68,7 @@ namespace EvveTia.Classes.Produtos
             sql.Append("and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DATEADD(day,1,getdate()) ELSE DataValPromocao END as Date) >= cast(getdate() as date) ");
             sql.Append("and CAST(CASE WHEN COALESCE(DataInicioPromocao,'01/01/1900')<='01/01/2000' THEN cast(GETDATE() as date) ELSE DataInicioPromocao END as Date) <= cast(getdate() as date) ");
 
-            IDataReader DtRd = DAL.GetDataReader(CommandSql.Select(sql.ToString()));
+            using (IDataReader DtRd = DAL.GetDataReader(CommandSql.Select(sql.ToString())))
             while (DtRd.Read())
             {
                 vPromocaoMult.Add(new ProdPromocaoMult()
@@ -125,7 +125,7 @@ SELECT CodEmpresa,
 FROM DETNEW..ProdPromocaoMult 
 
 WHere  CodProduto = {0} and ProdPromocaoMult.CodEmpresa = {1}   
-and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DATEADD(day,1,getdate()) ELSE DataValPromocao END as Date) >= GETDATE() 
+and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DATEADD(day,1,getdate()) ELSE DataValPromocao END as Date) >= cast(getdate() as date) 
 and CAST(CASE WHEN COALESCE(DataInicioPromocao,'01/01/1900')<='01/01/2000' THEN cast(GETDATE() as date) ELSE DataInicioPromocao END as Date) <= cast(getdate() as date)
 
 UNION  
@@ -140,7 +140,7 @@ FROM DETNEW..ProdPreco
 
 WHere  CodProduto = {2} and PrecoPromocao >0 and CodEmpresa = {3}
 
-and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DATEADD(day,1,getdate()) ELSE DataValPromocao END as Date) >= GETDATE()
+and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DATEADD(day,1,getdate()) ELSE DataValPromocao END as Date) >= cast(getdate() as date)
  and CAST(CASE WHEN COALESCE(DataInicioPromocao,'01/01/1900')<='01/01/2000' THEN cast(GETDATE() as date) ELSE DataInicioPromocao END as Date) <= cast(getdate() as date)
 
  ", CodProduto, CodEmpresa, CodProduto, CodEmpresa));
@@ -151,12 +151,12 @@ and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DAT
 
         /// <summary>
         /// Returns the total price of Quant units and expects lst sorted by ascending multiple. An
-        /// exact tier is used first. Otherwise the first tier below Quant is taken, which is the
-        /// smallest one after sorting. With no tier below, one unit is priced at the single
+        /// exact tier is used first. Otherwise the last tier below Quant is taken, which is the
+        /// largest one after sorting. With no tier below, one unit is priced at the single
         /// promotion, or at the regular price when the product's own multiple is above 1. The
         /// remaining units are priced recursively. Example with tiers 2 and 3 and Quant 5: there is
-        /// no exact match, tier 2 is taken, so 2 times the tier-2 price covers 4 units, and the 1
-        /// unit left recurses.
+        /// no exact match, tier 3 is taken, so 1 times the tier-3 price covers 3 units, and the 2
+        /// units left recurse.
         /// </summary>
         public static decimal RetoraPrecoProm(ProdutoGeral Prd, int Quant, List<ProdPromocaoMult> lst)
         {
@@ -170,7 +170,7 @@ and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DAT
                 indLst = lst.FindIndex(i => i.PPromMultiplo == Quant);
                 if (indLst < 0)
                 {
-                    indLst = lst.FindIndex(i => i.PPromMultiplo < Quant);
+                    indLst = lst.FindLastIndex(i => i.PPromMultiplo < Quant);
                     if (indLst >= 0)
                     {
                         vPPromMultiplo = lst[indLst].PPromMultiplo;
