@@ -38,16 +38,17 @@ namespace EvveTia.Classes.Produtos
             DataBaseHelper dbHelper = new DataBaseHelper();
 
             dbHelper.LimparParametros();
-            IDataReader dr = dbHelper.GetDataReader("SELECT CodTipoProduto, Descricao FROM ProdTipo", false, CommandType.Text);
-
             List<ProdTipo> lstProdTipo = new List<ProdTipo>();
 
-            while (dr.Read())
-                lstProdTipo.Add(new ProdTipo
-                {
-                    Descricao = dr["Descricao"].ToString(),                    
-                    CodTipoProduto = dr["CodTipoProduto"].ToInt32()
-                });
+            using (IDataReader dr = dbHelper.GetDataReader("SELECT CodTipoProduto, Descricao FROM ProdTipo", false, CommandType.Text))
+            {
+                while (dr.Read())
+                    lstProdTipo.Add(new ProdTipo
+                    {
+                        Descricao = dr["Descricao"].ToString(),                    
+                        CodTipoProduto = dr["CodTipoProduto"].ToInt32()
+                    });
+            }
 
             return lstProdTipo;
         }
