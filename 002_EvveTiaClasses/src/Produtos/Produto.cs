@@ -125,7 +125,7 @@ namespace EvveTia.Classes.Produtos {
             sql.Append("DataCadastro, CodGrupo, MedFP, MedPBM,ListNegPos,CodGrupoPreco,GeraEtiqueta ");
             sql.Append("From SoldarenNEW..Produto ");
 
-            var reader = DAL.GetDataReader(CommandSql.Select(sql.ToString()));
+            using (var reader = DAL.GetDataReader(CommandSql.Select(sql.ToString()))) {
 
             while (reader.Read()) {
                 lista.Add(new Produto() {
@@ -154,6 +154,7 @@ namespace EvveTia.Classes.Produtos {
                     CodGrupoPreco = Convert.ToInt32("0" + reader[22]?.ToString()),
                     GeraEtiqueta = Convert.ToInt32("0" + reader[23]?.ToString()),
                 });
+            }
             }
             return lista;
         }
@@ -496,7 +497,7 @@ namespace EvveTia.Classes.Produtos {
                 sql.Append(SoControlado ? " " + (FiltraDesativado ? "AND" : "WHERE") + " Produto.MedControlado ='S'" : "");
 
 
-                var reader = DAL.GetDataReader(CommandSql.Select(sql.ToString()));
+                using (var reader = DAL.GetDataReader(CommandSql.Select(sql.ToString()))) {
                 while (reader.Read()) {
                     lista.Add(new Produto() {
                         CodProduto = Convert.ToInt64(reader.GetValue(0)),
@@ -508,6 +509,7 @@ namespace EvveTia.Classes.Produtos {
                         PrecoVenda = Convert.ToSingle(reader.GetValue(6))
                     });
 
+                }
                 }
                 // The timestamp and the list are set only after a full read succeeds, so a failed
                 // query leaves the previous cache in place.
@@ -532,7 +534,7 @@ namespace EvveTia.Classes.Produtos {
             var command = new DataBaseHelper();
             command.LimparParametros();
             command.AddParametros("@CodProduto", codProduto);
-            var reader = command.GetDataReader(@"SELECT
+            using (var reader = command.GetDataReader(@"SELECT
                                           P.CodProduto
                                         , P.DescricaoProduto
                                         , P.CodBarra
@@ -544,7 +546,7 @@ namespace EvveTia.Classes.Produtos {
                                             ON
                                               PF.CodFabricante = P.CodFabricante
                                         WHERE
-                                          P.CodProduto = @CodProduto", false, System.Data.CommandType.Text);
+                                          P.CodProduto = @CodProduto", false, System.Data.CommandType.Text)) {
             // When no row matches, an empty Produto with CodProduto 0 is returned instead of null.
             // If several rows match, the last one wins.
             var produto = new Produto();
@@ -558,6 +560,7 @@ namespace EvveTia.Classes.Produtos {
             }
 
             return produto;
+            }
         }
         #endregion
 
