@@ -224,7 +224,7 @@ namespace EvveTia.Classes.Produtos
                                 Classe = Convert.ToString(dr[7]),
                                 CodSecao = Convert.ToString(dr[46]) + "   Grupo.: " + Convert.ToString(dr[8]),
                                 CodPrecificacao = dr.GetInt32(9),
-                                Demanda = Convert.ToSingle(dr[10]),
+                                Demanda = dr[10] != DBNull.Value ? Convert.ToSingle(dr[10]) : 0,
                                 Texto = Convert.ToString(dr[29])
                             },
                             BProdPreco = new ProdPreco()
@@ -240,7 +240,7 @@ namespace EvveTia.Classes.Produtos
 
                                 PrecoPromocao = 0,
                                 PercDesconto = Convert.ToSingle(Convert.ToDouble(
-                                (Convert.ToSingle(dr[28]) > 0 ? (Convert.ToSingle(dr[28]) / Convert.ToSingle(dr[16])) : (Convert.ToSingle(dr[15]) / Convert.ToSingle(dr[16]))) * 100 - 100).ToString("F")) * -1,
+                                ((dr[28] != DBNull.Value ? Convert.ToSingle(dr[28]) : 0) > 0 ? (Convert.ToSingle(dr[28]) / Convert.ToSingle(dr[16])) : (Convert.ToSingle(dr[15]) / Convert.ToSingle(dr[16]))) * 100 - 100).ToString("F")) * -1,
                                 PPromMultiplo = Convert.ToDateTime(dr[45]).Date >= DateTime.Now.Date ?  Convert.ToInt32("0" + dr[40]) : 0
                             },
                             BProdFabricante = new ProdFabricante()
@@ -250,7 +250,7 @@ namespace EvveTia.Classes.Produtos
                             },
                             BProdPrincipioAtivo = new ProdPrincipioAtivo()
                                                   {
-                                                      CodPrincipioAtivo = Convert.ToInt64(dr[17]),
+                                                      CodPrincipioAtivo = dr[17] != DBNull.Value ? Convert.ToInt64(dr[17]) : 0,
                                                       Descricao = Convert.ToString(dr[18])
                                                   },
                             BProdTributacao = new ProdTributacao()
@@ -456,7 +456,7 @@ namespace EvveTia.Classes.Produtos
                                     Classe = Convert.ToString(dr[7]),
                                     CodSecao = Convert.ToString(dr[46]) + "   Grupo.: " + Convert.ToString(dr[8]),
                                     CodPrecificacao = -1,
-                                    Demanda = Convert.ToSingle(dr[10]),
+                                    Demanda = dr[10] != DBNull.Value ? Convert.ToSingle(dr[10]) : 0,
                                     Texto = Convert.ToString(dr[29])
                                 },
                                 BProdPreco = new ProdPreco()
@@ -471,7 +471,7 @@ namespace EvveTia.Classes.Produtos
                                     PrecoDelimitador = dr[47] != DBNull.Value ? Convert.ToSingle(dr[47]) : 0,
                                     PrecoPromocao = 0,
                                     PercDesconto = Convert.ToSingle(Convert.ToDouble(
-                                    (Convert.ToSingle(dr[28]) > 0 ? (Convert.ToSingle(dr[28]) / Convert.ToSingle(dr[16])) : (Convert.ToSingle(dr[15]) / Convert.ToSingle(dr[16]))) * 100 - 100).ToString("F")) * -1,
+                                    ((dr[28] != DBNull.Value ? Convert.ToSingle(dr[28]) : 0) > 0 ? (Convert.ToSingle(dr[28]) / Convert.ToSingle(dr[16])) : (Convert.ToSingle(dr[15]) / Convert.ToSingle(dr[16]))) * 100 - 100).ToString("F")) * -1,
                                     PPromMultiplo = Convert.ToDateTime(dr[45]).Date >= DateTime.Now.Date ? Convert.ToInt32("0" +
                                         dr[40]) : 0
                                 },
@@ -482,17 +482,17 @@ namespace EvveTia.Classes.Produtos
                                 },
                                 BProdPrincipioAtivo = new ProdPrincipioAtivo()
                                 {
-                                    CodPrincipioAtivo = Convert.ToInt64(dr[17]),
+                                    CodPrincipioAtivo = dr[17] != DBNull.Value ? Convert.ToInt64(dr[17]) : 0,
                                     Descricao = Convert.ToString(dr[18])
                                 },
                                 BProdTributacao = new ProdTributacao()
                                 {
-                                    Tributacao = Convert.ToString(dr[20]),
-                                    AliquotaIcms = Convert.ToSingle(dr[21]),
-                                    CstIcms = Convert.ToString(dr[22]),
-                                    PercRedBaseIcms = Convert.ToSingle(dr[23]),
-                                    CstIPI = Convert.ToString(dr[24]),
-                                    AliquotaIPI = Convert.ToSingle(dr[25]),
+                                    Tributacao = Convert.ToString((!(dr[20] == DBNull.Value || dr[20] == null)) ? dr[20] : "I"),
+                                    AliquotaIcms = Convert.ToSingle((!(dr[21] == DBNull.Value || dr[21] == null)) ? dr[21] : 0),
+                                    CstIcms = Convert.ToString((!(dr[22] == DBNull.Value || dr[22] == null)) ? dr[22] : "60"),
+                                    PercRedBaseIcms = Convert.ToSingle((!(dr[23] == DBNull.Value || dr[23] == null)) ? dr[23] : 0),
+                                    CstIPI = Convert.ToString((!(dr[24] == DBNull.Value || dr[24] == null)) ? dr[24] : "52"),
+                                    AliquotaIPI = Convert.ToSingle((!(dr[25] == DBNull.Value || dr[25] == null)) ? dr[25] : 0),
                                 }
                             };
                         }
@@ -631,7 +631,7 @@ namespace EvveTia.Classes.Produtos
                                 Classe = Convert.ToString(dr[7]),
                                 CodSecao = Convert.ToString(dr[46]) + "   Grupo.: " + Convert.ToString(dr[8]),
                                 CodPrecificacao = dr.GetInt32(9),
-                                Demanda = Convert.ToSingle(dr[10]),
+                                Demanda = dr[10] != DBNull.Value ? Convert.ToSingle(dr[10]) : 0,
                                 Texto = Convert.ToString(dr[29])
                             },
                             BProdPreco = new ProdPreco()
@@ -646,7 +646,7 @@ namespace EvveTia.Classes.Produtos
                                 PrecoDelimitador = dr[47] != DBNull.Value ? Convert.ToSingle(dr[47]) : 0,
                                 PrecoPromocao = 0,
                                 PercDesconto = Convert.ToSingle(Convert.ToDouble(
-                                (Convert.ToSingle(dr[28]) > 0 ? (Convert.ToSingle(dr[28]) / Convert.ToSingle(dr[16])) : (Convert.ToSingle(dr[15]) / Convert.ToSingle(dr[16]))) * 100 - 100).ToString("F")) * -1,
+                                ((dr[28] != DBNull.Value ? Convert.ToSingle(dr[28]) : 0) > 0 ? (Convert.ToSingle(dr[28]) / Convert.ToSingle(dr[16])) : (Convert.ToSingle(dr[15]) / Convert.ToSingle(dr[16]))) * 100 - 100).ToString("F")) * -1,
                                 PPromMultiplo = Convert.ToDateTime(dr[45]).Date >= DateTime.Now.Date ? Convert.ToInt32("0" +
                                     dr[40]) : 0
                             },
@@ -657,7 +657,7 @@ namespace EvveTia.Classes.Produtos
                             },
                             BProdPrincipioAtivo = new ProdPrincipioAtivo()
                             {
-                                CodPrincipioAtivo = Convert.ToInt64(dr[17]),
+                                CodPrincipioAtivo = dr[17] != DBNull.Value ? Convert.ToInt64(dr[17]) : 0,
                                 Descricao = Convert.ToString(dr[18])
                             },
                             BProdTributacao = new ProdTributacao()
