@@ -35,7 +35,7 @@ namespace EvveTia.Classes.Produtos {
         public static int Excluir(ProdutoSngpc Pr, int Codempresa) {
             DataBaseHelper dbHelper = new DataBaseHelper();
             dbHelper.LimparParametros();
-            int result = Extension.ToInt32(dbHelper.ExecuteScalar("SELECT COALESCE(SUM(QUANTIDADE_EST),0) FROM SNGPC..Prod_Estoque where CodProd_Est='" + Sql(Pr.Codigo) + "' and Loja_Est = " + Codempresa));
+            int result = Extension.ToInt32(dbHelper.ExecuteScalar("SELECT COALESCE(SUM(QUANTIDADE_EST),0) FROM SNGPC..Prod_Estoque where CodProd_Est='" + Sql(Pr.Codigo) + "'"));
             if (result <= 0) {
                 dbHelper.ExecuteNonQuery("DELETE FROM DETNEW..ProdSngpc where CodProduto ='" + Sql(Pr.Codigo) + "'");
                 dbHelper.ExecuteNonQuery("DELETE FROM SNGPC..Prod_Estoque where CodProd_Est='" + Sql(Pr.Codigo) + "'");
@@ -50,7 +50,7 @@ namespace EvveTia.Classes.Produtos {
             DataTable dataTable = dbHelper.GetDataTable("select ps.CodProduto,p.DescricaoProduto,p.CodBarra,UN,ClasseTer,p.NumRegistroMS,Lista,TipoRec,CodDCB from DETNEW..ProdSngpc ps left join DETNEW..Produto p on p.CodProduto = ps.CodProduto where p.MedControlado='S'");
             return (from dataRow in dataTable.Rows.Cast<DataRow>()
                     select new ProdutoSngpc {
-                        ClasseTer = Convert.ToByte(dataRow["ClasseTer"] ?? ((object)(byte)0)),
+                        ClasseTer = Convert.ToByte(dataRow["ClasseTer"] is DBNull ? ((object)(byte)0) : dataRow["ClasseTer"]),
                         CodDCB = dataRow["CodDCB"]?.ToString() ?? "",
                         Codigo = dataRow["CodProduto"]?.ToString() ?? "",
                         Descricao = dataRow["DescricaoProduto"]?.ToString() ?? "",
@@ -58,7 +58,7 @@ namespace EvveTia.Classes.Produtos {
                         Lista = dataRow["Lista"]?.ToString() ?? "",
                         Ms = dataRow["NumRegistroMS"]?.ToString() ?? "",
                         TipoRec = Convert.ToInt32("0" + dataRow["TipoRec"]?.ToString()),
-                        Un = Convert.ToByte(dataRow["UN"] ?? ((object)(byte)0))
+                        Un = Convert.ToByte(dataRow["UN"] is DBNull ? ((object)(byte)0) : dataRow["UN"])
                     }).ToList();
         }
         public static bool ProdSngpcValidar(string id) {
@@ -71,7 +71,7 @@ namespace EvveTia.Classes.Produtos {
             DataTable dataTable = dbHelper.GetDataTable("select ps.CodProduto,p.DescricaoProduto,p.CodBarra,UN,ClasseTer,p.NumRegistroMS,Lista,TipoRec,CodDCB,p.MedControlado, IsBalancete from DETNEW..ProdSngpc ps left join DETNEW..Produto p on p.CodProduto = ps.CodProduto where ps.CodProduto = '" + Sql(id) + "' ");
             ProdutoSngpc produtoSngpc = new ProdutoSngpc();
             foreach (DataRow dataRow in dataTable.Rows) {
-                produtoSngpc.ClasseTer = Convert.ToByte(dataRow["ClasseTer"] ?? ((object)(byte)0));
+                produtoSngpc.ClasseTer = Convert.ToByte(dataRow["ClasseTer"] is DBNull ? ((object)(byte)0) : dataRow["ClasseTer"]);
                 produtoSngpc.CodDCB = dataRow["CodDCB"]?.ToString() ?? "";
                 produtoSngpc.Codigo = dataRow["CodProduto"]?.ToString() ?? "";
                 produtoSngpc.Descricao = dataRow["DescricaoProduto"]?.ToString() ?? "";
@@ -79,9 +79,9 @@ namespace EvveTia.Classes.Produtos {
                 produtoSngpc.Lista = dataRow["Lista"]?.ToString() ?? "";
                 produtoSngpc.Ms = dataRow["NumRegistroMS"]?.ToString() ?? "";
                 produtoSngpc.TipoRec = Convert.ToInt32("0" + dataRow["TipoRec"]?.ToString());
-                produtoSngpc.Un = Convert.ToByte(dataRow["UN"] ?? ((object)(byte)0));
+                produtoSngpc.Un = Convert.ToByte(dataRow["UN"] is DBNull ? ((object)(byte)0) : dataRow["UN"]);
                 produtoSngpc.MedControlado = dataRow["MedControlado"]?.ToString() ?? "N";
-                produtoSngpc.IsBalancete = Convert.ToBoolean(dataRow["IsBalancete"] ?? ((object)false));
+                produtoSngpc.IsBalancete = Convert.ToBoolean(dataRow["IsBalancete"] is DBNull ? ((object)false) : dataRow["IsBalancete"]);
             }
             return produtoSngpc;
         }
