@@ -27,10 +27,12 @@ namespace EvveTia.Classes.Produtos {
         public static List<int> BuscaEmpZona(int CodZona)
         {
             List<int> Empzona = new List<int>();
-            IDataReader rs = DAL.GetDataReader(CommandSql.Select(string.Format("Select CodEmpresa FROM Detnew..EmpresaNf where Codzona = {0}", CodZona)));
-            while (rs.Read())
+            using (IDataReader rs = DAL.GetDataReader(CommandSql.Select(string.Format("Select CodEmpresa FROM Detnew..EmpresaNf where Codzona = {0}", CodZona))))
             {
-                Empzona.Add(Convert.ToInt32(rs.GetValue(0)));
+                while (rs.Read())
+                {
+                    Empzona.Add(Convert.ToInt32(rs.GetValue(0)));
+                }
             }
             return Empzona;
         }
@@ -40,12 +42,14 @@ namespace EvveTia.Classes.Produtos {
         }
         public static ZonaPreco BuscaZonaById(int codZona)
         {
-            IDataReader rs = DAL.GetDataReader(CommandSql.Select(string.Format("Select Codzona,Descricao from DETNEW..ZonaPreco where CodZona = {0}", codZona)));
             ZonaPreco Zona = new ZonaPreco();
-            while (rs.Read())
+            using (IDataReader rs = DAL.GetDataReader(CommandSql.Select(string.Format("Select Codzona,Descricao from DETNEW..ZonaPreco where CodZona = {0}", codZona))))
             {
-                Zona.CodZona = rs.GetValue(0).ToInt32();
-                Zona.Descricao = rs.GetValue(1).ToString();
+                while (rs.Read())
+                {
+                    Zona.CodZona = rs.GetValue(0).ToInt32();
+                    Zona.Descricao = rs.GetValue(1).ToString();
+                }
             }
             return Zona;
         }
