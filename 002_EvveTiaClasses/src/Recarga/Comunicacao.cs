@@ -38,14 +38,16 @@ namespace EvveTia.Classes.Recarga {
             dataStream.Close();
 
             //pegando a resposta do servidor
-            WebResponse resposta = requisicaoWeb.GetResponse();
+            using (WebResponse resposta = requisicaoWeb.GetResponse()) {
 
-            // The reply is decoded with the machine's default code page, not UTF-8, so it matches
-            // the request encoding only if the two agree.
-            StreamReader sr = new System.IO.StreamReader(resposta.GetResponseStream(), Encoding.Default);
+                // The reply is decoded with the machine's default code page, not UTF-8, so it matches
+                // the request encoding only if the two agree.
+                using (StreamReader sr = new System.IO.StreamReader(resposta.GetResponseStream(), Encoding.Default)) {
 
-            //lendo a resposta
-            return sr.ReadToEnd();
+                    //lendo a resposta
+                    return sr.ReadToEnd();
+                }
+            }
         }
     }
 }
