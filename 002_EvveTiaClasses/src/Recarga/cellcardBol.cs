@@ -379,11 +379,11 @@ namespace EvveTia.Classes.Recarga
             System.IO.MemoryStream memoryStream = null;
             try
             {
-                // The text is encoded with the machine's ANSI code page, so accented characters
-                // survive only when the XML declaration agrees with that encoding.
-                memoryStream = new System.IO.MemoryStream(System.Text.Encoding.Default.GetBytes(xml));
+                // The text is encoded as UTF-8 and read back through a UTF-8 text reader, so the
+                // encoding named in the XML declaration does not affect how characters are decoded.
+                memoryStream = new System.IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(xml));
                 // The XmlReader itself is never disposed; only the stream behind it is.
-                return ((cellcardBol)(Serializer.Deserialize(System.Xml.XmlReader.Create(memoryStream))));
+                return ((cellcardBol)(Serializer.Deserialize(System.Xml.XmlReader.Create(new System.IO.StreamReader(memoryStream, System.Text.Encoding.UTF8)))));
             }
             finally
             {
