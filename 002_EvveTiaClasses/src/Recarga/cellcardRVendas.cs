@@ -24,10 +24,9 @@ namespace EvveTia.Classes.Recarga {
         private static XmlSerializer serializer;
 
         /// <summary>
-        /// This property is bound to the element named "erro", so it takes that element's text, not
-        /// an element called "dataConsulta".
+        /// This property is bound to the element named "dataConsulta", so it takes that element's text.
         /// </summary>
-        [System.Xml.Serialization.XmlElementAttribute("erro")]
+        [System.Xml.Serialization.XmlElementAttribute("dataConsulta")]
         public string dataConsulta
         {
             get
