@@ -69,7 +69,7 @@ namespace EvveTia.Classes.Report
                     // list. Example: loja = "1, 5" makes "@loja" become "@loja_0,@loja_1" with
                     // values "1" and "5". Replace also hits any longer name that begins with
                     // "@loja".
-                    if (Convert.ToString(objValue).Contains(","))
+                    if (objValue is string && Convert.ToString(objValue).Contains(","))
                     {
                         string[] valores = Convert.ToString(objValue).Split(',');
                         List<string> nomesParametros = new List<string>();
