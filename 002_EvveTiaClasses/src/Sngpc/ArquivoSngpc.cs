@@ -28,10 +28,12 @@ namespace EvveTia.Classes.Sngpc
         /// </summary>
         public static DataTable ErrosPeriodo(int loja, DateTime dataInicial, DateTime dataFinal)
         {
-            // MAX returns NULL when the store has no inventory. Convert.ToInt32 gives 0 for
-            // DBNull, and Convert.ToDateTime would throw.
-            int inventario = Convert.ToInt32(new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT MAX(Numero_Inv) from sngpc..Inventario where Loja_inv = " + loja, 120, CommandType.Text), false));
-            DateTime dataultimoinv = Convert.ToDateTime(new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT MAX(Data_Inv) from sngpc..Inventario where Loja_inv = " + loja, 120, CommandType.Text), false));
+            // MAX returns NULL when the store has no inventory: the number is then 0 and the date
+            // the earliest one the server accepts.
+            object numeroInv = new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT MAX(Numero_Inv) from sngpc..Inventario where Loja_inv = " + loja, 120, CommandType.Text), false);
+            int inventario = numeroInv == DBNull.Value ? 0 : Convert.ToInt32(numeroInv);
+            object dataInv = new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT MAX(Data_Inv) from sngpc..Inventario where Loja_inv = " + loja, 120, CommandType.Text), false);
+            DateTime dataultimoinv = dataInv == DBNull.Value ? System.Data.SqlTypes.SqlDateTime.MinValue.Value : Convert.ToDateTime(dataInv);
 
             // The MS-mismatch check below is added only when this reference table has rows.
             int produtosucompativeis = Convert.ToInt32(new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT COUNT(*) from SNGPC..Prod_CadAnvisa ", 120, CommandType.Text), false));
@@ -60,7 +62,7 @@ namespace EvveTia.Classes.Sngpc
                "    left join DETNEW..Produto " +
                "    on Produto.CodProduto = CodProd_Mov " +
                "    where res.EstoqueAnt < Quantidade_Mov " +
-               "\t             UNION select distinct 'DATAS DIVERGENTES NOS PRODUTOS' ,Loja_Mov,NumDocumento_Mov,Data_Mov,1 from SNGPC..Movimentacoes where Tipo_Mov =2 and NumDocumento_Mov in( select NumDocumento_Mov from( select NumDocumento_Mov,COUNT(distinct Data_Mov)as total from SNGPC..movimentacoes where Tipo_Mov =2 and Loja_mov = [Loja] and Data_Mov between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59' group by Tipo_Mov, numdocumento_mov,data_mov )as m where total >1 ) UNION select distinct 'DATA PRESCRICAO INVALIDA' ,Loja_Mov,NumDocumento_Mov,Data_Mov,1 from SNGPC..Movimentacoes inner join SNGPC..Receitas on ID_Rec = NumDocumento_Mov  where Data_Rec >Data_Mov and Loja_mov = [Loja] and Tipo_Mov =2 and Data_Mov between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59' UNION  select *,1 from( select case when tipo_rec<5 THEN " +
+               "\t             UNION select distinct 'DATAS DIVERGENTES NOS PRODUTOS' ,Loja_Mov,NumDocumento_Mov,Data_Mov,1 from SNGPC..Movimentacoes where Tipo_Mov =2 and NumDocumento_Mov in( select NumDocumento_Mov from( select NumDocumento_Mov,COUNT(distinct Data_Mov)as total from SNGPC..movimentacoes where Tipo_Mov =2 and Loja_mov = [Loja] and Data_Mov between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59' group by Tipo_Mov, numdocumento_mov )as m where total >1 ) UNION select distinct 'DATA PRESCRICAO INVALIDA' ,Loja_Mov,NumDocumento_Mov,Data_Mov,1 from SNGPC..Movimentacoes inner join SNGPC..Receitas on ID_Rec = NumDocumento_Mov  where Data_Rec >Data_Mov and Loja_mov = [Loja] and Tipo_Mov =2 and Data_Mov between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59' UNION  select *,1 from( select case when tipo_rec<5 THEN " +
                "\tcase when tipo_rec>1 and Numero_Rec =0 THEN 'RECEITA SEM NUMERO' ELSE " +
                "\tCASE WHEN coalesce(Nome_Comp,'') ='' THEN'COMPRADOR SEM NOME' ELSE " +
                "   CASE WHEN  coalesce(numerodoc_comp,'') ='' THEN 'COMPRADOR SEM DOC' ELSE " +
@@ -191,7 +193,8 @@ namespace EvveTia.Classes.Sngpc
         public static DataTable BuscarPrimMov(int Loja)
         {
 
-            int inventario = Convert.ToInt32(new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT MAX(Numero_Inv) from SNGPC..Inventario where Loja_inv = " + Loja, 120, CommandType.Text), false));
+            object numeroInv = new DbHelper().ExecuteScalar(DbHelper.CriarComando("SELECT MAX(Numero_Inv) from SNGPC..Inventario where Loja_inv = " + Loja, 120, CommandType.Text), false);
+            int inventario = numeroInv == DBNull.Value ? 0 : Convert.ToInt32(numeroInv);
             DataTable tb = new DataTable();
             string command = "use [sngpc] declare @DataUltInv as datetime   declare @loja int =" + Loja + " declare @NumInv int =" + inventario + " declare @dataultmov datetime  set @DataUltInv = (select MAX(data_inv) from SNGPC..Inventario where Status_Inv = 1 and Loja_Inv = @loja ) set @dataultmov =( select MAX(DataFim_Ctr) from SNGPC..Controle where Status_Ctr >0 and Loja_Ctr =@loja)  select CodProd_Mov,Produto.DescricaoProduto,ProdFabricante.RazaoSocial as Fabricante,Produto.NumRegistroMS,Lote_Mov,(case when ProdSngpc.ClasseTer =1 then 'ANTIMICROBIANO' else 'CONTROLE ESPECIAL' end) as  ClasseTer  from Movimentacoes inner join DETNEW..Produto on Produto.CodProduto = CodProd_Mov inner join DETNEW..ProdSngpc on ProdSngpc.CodProduto = CodProd_Mov left join DETNEW..ProdFabricante on ProdFabricante.CodFabricante = Produto.CodFabricante  where Loja_Mov =@loja and Tipo_Mov = 1 and Data_Mov > @dataultmov and UsoProlo_mov <> 'S' and CodProd_Mov not in( select CodProd_Mov from Movimentacoes where Loja_Mov =@loja and Tipo_Mov = 1 and cast(Data_Mov as date) between @DataUltInv and @dataultmov ) and CodProd_Mov not in( select CodProduto_Inv from SNGPC..Inventario where Loja_Inv =@loja and Numero_Inv = @NumInv)";
 
@@ -221,6 +224,7 @@ namespace EvveTia.Classes.Sngpc
                     Aceito = Convert.ToInt32(read.GetValue(2)) > 1 ? "SIM" : "NÃO"
                 });
             }
+            read.Close();
             return arquivos;
         }
         /// <summary>
