@@ -22,11 +22,11 @@ namespace EvveTia.Classes.Sngpc
 
         public static List<Movimentacao> GetMovimentacoesProduto(long codProduto, DateTime dataInicial, DateTime dataFinal, int codEmpresa)
         {
-            // Dates are spliced into the SQL as text, so "set dateformat dmy" makes the server
-            // read them day-first. This only matches if the client formats DateTime day-first too.
+            // Dates are spliced into the SQL as invariant yyyyMMdd text, which the server reads
+            // the same under any date format.
             // The inner query groups by every selected column, so identical movement rows collapse
             // into one.
-            IDataReader dr = new DbHelper().GetDataReader(DbHelper.CriarComando($@"
+            using (IDataReader dr = new DbHelper().GetDataReader(DbHelper.CriarComando($@"
                                         set dateformat dmy;
                                         select tb.CodProd_Mov,tb.tipo,tb.Data_Mov,tb.Quantidade_Mov,case when tb.tipo = 'ENTRADA' then tb.Chave_Not else cast(NumDocumento_Mov as varchar(50)) end as doc,tb.Lote_Mov,NumRegistroMs_Mov, TipoMov from (
                                         select case Tipo_Mov when 1 then 'ENTRADA' ELSE 'SAIDA' END tipo,
@@ -47,30 +47,32 @@ namespace EvveTia.Classes.Sngpc
                                         Lote_Mov,
                                         Quantidade_Mov,
                                         CodProd_Mov,NumRegistroMs_Mov) as tb
-                                        where tb.CodProd_Mov= {codProduto} and Data_Mov between '{dataInicial}' and '{dataFinal}'
+                                        where tb.CodProd_Mov= {codProduto} and Data_Mov between '{dataInicial.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)}' and '{dataFinal.ToString("yyyyMMdd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)}'
                                         group by tb.tipo, tb.Data_Mov,tb.Lote_Mov,tb.Quantidade_Mov,tb.Chave_Not,tb.NumDocumento_Mov,tb.CodProd_Mov,NumRegistroMs_Mov, TipoMov
-                                        order by Data_Mov ", 120, CommandType.Text), false);
-
-            List<Movimentacao> lstRetorno = new List<Movimentacao>();
-            while (dr.Read())
+                                        order by Data_Mov ", 120, CommandType.Text), false))
             {
-                // Only the batch quantity is filled here. TotalLote, TotalProduto, TipoMov and Doc
-                // are left at their defaults apart from Doc, and TipoMov from the query is read by
-                // nothing.
-                lstRetorno.Add(new Movimentacao
-                {
-                    CodEmpresa = codEmpresa,
-                    CodProduto = dr["CodProd_Mov"].ToInt64(),
-                    Data = Convert.ToDateTime(dr["Data_Mov"]),
-                    Doc = dr["doc"].ToString(),
-                    Lote = dr["Lote_Mov"].ToString(),
-                    QtdeLote = dr["Quantidade_Mov"].ToInt32(),
-                    Tipo = dr["tipo"].ToString(),
-                    NumRegistroMs = dr["NumRegistroMs_Mov"].ToString()
-                });
-            }
 
-            return lstRetorno;
+                List<Movimentacao> lstRetorno = new List<Movimentacao>();
+                while (dr.Read())
+                {
+                    // Only the batch quantity is filled here. TotalLote, TotalProduto, TipoMov and Doc
+                    // are left at their defaults apart from Doc, and TipoMov from the query is read by
+                    // nothing.
+                    lstRetorno.Add(new Movimentacao
+                    {
+                        CodEmpresa = codEmpresa,
+                        CodProduto = dr["CodProd_Mov"].ToInt64(),
+                        Data = Convert.ToDateTime(dr["Data_Mov"]),
+                        Doc = dr["doc"].ToString(),
+                        Lote = dr["Lote_Mov"].ToString(),
+                        QtdeLote = dr["Quantidade_Mov"].ToInt32(),
+                        Tipo = dr["tipo"].ToString(),
+                        NumRegistroMs = dr["NumRegistroMs_Mov"].ToString()
+                    });
+                }
+
+                return lstRetorno;
+            }
 
         }
 
