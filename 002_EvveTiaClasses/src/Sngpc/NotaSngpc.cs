@@ -60,10 +60,9 @@ namespace EvveTia.Classes.Sngpc
         {
             DataBaseHelper dbH = new DataBaseHelper();
             ParametrosEstoque(dbH, codLoja, movimentacao);
-            // The existence count filters by product and lot only, not by store. When another
-            // store already has the lot, this store goes to the update branch and no row is
-            // inserted.
-            Int32 Quant = dbH.ExecuteScalar("select count(Lote_Est) from SNGPC..Prod_Estoque where CodProd_Est = @CodProd_Est and Lote_Est = @Lote_Est;").ToInt32();
+            // The existence count filters by store, product and lot, so a lot held by another
+            // store still gets its own row inserted here.
+            Int32 Quant = dbH.ExecuteScalar("select count(Lote_Est) from SNGPC..Prod_Estoque where Loja_Est = @Loja_Est and CodProd_Est = @CodProd_Est and Lote_Est = @Lote_Est;").ToInt32();
             // Parameters are cleared and set again so the write gets the full set, whatever the
             // scalar query left behind.
             ParametrosEstoque(dbH, codLoja, movimentacao);
@@ -196,7 +195,7 @@ namespace EvveTia.Classes.Sngpc
                 NomeProduto = string.Format("{0} - {1}", r["CodProd_Mov"], r["DESCRICAOPRODUTO"]),
                 NumDocumento = string.Format("N° NOTA.:{0} CHAVE.:{1}", r["Numero_Not"], r["Chave_Not"]),
                 Pessoa = string.Format("{0} - {1}", r["CodPessoa"], r["Nome"]),
-                Quantidade = r["Quantidade_Mov"].ToString(),
+                Quantidade = Convert.ToString(r["Quantidade_Mov"], CultureInfo.InvariantCulture),
                 TipoMov = (TipoMov)r["Tipo_Mov"].ToInt32(),
                 Id = r["ID_Mov"].ToInt32()
             }).ToList();
@@ -211,7 +210,7 @@ namespace EvveTia.Classes.Sngpc
         public static bool VerificaPeriodo(int Loja, InfoMovimentacoes Mov)
         {
             if (Mov.Aconfirmar == 1) return true;
-            var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando("SET DATEFORMAT DMY;select coalesce(MAX(dataFim_ctr),getdate()) from SNGPC..controle where Loja_Ctr ="+Loja.ToString()+ " AND Status_Ctr >0")); 
+            using (var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando("SET DATEFORMAT DMY;select coalesce(MAX(dataFim_ctr),getdate()) from SNGPC..controle where Loja_Ctr ="+Loja.ToString()+ " AND Status_Ctr >0")))
             while (dTReader.Read())
             {
                 // Only the first row is read. The aggregate query returns exactly one row.
@@ -282,7 +281,7 @@ namespace EvveTia.Classes.Sngpc
             NotaSngpc Pr = new NotaSngpc();
             // The date comes back in style 3 (dd/mm/yy) and is converted by ToDateTime, so the
             // result depends on how that helper reads a two-digit year.
-            var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando(String.Format("SET DATEFORMAT DMY;select Id_Not,Numero_Not,Chave_Not, convert(varchar,Data_Not,3) as Data,Pessoa.CodPessoa,Pessoa.nome,Pessoa.Cpf, TipoOper_Not from SNGPC..notas  inner join DETNEW..Pessoa on Pessoa.CodPessoa = Fornecedor_Not  where Loja_Not = {0} AND Chave_Not = '{1}'",Loja,EscapaSql(chave))));
+            using (var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando(String.Format("SET DATEFORMAT DMY;select Id_Not,Numero_Not,Chave_Not, convert(varchar,Data_Not,3) as Data,Pessoa.CodPessoa,Pessoa.nome,Pessoa.Cpf, TipoOper_Not from SNGPC..notas  inner join DETNEW..Pessoa on Pessoa.CodPessoa = Fornecedor_Not  where Loja_Not = {0} AND Chave_Not = '{1}'",Loja,EscapaSql(chave)))))
             while (dTReader.Read())
             {
                 Pr.Id = dTReader["Id_Not"].ToInt32();
@@ -303,7 +302,8 @@ namespace EvveTia.Classes.Sngpc
         /// </summary>
         public static List<NotaSngpc> GetNotasSnpc()
         {
-            var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando(String.Format(@"SELECT distinct * FROM (
+            List<NotaSngpc> list = new List<NotaSngpc>();
+            using (var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando(String.Format(@"SET DATEFORMAT DMY;SELECT distinct * FROM (
 	                                                                            select Id_Not,
 		                                                                               Numero_Not,
 		                                                                               Chave_Not, 
@@ -335,8 +335,7 @@ namespace EvveTia.Classes.Sngpc
 	                                                                            AND NfEntradaCab.Status = 'F'
 	                                                                            AND Id_Not IS NULL
                                                                             ) AS Res
-                                                                            ORDER BY Data desc", Geral.Geral.NumeroLoja, Geral.Geral.NumeroLoja)));
-            List<NotaSngpc> list = new List<NotaSngpc>();
+                                                                            ORDER BY Data desc", Geral.Geral.NumeroLoja, Geral.Geral.NumeroLoja))))
             while (dTReader.Read())
             {
                 list.Add(new NotaSngpc { Id = dTReader["Id_Not"].ToInt32(), Numero = dTReader["Numero_Not"].ToInt64(), CodForn = dTReader["CodPessoa"].ToInt32(), NomeForn = dTReader["nome"].ToString(), CNPJForn = dTReader["Cpf"].ToString(), Data = dTReader["Data"].ToDateTime(), TipoOper = dTReader["TipoOper_Not"].ToInt32(), Chave = dTReader["Chave_Not"].ToString() });
@@ -352,7 +351,8 @@ namespace EvveTia.Classes.Sngpc
         /// </summary>
         public static List<NotaSngpc> GetNotasSaidaSnpc()
         {
-            var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando($@"SELECT  Distinct
+            List<NotaSngpc> list = new List<NotaSngpc>();
+            using (var dTReader = new DbHelper().GetDataReader(DbHelper.CriarComando($@"SELECT  Distinct
 	                                                                               Nspl.NumNF,
 	                                                                               Nspl.ChaveNfe,
 		                                                                           Nsc.DataEmissao,
@@ -370,8 +370,7 @@ namespace EvveTia.Classes.Sngpc
                                                                             AND MedControlado = 'S'
                                                                             AND CodNatOper IN (1,11)
                                                                             ORDER BY DataEmissao DESC
-                                                                            "));
-            List<NotaSngpc> list = new List<NotaSngpc>();
+                                                                            ")))
             while (dTReader.Read())
             {
                 list.Add(new NotaSngpc { Numero = dTReader["NumNF"].ToInt64(), CodForn = dTReader["CodPessoa"].ToInt32(), NomeForn = dTReader["Pessoa"].ToString(), CNPJForn = dTReader["CPF"].ToString(), Data = dTReader["DataEmissao"].ToDateTime(), TipoOper = dTReader["TipoOper"].ToInt32(), Chave = dTReader["ChaveNfe"].ToString() });
