@@ -58,10 +58,9 @@ namespace EvveTia.Classes.Sngpc.Relatorios
 	                        AND ProdSngpc.Lista IN ( {3} )"
                                             , DataInicial.ToShortDateString(), DataFinal.ToShortDateString(), NumeroDaLoja, Listas);
 
-            var reader = DAL.GetDataReader(CommandSql.Select(sql));
-
             var produtosAquisicao = new List<ProdutoAquisicao>();
 
+            using (var reader = DAL.GetDataReader(CommandSql.Select(sql)))
             while (reader.Read())
             {
                 var produtoAquisicao = new ProdutoAquisicao();
@@ -178,8 +177,7 @@ namespace EvveTia.Classes.Sngpc.Relatorios
                                 AND ProdSngpc.Lista IN ( {3} )", DataInicial.ToString("dd/MM/yyyy"), DataFinal.ToString("dd/MM/yyyy"), NumeroDaLoja, Listas);
 
             var produtosSaida = new List<ProdutoMovimentacao>();
-            var reader = _db.GetDataReader(DbHelper.CriarComando(sql, 120, CommandType.Text), false);
-
+            using (var reader = _db.GetDataReader(DbHelper.CriarComando(sql, 120, CommandType.Text), false))
             while (reader.Read())
             {
                 var produtoSaida = new ProdutoMovimentacao();
