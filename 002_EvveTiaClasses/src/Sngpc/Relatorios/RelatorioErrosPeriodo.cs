@@ -60,7 +60,7 @@ namespace EvveTia.Classes.Sngpc.Relatorios
 select NumDocumento_Mov from(
 select NumDocumento_Mov,COUNT(distinct Data_Mov)as total from SNGPC..movimentacoes where Tipo_Mov =2 and Loja_mov = [Loja]
 and Data_Mov between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59'
-group by Tipo_Mov, numdocumento_mov,data_mov
+group by Tipo_Mov, numdocumento_mov
 )as m where total >1
 ) 
 
@@ -81,7 +81,7 @@ where ID_Rec in(select NumDocumento_Mov from SNGPC..movimentacoes Where Loja_Rec
     UNION SELECT case when coalesce(registro_presc,'0') ='0' THEN 'PRESCRITOR SEM REGISTRO' END,Loja_rec,ID_Rec,Data_Rec 
  from  SNGPC..Receitas left join SNGPC..prescritores on Id_Presc = Prescritor_Rec 
 where ID_Rec in(select NumDocumento_Mov from SNGPC..movimentacoes Where Loja_Rec =[Loja] and Tipo_Mov =2 and Data_Mov between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59')
-)as r where Erro is not null  UNION  select 'NUMERO REGISTRO MS INVALIDO CodProduto .: '+ cast(Produto.CodProduto as varchar) ,0,0,GETDATE() from DETNEW..produto where CodProduto in(
+UNION  select 'NUMERO REGISTRO MS INVALIDO CodProduto .: '+ cast(Produto.CodProduto as varchar) ,0,0,GETDATE() from DETNEW..produto where CodProduto in(
 select codprod_mov from SNGPC..Movimentacoes where Loja_mov =[Loja] and Data_Mov between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59')
 and LEN(NumRegistroMS)<>13
 
@@ -111,7 +111,7 @@ and TE.Lote = Movimentacoes.Lote_Mov and TE.Quantidade >= Movimentacoes.Quantida
  where Loja_Mov = [Loja] and cast(Data_Mov as DATE) between '[DataIni] 00:00:00' AND '[DataFim] 23:59:59' 
  and Tipo_Mov > 1 and TE.CodProduto is null and MsProd_esta is null ";
 
-            sql += " )as res where Erro is not null ) as r  ORDER BY Tp,data_mov ";
+            sql += " )as r where Erro is not null ) as tabErros ORDER BY Tp,data_mov ";
 
             sql = sql.Replace("[Loja]", NumeroDaLoja.ToString())
                 .Replace("[NumInv]", NumeroInventario.ToString())
@@ -155,6 +155,13 @@ and TE.Lote = Movimentacoes.Lote_Mov and TE.Quantidade >= Movimentacoes.Quantida
             NumeroInventario = 0;
             var sql = $"SELECT MAX(Data_Inv) FROM SNGPC..Inventario WHERE Loja_inv = {NumeroDaLoja}";
             var dados = DAL.ExecuteScalar(CommandSql.Select(sql));
+
+            if (dados == null || dados == DBNull.Value)
+            {
+                //empresa nova que nao possui inventario
+                DataInventario = System.Data.SqlTypes.SqlDateTime.MinValue.Value;
+                return;
+            }
 
             DataInventario = Convert.ToDateTime(dados);
 
