@@ -441,10 +441,10 @@ namespace EvveTia.Classes.SpedContrib.Blocos
             {
                 sql.Append(@" Sum(NI.TotalItem) TotalItem, 
                             Case   When CP.PisCofins = 'S' Then ni.PisCst   When CP.PisCofins = 'N' Then '07' End PisCST, 
-                            Case   When ni.PisCst = '01' Then Sum(NI.TotalItem)   Else 0 End PisBaseCalculo, 
-                            Case   When ni.PisCst = '01' Then Cast((@aliquotaPis * Sum(NI.TotalItem))as Numeric(18,2))   Else 0 End PisValor, Case   When CP.PisCofins = 'S' Then ni.CofinsCst   When CP.PisCofins = 'N' Then '07' End CofinsCST, 
-                            Case   When ni.CofinsCst = '01' Then Sum(NI.TotalItem)   Else 0 End CofinsBaseCalculo, 
-                            Case   When ni.CofinsCst = '01' Then Cast((@aliquotaCofins * Sum(NI.TotalItem))as Numeric(18,2))   Else 0  End CofinsValor ");
+                            Case   When CP.PisCofins = 'S' And ni.PisCst = '01' Then Sum(NI.TotalItem)   Else 0 End PisBaseCalculo, 
+                            Case   When CP.PisCofins = 'S' And ni.PisCst = '01' Then Cast((@aliquotaPis * Sum(NI.TotalItem))as Numeric(18,2))   Else 0 End PisValor, Case   When CP.PisCofins = 'S' Then ni.CofinsCst   When CP.PisCofins = 'N' Then '07' End CofinsCST, 
+                            Case   When CP.PisCofins = 'S' And ni.CofinsCst = '01' Then Sum(NI.TotalItem)   Else 0 End CofinsBaseCalculo, 
+                            Case   When CP.PisCofins = 'S' And ni.CofinsCst = '01' Then Cast((@aliquotaCofins * Sum(NI.TotalItem))as Numeric(18,2))   Else 0  End CofinsValor ");
             }
             sql.Append("From Caixa..NFCeItens NI ");
             sql.Append("Inner Join Caixa..NFCeCab NC ");
