@@ -486,7 +486,7 @@ namespace EvveTia.Classes.SpedContrib.Blocos
                 VL_BC_CONT = totalBaseDebitoPis.ToString("0.00"),
                 VL_AJUS_ACRES_BC_PIS = "0,00",
                 VL_AJUS_REDUC_BC_PIS = "0,00",
-                VL_BC_CONT_AJUS = valorDebitosPis.ToString("0.00"),
+                VL_BC_CONT_AJUS = totalBaseDebitoPis.ToString("0.00"),
                 ALIQ_PIS = aliquotaDebitoPis.ToString("0.0000"),
                 QUANT_BC_PIS = "",
                 ALIQ_PIS_QUANT = "",
