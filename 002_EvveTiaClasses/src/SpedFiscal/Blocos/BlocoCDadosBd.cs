@@ -1366,7 +1366,7 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
             Sql.Append("  else ");
             Sql.Append("       -1 ");
             Sql.Append("End CodProduto, ");
-            Sql.Append("cast(CP.Quantidade_Cf as decimal) Quantidade, ");
+            Sql.Append("CP.Quantidade_Cf Quantidade, ");
             Sql.Append("coalesce(PR.EmbVendaTipo,'UNI')EmbVendaTipo, ");
             Sql.Append("CP.PrecoTotal_Cf ValorLiquido, ");
             Sql.Append("Case ");
@@ -1459,7 +1459,7 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
                         COO = dr.GetString(2),
                         DataEmissao = dr.GetDateTime(3),
                         CodProduto = dr.GetInt64(4),
-                        Quantidade = dr.GetDecimal(5),
+                        Quantidade = Convert.ToDecimal(dr.GetValue(5)),
                         EmbVendaTipo = dr.GetString(6),
                         ValorLiquido = dr.GetDecimal(7),
                         CstIcms = dr.GetString(8),
