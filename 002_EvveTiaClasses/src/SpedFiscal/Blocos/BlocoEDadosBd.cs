@@ -156,6 +156,7 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
                 .Append("    And NC.CodEmpresa = @codigoEmpresa  ")
                 .Append("    And Left(NI.CFOP,1) IN(5,6)   ")
                 .Append("    And NC.DataEmissao Between @dataInicial And @dataFinal ")
+                .Append("    And NI.ValorIcmsSubstTrib > 0  ")
                 .Append("    Group By CI.UF   ")
                 .Append(")Tmp  ")
                 .Append("Group By Tmp.UF ");
