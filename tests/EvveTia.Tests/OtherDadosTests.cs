@@ -5,6 +5,7 @@ using System.IO;
 using System.Runtime.InteropServices;
 using DalviZa.Db;
 using EvveTia.Classes.AcessoDados;
+using EvveTia.Classes.Cadastros;
 using EvveTia.Classes.Config;
 using EvveTia.Classes.Convenio;
 using EvveTia.Classes.Geral;
@@ -55,6 +56,16 @@ namespace EvveTia.Tests
             var cmd = CommandSql.Update(Lancamento());
             Assert.Equal("Update SNGPC..RecImsCab Set DataLanc=@DataLanc,HoraLanc=@HoraLanc,DataPresc=@DataPresc,ConselhoPresc=@ConselhoPresc,CodVendedor=@CodVendedor " +
                          "Where CodEmpresa = @CodEmpresa And NumLanc = @NumLanc ", cmd.CommandText);
+        }
+
+        [Fact]
+        public void Importacao_do_txt_da_ABCFarma_mostra_a_falha_ao_gravar()
+        {
+            DataBaseHelper.UrlBanco = SemServidor;
+            var arquivo = Path.GetTempFileName();
+            File.WriteAllText(arquivo, "1;M;10;LAB;DIPIRONA;500MG;1;1;0;01/01/2024;;7891234567890;;N;DIPIRONA;;12,50;10,00\n");
+            try { Assert.Throws<SqlException>(() => AbcFarma.GetImportarAbcFarmaTXT(arquivo)); }
+            finally { File.Delete(arquivo); }
         }
 
         [Fact]

@@ -156,6 +156,16 @@ namespace EvveTia.Tests
         }
 
         [Fact]
+        public void Pedidos_do_app_com_cep_nao_localizado_ficam_sem_localizacao()
+        {
+            using (var s = new Servico(d => "{\"results\":[],\"status\":\"ZERO_RESULTS\"}"))
+            {
+                Pedidos.UrlGeocode = s.Url + "geocode/json";
+                Assert.Empty(Pedidos.ConverterLocalizacao("99999999"));
+            }
+        }
+
+        [Fact]
         public void ABCFarma_consulta_uma_pagina_da_tabela()
         {
             using (var s = new Servico(d => d.Contains("pagina=2")

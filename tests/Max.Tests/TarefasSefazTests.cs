@@ -124,5 +124,30 @@ namespace Max.Tests
                 Assert.Equal("128", evento.RetornoSefaz.cStat.ToString());
             }
         }
+
+        private static string Script(string sql, params System.Data.IDbDataParameter[] parametros)
+        {
+            var cmd = EvveTia.Classes.AcessoDados.DAL.ObjectCommand(sql);
+            foreach (var p in parametros) cmd.Parameters.Add(p);
+            return Util.ConvertIDbCommandToStringSql(cmd);
+        }
+
+        [Fact]
+        public void ScriptDeReplicacao_LevaValoresNulosComoNULL()
+        {
+            Assert.Equal("Insert Into SNGPC..RecImsCab(CodEmpresa,DataPresc,ConselhoPresc) VALUES(1,NULL,NULL); ",
+                Script("Insert Into SNGPC..RecImsCab(CodEmpresa,DataPresc,ConselhoPresc)Values(@CodEmpresa,@DataPresc,@ConselhoPresc)",
+                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@CodEmpresa", 1),
+                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@DataPresc", DBNull.Value, System.Data.SqlDbType.DateTime),
+                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@ConselhoPresc", DBNull.Value)));
+        }
+
+        [Fact]
+        public void ScriptDeReplicacao_SubstituiOParametroQueFechaOComando()
+        {
+            Assert.Equal("Update SNGPC..RecImsCab Set ConselhoPresc='CRM' Where NumLanc = 5 ",
+                Script("Update SNGPC..RecImsCab Set ConselhoPresc=@ConselhoPresc Where NumLanc = @NumLanc",
+                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@ConselhoPresc", "CRM"), EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@NumLanc", 5)));
+        }
     }
 }
