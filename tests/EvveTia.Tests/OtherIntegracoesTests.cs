@@ -68,6 +68,14 @@ namespace EvveTia.Tests
             return p;
         }
 
+        /// <summary>One field of a form-encoded body, decoded the way a form reader decodes it.</summary>
+        private static string Campo(string corpo, string nome)
+        {
+            foreach (var par in corpo.Split('&'))
+                if (par.StartsWith(nome + "=")) return WebUtility.UrlDecode(par.Substring(nome.Length + 1));
+            return null;
+        }
+
         /// <summary>
         /// A line-based mail stand-in (SMTP or POP3) on 127.0.0.1: greets with saudacao and answers
         /// each command line with resposta(line); everything received is kept in Recebido.
@@ -140,6 +148,27 @@ namespace EvveTia.Tests
         {
             Assert.Equal("Senha deve ser preenchido para buscar token",
                 Internet.PostClienteMelhorCompra<object>("http://127.0.0.1:1/auth/signin", null, "123", "").mensage);
+        }
+
+        [Fact]
+        public void PrecoBaixo_envia_os_dados_inteiros_com_e_comercial()
+        {
+            using (var s = new Servico(d => "{\"status\":1,\"mensagem\":\"ok\"}"))
+            {
+                Internet.PostPrecoBaixo(s.Url + "rmd/importa.php", new { produto = "CREME P&G 1+1" });
+                Assert.Equal("{\"produto\":\"CREME P&G 1+1\"}", Campo(s.Recebido, "dados"));
+            }
+        }
+
+        [Fact]
+        public void MelhorCompra_envia_a_senha_inteira_ao_buscar_o_token()
+        {
+            using (var s = new Servico(d => "{\"token\":\"t3\"}"))
+            {
+                var r = Internet.PostClienteMelhorCompra<object>(s.Url + "auth/signin", null, "12345678000190", "farma&2024+");
+                Assert.Equal("t3", r.token);
+                Assert.Equal("farma&2024+", Campo(s.Recebido, "password"));
+            }
         }
 
         [Fact]
