@@ -102,6 +102,33 @@ namespace EvveTia.Tests
             Assert.Contains(FiscalAmbiente.ErroConexao(), sb.ToString());
         }
 
+        [Fact]
+        public void Validar_WithASchemaThatDoesNotLoad_ReportsItInsteadOfPassingTheDocument()
+        {
+            var xsd = Path.Combine(Path.GetTempPath(), "fiscal-cortado-" + Guid.NewGuid().ToString("N") + ".xsd");
+            File.WriteAllText(xsd, EsquemaLote.Substring(0, EsquemaLote.Length / 2));
+            var doc = new XmlDocument();
+            doc.LoadXml($"<NFe xmlns=\"{Ns}\"><infNFe Id=\"NFe{Chave}\"/></NFe>");
+            try
+            {
+                Assert.NotEqual("", ValidaXML.Validar(doc, xsd));
+            }
+            finally { File.Delete(xsd); }
+        }
+
+        [Fact]
+        public void Inutilizacao_OfLastYearsNumbers_SendsTheYearOfTheRange()
+        {
+            var ano = DateTime.Now.AddYears(-1).ToString("yy");
+            var inut = new NFeInutilizadas { Ano = ano, ModeloNf = "55", Serie = 1, NumInicial = 10, NumFinal = 12, Motivo = "Numeracao pulada na emissao" };
+
+            var pedido = EvveTia.Classes.Notas.NFE.FuncoesDiversas.FuncoesNFe.NFeEventoInutilizacao(
+                new NFeConfig { NFeVersao = "4.00", TipoAmbiente = "2" }, inut, "35", "11222333000181");
+
+            Assert.Equal("ID35" + ano + "11222333000181" + "55001000000010000000012", pedido.infInut.Id);
+            Assert.Equal(ano, pedido.infInut.ano);
+        }
+
         /// <summary>envEvento as GeraLoteEventoNFe and GeraXMLEventoNFe write it, the signature after infEvento.</summary>
         private const string EsquemaLote =
             "<xs:schema xmlns:xs=\"http://www.w3.org/2001/XMLSchema\" xmlns=\"" + Ns + "\" targetNamespace=\"" + Ns + "\" elementFormDefault=\"qualified\">" +
