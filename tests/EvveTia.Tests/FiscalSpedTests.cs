@@ -94,6 +94,13 @@ namespace EvveTia.Tests
         }
 
         [Fact]
+        public void SpedContribuicoes_M210_WritesTheBaseAsTheAdjustedBase()
+        {
+            Assert.Equal("|M210|01|1000,00|1000,00|0,00|0,00|1000,00|1,6500|||16,50|0,00|0,00|0,00|0,00|16,50|",
+                new Contrib.BlocoMGerarTxt().GerarRegM210(1000m, 1.65m, 16.50m).ToString());
+        }
+
+        [Fact]
         public void Cat52_CouponRecordsBecomeTheBlockCLinesOfTheFiscalPrinter()
         {
             var bc = new Fiscal.BlocoCGerarTxt();
