@@ -81,7 +81,7 @@ namespace Microsoft.Office.Interop.Excel
     public class Workbooks : List<Workbook>
     {
         internal Application App;
-        public Workbook Add(object template = null) { var wb = new Workbook(); Add(wb); App.ActiveWorkbook = wb; return wb; }
+        public Workbook Add(object template = null) { var wb = new Workbook(); base.Add(wb); App.ActiveWorkbook = wb; return wb; }
 
         /// <summary>Reads a tab- or semicolon-separated text file into the first sheet (no .xls reader here).</summary>
         public Workbook Open(string fileName, object a1 = null, object a2 = null, object a3 = null, object a4 = null, object a5 = null, object a6 = null,
