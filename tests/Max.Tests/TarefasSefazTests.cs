@@ -1,9 +1,11 @@
 using System;
 using System.Collections.Generic;
+using System.Data;
 using System.IO;
 using System.IO.Compression;
 using System.Text;
 using System.Threading.Tasks;
+using EvveTia.Classes.AcessoDados;
 using Max.Desktop.Dados;
 using Max.Desktop.Forms;
 using Max.Desktop.Processos;
@@ -125,9 +127,9 @@ namespace Max.Tests
             }
         }
 
-        private static string Script(string sql, params System.Data.IDbDataParameter[] parametros)
+        private static string Script(string sql, params IDbDataParameter[] parametros)
         {
-            var cmd = EvveTia.Classes.AcessoDados.DAL.ObjectCommand(sql);
+            var cmd = DAL.ObjectCommand(sql);
             foreach (var p in parametros) cmd.Parameters.Add(p);
             return Util.ConvertIDbCommandToStringSql(cmd);
         }
@@ -137,9 +139,7 @@ namespace Max.Tests
         {
             Assert.Equal("Insert Into SNGPC..RecImsCab(CodEmpresa,DataPresc,ConselhoPresc) VALUES(1,NULL,NULL); ",
                 Script("Insert Into SNGPC..RecImsCab(CodEmpresa,DataPresc,ConselhoPresc)Values(@CodEmpresa,@DataPresc,@ConselhoPresc)",
-                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@CodEmpresa", 1),
-                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@DataPresc", DBNull.Value, System.Data.SqlDbType.DateTime),
-                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@ConselhoPresc", DBNull.Value)));
+                    DAL.ObjectParameter("@CodEmpresa", 1), DAL.ObjectParameter("@DataPresc", DBNull.Value, SqlDbType.DateTime), DAL.ObjectParameter("@ConselhoPresc", DBNull.Value)));
         }
 
         [Fact]
@@ -147,7 +147,7 @@ namespace Max.Tests
         {
             Assert.Equal("Update SNGPC..RecImsCab Set ConselhoPresc='CRM' Where NumLanc = 5 ",
                 Script("Update SNGPC..RecImsCab Set ConselhoPresc=@ConselhoPresc Where NumLanc = @NumLanc",
-                    EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@ConselhoPresc", "CRM"), EvveTia.Classes.AcessoDados.DAL.ObjectParameter("@NumLanc", 5)));
+                    DAL.ObjectParameter("@ConselhoPresc", "CRM"), DAL.ObjectParameter("@NumLanc", 5)));
         }
     }
 }
