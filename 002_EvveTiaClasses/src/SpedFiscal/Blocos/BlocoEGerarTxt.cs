@@ -219,7 +219,8 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
 
         /// <summary>
         /// Purchase substitution tax goes to other credits and sales substitution tax goes to
-        /// retention. Every other amount is fixed at zero.
+        /// retention. The difference is reported as owed or as credit carried forward; every other amount
+        /// is fixed at zero.
         /// </summary>
         public StringBuilder GerarRegE210(SpedRegE200eE210 registro)
         {
@@ -238,8 +239,8 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
                 VL_AJ_DEBITOS_ST = "0,00",
                 VL_SLD_DEV_ANT_ST = "0,00",
                 VL_DEDUCOES_ST = "0,00",
-                VL_ICMS_RECOL_ST = "0,00",
-                VL_SLD_CRED_ST_TRAN = (registro.ValorSubstTrib > 0 ? (registro.ValorSubstTrib - registro.ValorRetSubstTrib).ToString("0.00") : "0,00"),
+                VL_ICMS_RECOL_ST = (registro.ValorSubstTrib > 0 && registro.ValorRetSubstTrib > registro.ValorSubstTrib ? (registro.ValorRetSubstTrib - registro.ValorSubstTrib).ToString("0.00") : "0,00"),
+                VL_SLD_CRED_ST_TRAN = (registro.ValorSubstTrib > 0 && registro.ValorSubstTrib >= registro.ValorRetSubstTrib ? (registro.ValorSubstTrib - registro.ValorRetSubstTrib).ToString("0.00") : "0,00"),
                 DEB_ESP_ST = "0,00"               
             };
 
