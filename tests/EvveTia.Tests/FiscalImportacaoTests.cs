@@ -78,7 +78,7 @@ namespace EvveTia.Tests
             var nota = Ler(ProcNFe("1", "SEM GTIN"));
 
             var item = Assert.Single(nota.NfeItens);
-            Assert.Equal((21f, "1"), (item.ValorBCIcms, item.ModBCIcms));
+            Assert.Equal((21f, "3"), (item.ValorBCIcms, item.ModBCIcms));
             Assert.Equal((21f, 1, "08"), (nota.NfeCab.ValorBCIcms, nota.NfeCab.RegimeTrib, nota.NfeCab.CodSituacaoNF));
             Assert.Matches("^[0-9]{15}$", item.CodBarra);
             Assert.Equal(item.CodBarra, nota.LotesProduto[0].CodBarra);

@@ -273,7 +273,7 @@ namespace EvveTia.Classes.XmlNFe
                     lstNfeItens.ForEach(l => l.CST = "00"); //Tributado 
                 }
                 // Set for every item under CRT "1", whether or not ICMS was charged.
-                lstNfeItens.ForEach(l => l.ModBCIcms = "1"); //valor da operação
+                lstNfeItens.ForEach(l => l.ModBCIcms = "3"); //valor da operação
             }
             // Derived from whether any installment row was read, so an invoice without a
             // "DUPLICATAS" block is flagged as having no boleto.
@@ -735,7 +735,7 @@ namespace EvveTia.Classes.XmlNFe
                                         }
                                         if (lstCampo[0] == "Modalidade")
                                         {
-                                            nfeItens.ModBCST = lstCampo[1];
+                                            nfeItens.ModBCST = lstCampo[1].ValuesNumeric();
                                         }
                                     }
                                     lstCampo.Clear();

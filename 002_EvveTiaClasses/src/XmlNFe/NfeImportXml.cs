@@ -306,7 +306,7 @@ namespace EvveTia.Classes.XmlNFe
                     lstNfeItens.ForEach(l => l.ValorBCIcms= l.ValorProd);
                     nfeCab.ValorBCIcms = lstNfeItens.Sum(l => l.ValorBCIcms);
                     nfeCab.ValorIcms = lstNfeItens.Sum(l => l.ValorIcms);
-                    lstNfeItens.ForEach(l => l.ModBCIcms = "1");
+                    lstNfeItens.ForEach(l => l.ModBCIcms = "3");
                 }
 
                 nfeCab.RegimeTrib = EmitenteCrt.ToInt32();

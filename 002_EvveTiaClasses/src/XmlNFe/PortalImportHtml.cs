@@ -287,7 +287,7 @@ namespace EvveTia.Classes.XmlNFe
                 lstNfeItens.Where(l => l.ValorIcms > 0).ToList().ForEach(l => l.ValorBCIcms = l.ValorProd);
                 nfeCab.ValorBCIcms = lstNfeItens.Sum(l => l.ValorBCIcms);
                 nfeCab.ValorIcms = lstNfeItens.Sum(l => l.ValorIcms);
-                lstNfeItens.ForEach(l => l.ModBCIcms = "1");
+                lstNfeItens.ForEach(l => l.ModBCIcms = "3");
             }
 
             // The invoice is marked as having installments whenever at least one installment was
