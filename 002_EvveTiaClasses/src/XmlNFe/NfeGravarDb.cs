@@ -10,6 +10,7 @@ using DalviZa.Util;
 using System;
 using System.Collections.Generic;
 using System.Data;
+using System.Globalization;
 using System.Linq;
 
 namespace EvveTia.Classes.XmlNFe
@@ -37,7 +38,7 @@ namespace EvveTia.Classes.XmlNFe
             // CNPJ decides the store.
             if (empresa != GerenciadorStatico.NumeroLoja) { return 0; }//não grava nfe de outras lojas.
             //notas de devolução não podem ser lançadas como entradas em razão da troca destas pelas mercadorias
-            if (empresa == 0 || nfeBaseXml.NatOperacao.Contains("DEVOLUCAO")) { return 0; }
+            if (empresa == 0 || CultureInfo.InvariantCulture.CompareInfo.IndexOf(nfeBaseXml.NatOperacao, "DEVOLUCAO", CompareOptions.IgnoreCase | CompareOptions.IgnoreNonSpace) >= 0) { return 0; }
 
             // The supplier is looked up, or registered and saved at once, before the duplicate
             // check below. So even a note that is then skipped can add a supplier.
@@ -93,7 +94,7 @@ namespace EvveTia.Classes.XmlNFe
             // Each lot takes its product from the raw item with the same SeqItem. This must run
             // before grouping renumbers SeqItem. Every lot of one item gets the highest
             // PrecoMaximo among them, and never less than 0.
-            foreach (var item in nfeLotes)
+            foreach (var item in nfeLotes ?? new List<NfEntradaProdLotes>())
             {
                 item.CodProduto = nfeItens.Find(m => m.SeqItem == item.SeqItem).CodProduto;
                 var teste = nfeLotes.Where(m => m.SeqItem == item.SeqItem).Max(m => m.PrecoMaximo);
@@ -113,7 +114,7 @@ namespace EvveTia.Classes.XmlNFe
             {
                 // Grouping renumbers items from 1, so lots are moved to the new SeqItem of the
                 // grouped item with the same barcode and supplier code.
-                nfeLotes.Where(c => c.CodBarra == item.CodBarra && c.CodProdFornec == item.CodProdFornec)
+                nfeLotes?.Where(c => c.CodBarra == item.CodBarra && c.CodProdFornec == item.CodProdFornec)
                             .Select(c =>
                             {
                                 c.SeqItem = item.SeqItem;
@@ -420,17 +421,13 @@ namespace EvveTia.Classes.XmlNFe
                 testeExistenciaProdutoAgrupado.ValorIcmsSubstTrib += nfEntradaItem.ValorIcmsSubstTrib;
                 testeExistenciaProdutoAgrupado.ValorOutro += nfEntradaItem.ValorOutro;
                 testeExistenciaProdutoAgrupado.ValorProd += nfEntradaItem.ValorProd;
-                // Unit values are recomputed from all raw items with the same supplier code, not
-                // only the merged ones, and are rounded.
-                testeExistenciaProdutoAgrupado.ValorUnitario = (lstNfeItens.Where(o => o.CodProdFornec == testeExistenciaProdutoAgrupado.CodProdFornec)
-                                                                            .Sum(o => o.TotalItem) /
-                                                               lstNfeItens.Where(o => o.CodProdFornec == testeExistenciaProdutoAgrupado.CodProdFornec)
-                                                                            .Sum(o => o.Quantidade))
+                // Unit values are recomputed from the accumulated totals of the merged items, and
+                // are rounded.
+                testeExistenciaProdutoAgrupado.ValorUnitario = (testeExistenciaProdutoAgrupado.TotalItem /
+                                                               testeExistenciaProdutoAgrupado.Quantidade)
                                                                             .RoundFloat();
-                testeExistenciaProdutoAgrupado.ValorUnitComer = (lstNfeItens.Where(o => o.CodProdFornec == testeExistenciaProdutoAgrupado.CodProdFornec)
-                                                                            .Sum(o => o.ValorProd) /
-                                                                lstNfeItens.Where(o => o.CodProdFornec == testeExistenciaProdutoAgrupado.CodProdFornec)
-                                                                            .Sum(o => o.QtdComer))
+                testeExistenciaProdutoAgrupado.ValorUnitComer = (testeExistenciaProdutoAgrupado.ValorProd /
+                                                                testeExistenciaProdutoAgrupado.QtdComer)
                                                                             .RoundFloat();
                 // FCP rates are not summed; the highest rate among merged items is kept.
                 testeExistenciaProdutoAgrupado.AliquotaFCP = testeExistenciaProdutoAgrupado.AliquotaFCP < nfEntradaItem.AliquotaFCP
