@@ -350,6 +350,7 @@ using EvveTia.Classes.Geral;
             }
             catch
             {
+                throw;
             }
         }
 
