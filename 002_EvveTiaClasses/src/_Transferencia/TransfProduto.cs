@@ -130,6 +130,7 @@ namespace EvveTia.Classes._Transferencia
 
             List<TransfProduto> transfProdutoList = new List<TransfProduto>();
 
+            using ( dataReader )
             while ( dataReader.Read() )
                 transfProdutoList.Add( new TransfProduto
                 {
@@ -141,7 +142,7 @@ namespace EvveTia.Classes._Transferencia
                     PrecoFabrica = dataReader[ "PrecoFabrica" ].ToDecimal(),
                     PrecoMaximo = dataReader[ "PrecoMaximo" ].ToDecimal(),
                     Qtde = dataReader[ "Qtde" ].ToInt32(),
-                    QtdeRecebida = 0,
+                    QtdeRecebida = dataReader[ "QtdeRecebida" ].ToInt32(),
                     CodProduto = dataReader[ "CodProduto" ].ToInt32(),
                     PossuiDivergencia = Convert.ToBoolean( dataReader[ "PossuiDivergencia" ] ),
                     DescricaoDivergencia = dataReader[ "DescricaoDivergencia" ].ToString(),
@@ -259,9 +260,8 @@ namespace EvveTia.Classes._Transferencia
         }
 
         /// <summary>
-        /// Items with no transfer code are new and inherit the transfer key. Once any item already
-        /// has a code, persistence switches to ALTERAR for that item and for every item after it in
-        /// the list, including new ones.
+        /// Items with no transfer code are new and inherit the transfer key. Items that already
+        /// have a code are persisted with ALTERAR.
         /// </summary>
         public static void Salvar(
           Transf transf,
@@ -276,6 +276,7 @@ namespace EvveTia.Classes._Transferencia
             DbHelper dbHelper = new DbHelper();
             foreach ( TransfProduto obj in transfProdutos )
             {
+                eTipoPersistencia persistenciaItem = persistencia;
                 if ( obj.CodTransf <= 0L )
                 {
                     obj.CodTransf = transf.CodTransf;
@@ -284,10 +285,10 @@ namespace EvveTia.Classes._Transferencia
                 }
                 else
                 {
-                    persistencia = eTipoPersistencia.ALTERAR;
+                    persistenciaItem = eTipoPersistencia.ALTERAR;
                 }
                 // Each item is sent to both the destination and the origin store, like the header.
-                dbHelper.ExecuteNonQueryObjeto( obj, persistencia, eTipoReplicacao.SALVAR_ENVIAR_ESPECIFICA, new int[ 2 ]
+                dbHelper.ExecuteNonQueryObjeto( obj, persistenciaItem, eTipoReplicacao.SALVAR_ENVIAR_ESPECIFICA, new int[ 2 ]
                 {
                     obj.CodLojaDestino,
                     obj.CodLojaOrigem
@@ -308,7 +309,7 @@ namespace EvveTia.Classes._Transferencia
         }
 
         /// <summary>
-        /// Same rules as Salvar, including the sticky switch to ALTERAR, but persists without
+        /// Same rules as Salvar, including ALTERAR for items that already have a code, but persists without
         /// sending rows to specific stores.
         /// </summary>
         public static void SalvarRemanejamentoCompra(
@@ -322,6 +323,7 @@ namespace EvveTia.Classes._Transferencia
                 throw new Exception( "Não foi encontrados produtos na transferência." );
             foreach ( TransfProduto dbProd in transfProdutos )
             {
+                eTipoPersistencia persistenciaItem = persistencia;
                 if ( dbProd.CodTransf <= 0L )
                 {
                     dbProd.CodTransf = transf.CodTransf;
@@ -330,9 +332,9 @@ namespace EvveTia.Classes._Transferencia
                 }
                 else
                 {
-                    persistencia = eTipoPersistencia.ALTERAR;
+                    persistenciaItem = eTipoPersistencia.ALTERAR;
                 }
-                new DbHelper().ExecuteNonQueryObjeto( dbProd, persistencia );
+                new DbHelper().ExecuteNonQueryObjeto( dbProd, persistenciaItem );
             }
         }
     }
