@@ -17,8 +17,8 @@ namespace EvveTia.Classes.iMendes
     public class ConsultaImendes
     {
         /// <summary>
-        /// Looks up tax rules for one product for the current store. A missing company throws;
-        /// other failures return null.
+        /// Looks up tax rules for one product for the current store. A missing company or a failed
+        /// request throws; an empty reply returns null.
         /// </summary>
         public Retorno.Retorno ConsultarIMendes(produto produtoParaEnviar)
         {
@@ -132,6 +132,7 @@ namespace EvveTia.Classes.iMendes
         public Retorno.Retorno CrieThreadDeEnvioDeProdutoParaImendes(Envio.Envio envio)
         {
             Retorno.Retorno retornoDaConsulta = null;
+            Exception erroThread = null;
             
             if (envio.ObtenhaTotalDeProdutosParaEnvio() == 0)
             {
@@ -157,9 +158,8 @@ namespace EvveTia.Classes.iMendes
                 catch (Exception ex)
                 {
                     Log.GerarLog(ex, "FrmProdAltGlobal", "Consulta iMendes");
-                    // An exception rethrown on the worker thread is not seen by the caller. It
-                    // goes unhandled on that thread, and retornoDaConsulta stays null.
-                    throw ex;
+                    // The exception is kept and rethrown on the calling thread after the worker ends.
+                    erroThread = ex;
                 }
             });
 
@@ -168,6 +168,9 @@ namespace EvveTia.Classes.iMendes
             // re-entrant clicks.
             while (thread.IsAlive)
                 Application.DoEvents();
+
+            if (erroThread != null)
+                throw erroThread;
 
 
             return retornoDaConsulta;
