@@ -144,6 +144,8 @@ namespace EvveTia.Classes.iMendes
                 try
                 {
                     retornoDaConsulta = ObtenhaProdutoNaImendes(envio);
+                    if (retornoDaConsulta == null)
+                        return;
 
                     if (EhRegimeSimplesNacional(envio))
                     {

@@ -51,9 +51,9 @@ namespace EvveTia.Classes.iMendes.Servicos.DescrProdutos
                     }
                 }
 
-                // If the service returned nothing, retornoDescrProdutos is null here and this
-                // dereference throws.
-                return retornoDescrProdutos.produto;
+                // If the service returned nothing, retornoDescrProdutos is null here and an
+                // empty list is returned.
+                return retornoDescrProdutos?.produto ?? new List<produto>();
             }
             catch (Exception e)
             {
