@@ -33,11 +33,11 @@ namespace DevExpress.DashboardWin.Native {
         }
 
         public Skin GetDashboardSkin(IXtraTab tabControl) {
-            return TabSkins.GetSkin(tabControl.LookAndFeel);
+            return DashboardSkins.GetSkin(tabControl.LookAndFeel);
         }
 
         /// <summary>
-        /// The header font comes from the tab header element of the skin returned by TabSkins for
+        /// The header font comes from the tab header element of the skin returned by DashboardSkins for
         /// the control's look and feel.
         /// </summary>
         protected override Font GetFont(IXtraTab tabControl) {
