@@ -99,7 +99,7 @@ namespace AlreLor.UniversalLogParser.Common
             ParsingReaderFactory.InputTypes parsedInputType;
             // The parse already ignores case, so ToUpper only changes the text being parsed, not
             // which names match.
-            if (false == Enum.TryParse<ParsingReaderFactory.InputTypes>(inputType.ToUpper(), true, out parsedInputType))
+            if (false == Enum.TryParse<ParsingReaderFactory.InputTypes>(inputType.ToUpperInvariant(), true, out parsedInputType))
             {
                 throw new ArgumentException("Unknown input format: " + inputType);
             }
