@@ -243,6 +243,16 @@ namespace AlreLor.UniversalLogParser.Common
             this.Reader.OpenInput(dataSource);
         }
 
+        protected override void Dispose(bool disposing)
+        {
+            if (Reader != null)
+            {
+                Reader.CloseInput(false);
+                Reader = null;
+            }
+            base.Dispose(disposing);
+        }
+
         public void Reset()
         {
             if (Reader is IResetReader resetReader)
@@ -318,9 +328,8 @@ namespace AlreLor.UniversalLogParser.Common
         {
             if (reader != null)
             {
-                // The reader belongs to the table, not the cursor, so closing one cursor closes
-                // the input for the table and for any other cursors on it.
-                reader.CloseInput(false);
+                // The reader belongs to the table, not the cursor, so closing one cursor leaves
+                // the input open; the table closes it when it is disposed.
                 reader = null;
             }
         }
