@@ -22,9 +22,11 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions {
 			if (string.IsNullOrEmpty(input_string))
 				return null;
 
+			if (Convert.IsDBNull(args[1]))
+				return null;
 			int idx = Convert.ToInt32(args[1]);
 
-			string matching_string = args.Length < 3 ? "," : Convert.ToString(args[2]);
+			string matching_string = (args.Length < 3 || Convert.IsDBNull(args[2])) ? "," : Convert.ToString(args[2]);
 			if (string.IsNullOrEmpty(matching_string))
 				return input_string;
 

@@ -23,11 +23,13 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions
 			if (string.IsNullOrEmpty(input_string))
 				return null;
 
+			if (Convert.IsDBNull(args[1]))
+				return null;
 			int idx = Convert.ToInt32(args[1]);
 			if (idx == 0)
 				return input_string;
 
-			string matching_string = args.Length < 3 ? "," : Convert.ToString(args[2]);
+			string matching_string = (args.Length < 3 || Convert.IsDBNull(args[2])) ? "," : Convert.ToString(args[2]);
 			if (string.IsNullOrEmpty(matching_string))
 				return input_string;
 

@@ -374,8 +374,10 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions
             if (string.IsNullOrEmpty(inputValue))
                 return null;
 
+            if (Convert.IsDBNull(args[1]))
+                return null;
             int tokenIndex = Convert.ToInt32(args[1]);
-            string separator = args.Length < 3 ? "," : Convert.ToString(args[2]);
+            string separator = (args.Length < 3 || Convert.IsDBNull(args[2])) ? "," : Convert.ToString(args[2]);
             if (string.IsNullOrEmpty(separator))
                 return inputValue;
 
