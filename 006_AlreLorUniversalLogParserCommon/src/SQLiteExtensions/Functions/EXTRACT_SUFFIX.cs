@@ -7,7 +7,7 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions
 	/// <summary>
 	/// EXTRACT_SUFFIX( input_string, index, optional_matching_string )
 	/// </summary>
-	[SQLiteFunction(Name = "EXTRACT_SUFFIX", Arguments = 3, FuncType = FunctionType.Scalar)]
+	[SQLiteFunction(Name = "EXTRACT_SUFFIX", Arguments = -1, FuncType = FunctionType.Scalar)]
 	public class EXTRACT_SUFFIX : SQLiteFunction
 	{
 		/// <summary>
