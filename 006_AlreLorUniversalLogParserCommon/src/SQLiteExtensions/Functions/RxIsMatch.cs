@@ -21,11 +21,11 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions {
 			if ((args?.Length ?? 0) == 0)
 				return null;
 			string input_string = Convert.ToString(args[0]);
-			if (input_string == null)
+			if (args[0] == null || args[0] is DBNull)
 				return null;
 
 			string regEx = Convert.ToString(args[1]);
-			if (regEx == null)
+			if (args[1] == null || args[1] is DBNull)
 				return null; // possibly not all rows support this function, in this case return null quietly
 
 			// A pattern that fails to build is cached as null, so it is not retried and every

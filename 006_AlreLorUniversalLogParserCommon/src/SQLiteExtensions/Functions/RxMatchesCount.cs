@@ -20,11 +20,11 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions {
 			if ((args?.Length ?? 0) == 0)
 				return 0;
 			string input_string = Convert.ToString(args[0]);
-			if (input_string == null)
+			if (args[0] == null || args[0] is DBNull)
 				return 0;
 
 			string regEx = Convert.ToString(args[1]);
-			if (regEx == null)
+			if (args[1] == null || args[1] is DBNull)
 				return 0; // possibly not all rows support this function, in this case return 0 quietly
 
 			Regex rx = m_regexCache.Value.GetOrAdd(regEx, x => {

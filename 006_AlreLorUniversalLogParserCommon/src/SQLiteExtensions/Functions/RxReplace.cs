@@ -23,10 +23,10 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions
 			if ((args?.Length ?? 0) == 0)
 				return null;
 			string input_string = Convert.ToString(args[0]);
-			if (input_string == null)
+			if (args[0] == null || args[0] is DBNull)
 				return null;
 			string regEx = Convert.ToString(args[1]);
-			if (regEx == null)
+			if (args[1] == null || args[1] is DBNull)
 				return null;
 			// A null argument is turned into an empty string by Convert.ToString, so matches are
 			// removed.

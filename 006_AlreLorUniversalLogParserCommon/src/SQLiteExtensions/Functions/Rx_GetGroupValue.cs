@@ -19,11 +19,11 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions {
 			if ((args?.Length ?? 0) == 0)
 				return null;
 			string input_string = Convert.ToString(args[0]);
-			if (input_string == null)
+			if (args[0] == null || args[0] is DBNull)
 				return null;
 
 			string regEx = Convert.ToString(args[1]);
-			if (regEx == null)
+			if (args[1] == null || args[1] is DBNull)
 				return null;
 
 			// The group is always looked up by name text, so a number given here is used as its
@@ -61,7 +61,7 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions {
 				return null;
 
 			string regEx = Convert.ToString(args[0]);
-			if (regEx == null)
+			if (args[0] == null || args[0] is DBNull)
 				return null;
 
 			Regex rx = m_regexCache.Value.GetOrAdd(regEx, x => {

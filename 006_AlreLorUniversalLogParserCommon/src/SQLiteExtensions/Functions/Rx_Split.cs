@@ -21,11 +21,11 @@ namespace AlreLor.UniversalLogParser.Common.SQLiteExtensions.Functions {
 				return null;
 
 			string input_string = Convert.ToString(args[0]);
-			if (input_string == null)
+			if (args[0] == null || args[0] is DBNull)
 				return null;
 
 			string regEx = Convert.ToString(args[1]);
-			if (regEx == null)
+			if (args[1] == null || args[1] is DBNull)
 				return null;
 
 			// The separator is the text placed between pieces in the output, not the split
