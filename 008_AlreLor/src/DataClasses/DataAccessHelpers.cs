@@ -39,10 +39,15 @@ namespace AlreLor.DataClasses
 		{
 			// The outer finally runs even when the reader or the mapping throws, so a connection
 			// opened here is always released.
+			bool opened = false;
 			try
 			{
 				//Be sure the connection is closed on error only (avoid situations where connection has been explicitly opened by user)
-				if (cmd.Transaction == null) cmd.Connection.Open();
+				if (cmd.Transaction == null && cmd.Connection.State != ConnectionState.Open)
+				{
+					cmd.Connection.Open();
+					opened = true;
+				}
 
 				// SingleRow tells the provider only one row is wanted, and only the first row is
 				// read.
@@ -66,10 +71,10 @@ namespace AlreLor.DataClasses
 			}
 			finally
 			{
-				// Same test as the open, so a connection whose command has a transaction is left
-				// open for the caller. Otherwise the command's connection is closed and disposed
-				// even on success and cannot be reused.
-				if (cmd.Transaction == null)
+				// Only a connection opened here is closed, so one whose command has a transaction
+				// or that the caller opened is left open for the caller. Otherwise the command's
+				// connection is closed and disposed even on success and cannot be reused.
+				if (opened)
 					if (cmd.Connection.State == ConnectionState.Open)
 					{
 						cmd.Connection.Close();
