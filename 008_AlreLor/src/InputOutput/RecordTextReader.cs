@@ -154,11 +154,12 @@ namespace AlreLor.InputOutput
             }
             else if (this.Options.RecordType == RecordTextReaderOptions.RecordTextReaderTypeEnum.EntireFileIsOneRecord)
             {
+                // The whole remaining input is one record, so later calls return null.
+                string entireFile = this.source.ReadToEnd();
+                if (entireFile.Length == 0 && this.CurrentRecordNumber > 0) return null;
                 this.CurrentLineNumber = 1; //always return the currentLineNumber of 1, in this case since this mode is the entire file is only one line.
                 this.CurrentRecordNumber = 1;
-                // The whole remaining input is one record, so later calls return an empty string
-                // rather than null.
-                return this.source.ReadToEnd();
+                return entireFile;
             }
             else
             {
@@ -170,7 +171,7 @@ namespace AlreLor.InputOutput
                 bool NeedsOutput = true;
 
                 //checking against "None" really means "Don't Know"  In this case the code will leave the collection flag alone and not use the filter at all
-                if(this?.Options.RecordHeader?.MatchingType!=StringMatchingConfiguration.MatchingCondition.None) NeedsOutput=false;
+                if(this?.Options.RecordHeader != null && this?.Options.RecordHeader?.MatchingType!=StringMatchingConfiguration.MatchingCondition.None) NeedsOutput=false;
 
                 while (true)
                 {
@@ -193,7 +194,7 @@ namespace AlreLor.InputOutput
                     // Apply the rule: if the new line is a record header
 
                     if (this?.Options.RecordHeader?.MatchingType != StringMatchingConfiguration.MatchingCondition.None &&
-                       (this?.Options.RecordHeader.IsMatch(line) == true))
+                       (this?.Options.RecordHeader?.IsMatch(line) == true))
                     {
                         // Only the first header opens a record; a second header closes the current
                         // one.
@@ -225,8 +226,6 @@ namespace AlreLor.InputOutput
                                 continue;
                             }
 
-                            //Format the output of the record
-                            if (this.TransformRegex != null) tmpRecord = this.TransformRegex.Replace(tmpRecord, this.Options.TrasformationReplacementString);
                             if (FilterThisLine(ref tmpRecord))
                             {
                                 if (this?.Options.RecordHeader?.MatchingType != StringMatchingConfiguration.MatchingCondition.None) NeedsOutput = false;
@@ -260,9 +259,10 @@ namespace AlreLor.InputOutput
                         if (this.TransformRegex != null) tmpRecord = this.TransformRegex.Replace(tmpRecord, this.Options.TrasformationReplacementString);
                         if (FilterThisLine(ref tmpRecord))
                         {
-                            if (this?.Options.RecordHeader?.MatchingType != StringMatchingConfiguration.MatchingCondition.None) NeedsOutput = false;
-                            // After a filtered footer record the builder is not cleared, so its
-                            // text carries into the next record.
+                            if (this?.Options.RecordHeader != null && this?.Options.RecordHeader?.MatchingType != StringMatchingConfiguration.MatchingCondition.None) NeedsOutput = false;
+                            // After a filtered footer record the builder is cleared, so its
+                            // text does not carry into the next record.
+                            tmpStrBuilder.Clear();
                             continue;
                         }
                         CurrentRecordNumber++;
@@ -335,7 +335,7 @@ namespace AlreLor.InputOutput
         {
             lock (this.queue)
             {
-                return new Task<int>(() => this.Read());
+                return Task.Run(() => this.Read());
             }
         }
 
@@ -344,7 +344,7 @@ namespace AlreLor.InputOutput
         {
             lock (this.queue)
             {
-                return new Task<int>(() => this.Read(buffer, index, count));
+                return Task.Run(() => this.Read(buffer, index, count));
             }
 
         }
@@ -354,7 +354,7 @@ namespace AlreLor.InputOutput
         {
             lock (this.queue)
             {
-                return new Task<string>(() => this.ReadLine());
+                return Task.Run(() => this.ReadLine());
             }
 
         }
@@ -364,7 +364,7 @@ namespace AlreLor.InputOutput
         {
             lock (this.queue)
             {
-                return new Task<int>(() => this.ReadBlock(buffer, index, count));
+                return Task.Run(() => this.ReadBlock(buffer, index, count));
             }
         }
 
@@ -373,7 +373,7 @@ namespace AlreLor.InputOutput
         {
             lock (this.queue)
             {
-                return new Task<string>(() => this.ReadToEnd());
+                return Task.Run(() => this.ReadToEnd());
             }
 
         }
@@ -387,7 +387,7 @@ namespace AlreLor.InputOutput
         {
             base.Dispose(disposing);
             this.queue = null;
-            if (this.source != null)
+            if (disposing && this.source != null)
             {
                 this.source.Dispose();
                 this.source = null;
