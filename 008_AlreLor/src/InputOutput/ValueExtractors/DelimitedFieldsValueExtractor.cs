@@ -244,7 +244,7 @@ namespace AlreLor.InputOutput.ValueExtractors
 
                     i++;
 
-                    if (i > Fields.Count)
+                    if (i >= Fields.Count)
                         break;
                 }
             }
@@ -291,7 +291,7 @@ namespace AlreLor.InputOutput.ValueExtractors
                 }
             }
 
-            var reader = new StringReader(m_HeaderRow);
+            var reader = new StringReader(m_HeaderRow ?? string.Empty);
 
             var tokens = ReadTokens(reader);
 
@@ -408,7 +408,7 @@ namespace AlreLor.InputOutput.ValueExtractors
                                 fieldType = typeof(double);
                             }
 
-                            if (fieldType != typeof(string))
+                            if (fieldType != typeof(string) && fieldName.LastIndexOf("__", StringComparison.OrdinalIgnoreCase) >= 0)
                                 fieldName = fieldName.Substring(0, fieldName.LastIndexOf("__", StringComparison.OrdinalIgnoreCase));
 
                             tryName = fieldName;
