@@ -36,6 +36,7 @@ namespace AlreLor.InputOutput.ValueExtractors
         public FieldBase(PropertyInfo fi): this()
         {
             this.FieldType = fi.PropertyType;
+            this.FieldName = fi.Name;
             this.Converter = ConvertHelpers.GetDefaultConverter(this.FieldName ?? fi.Name, this.FieldType);
             if (this.Converter != null) this.Converter.mDestinationType = this.FieldType;
         }
