@@ -38,9 +38,9 @@ namespace AlreLor.TextUtils {
 			get {
 				if (m_Current == null) {
 					m_Current = GrokConfigReader.ReadPatternsFromDirectory(DefaultGrokPatternsDirectory);
-					if (m_Current == null) m_Current = new GrokAliasesCollection();
-					// If loading failed, GrokAliases is still null here, so the resolver is built
-					// over a null list.
+					if (m_Current == null) m_Current = new GrokAliasesCollection() { GrokAliases = new List<GrokAlias>() };
+					// If loading failed, GrokAliases is an empty list here, so the resolver is built
+					// over no aliases.
 					m_Current.Resolver = new GrokAliasResolver(m_Current.GrokAliases);
 				}
 				return m_Current;
