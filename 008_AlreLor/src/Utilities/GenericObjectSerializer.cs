@@ -16,6 +16,25 @@ namespace AlreLor.Utilities
         private static Lazy<Dictionary<Type, object>> m_DefaultValues = new Lazy<Dictionary<Type, object>>();
 
         /// <summary>
+        /// Objects whose nested properties are being written on this thread, outermost first.
+        /// </summary>
+        [ThreadStatic]
+        private static List<object> m_Visiting;
+
+        private static List<object> Visiting
+        {
+            get { return m_Visiting ?? (m_Visiting = new List<object>()); }
+        }
+
+        private static bool IsVisiting(object val)
+        {
+            foreach (var item in Visiting)
+                if (ReferenceEquals(item, val))
+                    return true;
+            return false;
+        }
+
+        /// <summary>
         /// Returns DateTime formatted as minimalistic yet parsable and readable string
         /// </summary>
         /// <param name="dt">DateTime to convert</param>
@@ -243,6 +262,7 @@ namespace AlreLor.Utilities
                         sb.Append(string.Format("{0}{1}{2}{3}[{4}]{5}{6}", prefix, keyMark, recursivePrefix, prop.Name,
                             count, valueAssigner, DateTimeToReadableString(item)));
                         count++;
+                        prefix = separator;
                     }
                 }
                 else if (prop.PropertyType.IsArray)
@@ -255,6 +275,7 @@ namespace AlreLor.Utilities
                         sb.Append(string.Format("{0}{1}{2}{3}[{4}]{5}{6}", prefix, keyMark, recursivePrefix, prop.Name,
                             count, valueAssigner, item));
                         count++;
+                        prefix = separator;
                     }
                 }
                 else if (prop.PropertyType == typeof(string))
@@ -283,19 +304,30 @@ namespace AlreLor.Utilities
                 }
                 else if (prop.PropertyType.IsClass)
                 {
+                    // An object already on the current nesting path is not written again.
+                    if (ReferenceEquals(val, obj) || IsVisiting(val))
+                        continue;
 
-                    // string is handled above, so this covers other reference types. The nested
-                    // keys get "Name." in front, and nothing is added if the nested object yields
-                    // no pairs.
-                    var tmp = ToSerializedString(val, separator, valueAssigner, keyMark, valueEscapeFunc,
-                        recursivePrefix + prop.Name + ".", bIgnoreDefaults);
-                    if (tmp.Length > 0)
+                    Visiting.Add(obj);
+                    try
                     {
-                        // The separator goes before the nested block, and the nested text carries
-                        // its own separators inside.
-                        sb.Append(prefix);
-                        sb.Append(ToSerializedString(val, separator, valueAssigner, keyMark, valueEscapeFunc,
-                            recursivePrefix + prop.Name + ".", bIgnoreDefaults));
+                        // string is handled above, so this covers other reference types. The nested
+                        // keys get "Name." in front, and nothing is added if the nested object yields
+                        // no pairs.
+                        var tmp = ToSerializedString(val, separator, valueAssigner, keyMark, valueEscapeFunc,
+                            recursivePrefix + prop.Name + ".", bIgnoreDefaults);
+                        if (tmp.Length > 0)
+                        {
+                            // The separator goes before the nested block, and the nested text carries
+                            // its own separators inside.
+                            sb.Append(prefix);
+                            sb.Append(ToSerializedString(val, separator, valueAssigner, keyMark, valueEscapeFunc,
+                                recursivePrefix + prop.Name + ".", bIgnoreDefaults));
+                        }
+                    }
+                    finally
+                    {
+                        Visiting.RemoveAt(Visiting.Count - 1);
                     }
                 }
 
@@ -398,15 +430,26 @@ namespace AlreLor.Utilities
                 }
                 else if (prop.PropertyType.IsClass)
                 {
+                    // An object already on the current nesting path is not written again.
+                    if (ReferenceEquals(val, obj) || IsVisiting(val))
+                        continue;
 
-                    var tmp = ToSerializedDictionary(val, valueEscapeFunc,
-                        recursivePrefix + prop.Name + ".", bIgnoreDefaults);
-                    if (tmp.Count > 0)
+                    Visiting.Add(obj);
+                    try
                     {
-                        // The indexer lets a nested key overwrite an existing one instead of
-                        // throwing.
-                        foreach(var item in tmp)
-                            res[item.Key] = item.Value;
+                        var tmp = ToSerializedDictionary(val, valueEscapeFunc,
+                            recursivePrefix + prop.Name + ".", bIgnoreDefaults);
+                        if (tmp.Count > 0)
+                        {
+                            // The indexer lets a nested key overwrite an existing one instead of
+                            // throwing.
+                            foreach(var item in tmp)
+                                res[item.Key] = item.Value;
+                        }
+                    }
+                    finally
+                    {
+                        Visiting.RemoveAt(Visiting.Count - 1);
                     }
                 }
             }
