@@ -47,7 +47,7 @@ namespace ApplicationBuildingBlocksTests
             linesReaded.Should().Be(4);
             lastLine.Should().NotBeNullOrWhiteSpace();
             lastLine.Should().EndWith("the end of file. should not be included if the record is with RECORD STRAT/END");
-            linesReaded.Should().Equals(reader.CurrentRecordNumber);
+            ((long)linesReaded).Should().Be(reader.CurrentRecordNumber);
             Assert.IsFalse(linesString.Contains(@">>RECORD START"));
             Assert.IsTrue(linesString.Contains(@"<<RECORD END"));
             Assert.IsTrue(linesString.Contains(@"LINE 1--"));
@@ -124,7 +124,7 @@ namespace ApplicationBuildingBlocksTests
                 linesReaded.Should().Be(4);
                 lastLine.Should().NotBeNullOrWhiteSpace();
                 lastLine.Should().EndWith("<<RECORD END");
-                linesReaded.Should().Equals(reader.CurrentRecordNumber);
+                ((long)linesReaded).Should().Be(reader.CurrentRecordNumber);
                 Assert.IsTrue(linesString.Contains(@">>RECORD START"));
                 Assert.IsTrue(linesString.Contains(@"<<RECORD END"));
                 Assert.IsFalse(linesString.Contains(@"LINE 1--"));
@@ -165,7 +165,7 @@ namespace ApplicationBuildingBlocksTests
                 linesReaded.Should().Be(4);
                 lastLine.Should().NotBeNullOrWhiteSpace();
                 lastLine.Should().EndWith("<<RECORD END");
-                linesReaded.Should().Equals(reader.CurrentRecordNumber);
+                ((long)linesReaded).Should().Be(reader.CurrentRecordNumber);
                 Assert.IsTrue(linesString.Contains(@">>RECORD START"));
                 Assert.IsTrue(linesString.Contains(@"<<RECORD END"));
                 Assert.IsTrue(linesString.Contains(@"LINE 1--"));
@@ -191,7 +191,7 @@ namespace ApplicationBuildingBlocksTests
             }
 
             charRead.Should().BeGreaterThan(0);
-            charRead.Should().Equals(multireader.TotalChars);
+            ((long)charRead).Should().Be(multireader.TotalChars);
         }
 
         [TestMethod]
@@ -209,7 +209,7 @@ namespace ApplicationBuildingBlocksTests
 
             linesRead.Should().BeGreaterThan(0);
             linesRead.Should().Be(2001);
-            linesRead.Should().Equals(multireader.TotalLines);
+            ((long)linesRead).Should().Be(multireader.TotalLines);
 
             // this is to repeat the lines count for different file to make sure counter get reset
             multireader = MultiFileTextReaderFactory.GetMultiFileTextReader(Path.Combine(testfolderpath, "AdvancedStreamReaderSample.log"));
@@ -221,7 +221,7 @@ namespace ApplicationBuildingBlocksTests
 
             linesRead.Should().BeGreaterThan(0);
             linesRead.Should().Be(26);
-            linesRead.Should().Equals(multireader.TotalLines);
+            ((long)linesRead).Should().Be(multireader.TotalLines);
         }
 
         [TestMethod]
