@@ -38,9 +38,9 @@ namespace DevExpress.XtraSpreadsheet.Model {
 		protected override void UndoCore() {
 			ArrayFormula arrayFormula = (ArrayFormula)cell.Formula;
 			Workbook.CalculationChain.OnBeforeCellFormulaChanged(cell);
-			// Undo passes oldRange as both the target and the current range, because after Redo
-			// the formula already occupies what redo recorded as old.
-			arrayFormula.ChangeRangeAndExpressionCore(formulaIndex, oldRange, oldRange, oldFormula);
+			// Undo passes oldRange as the target and newRange as the current range, because after
+			// Redo the formula occupies newRange.
+			arrayFormula.ChangeRangeAndExpressionCore(formulaIndex, oldRange, newRange, oldFormula);
 			Workbook.CalculationChain.OnAfterCellFormulaChanged(cell);
 		}
 		public override object GetTargetObject() {

@@ -30,7 +30,7 @@ namespace DevExpress.XtraSpreadsheet.Model {
 		}
 		protected override void UndoCore() {
 			Workbook.CalculationChain.OnBeforeCellFormulaChanged(cell);
-			(cell.Formula as ArrayFormula).ChangeRangeCore(formulaIndex, oldRange, oldRange);
+			(cell.Formula as ArrayFormula).ChangeRangeCore(formulaIndex, oldRange, newRange);
 			Workbook.CalculationChain.OnAfterCellFormulaChanged(cell);
 		}
 		public override object GetTargetObject() {
