@@ -125,6 +125,8 @@ namespace DevExpress.Dialogs.Core {
             // key above the removed one is decremented. Example: keys A:[0,2] and B:[1]; removing
             // 1 leaves A:[0,1].
             rootFoldersindexesMap[folderId].Remove(index);
+            if (rootFoldersindexesMap[folderId].Count == 0)
+                rootFoldersindexesMap.Remove(folderId);
             for (int i = 0; i < rootFoldersindexesMap.Count; i++) {
                 var item = rootFoldersindexesMap.ElementAt(i);
                 for (int j = 0; j < item.Value.Count; j++) {
