@@ -208,6 +208,10 @@ namespace fvp3.Controls
             // shows empty.
             this.Controls.Remove(previousDisplayedControl);
             this.Controls.Add(sc);
+            if (previousDisplayedControl.Name == fiScrollableControl)
+            {
+                previousDisplayedControl.Dispose();
+            }
         }
 
         #region ContextMenu
