@@ -51,6 +51,10 @@ namespace fvp3.Helper {
                 local = GetDefaultLocalSettings();
                 local.HasShownWelcomeScreen = true;
             }
+            if(local == null) {
+                local = GetDefaultLocalSettings();
+                local.HasShownWelcomeScreen = true;
+            }
             return local;
         }
 
@@ -130,6 +134,9 @@ namespace fvp3.Helper {
                 }
             } catch(Exception e) {
                 Console.WriteLine("Error loading global settings: " + e.Message);
+                global = GetDefaultGlobalSettings();
+            }
+            if(global == null) {
                 global = GetDefaultGlobalSettings();
             }
             return global;
