@@ -24,7 +24,7 @@ namespace fvp3.Helper {
 		}
 
 		private static bool isVsdFormat(FileType ft) {
-			return ft.Equals(FileType.vsd) || ft.Equals(FileType.vst) || ft.Equals(FileType.vtx);
+			return ft.Equals(FileType.vsd) || ft.Equals(FileType.vst);
 		}
 
 		public bool ConvertDiagramToPdf(string inputPath, FileType inputFileType, string outputPath) {
