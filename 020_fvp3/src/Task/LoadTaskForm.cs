@@ -64,6 +64,8 @@ namespace fvp3.Task
             // through without asking.
             bw.RunWorkerCompleted += new RunWorkerCompletedEventHandler((object o, RunWorkerCompletedEventArgs args) =>
             {
+                if (args.Error != null)
+                    this.cancelled = true;
                 finished = true;
                 this.Close();
             });
