@@ -21,13 +21,13 @@ namespace fvp3.Task
         }
 
         /// <summary>
-        /// Always returns true. A failure to load is reported only through GetError, and failures
-        /// of single masters are not reported at all.
+        /// Returns false when loading fails or the run is cancelled. The reason of a load failure is
+        /// reported through GetError, and failures of single masters are not reported at all.
         /// </summary>
         public override bool Execute()
         {
             this.generateStencilsImages(this.inputPath, (String)this.args[0]);
-            return true;
+            return this.metadata != null;
         }
 
         public void generateStencilsImages(string inputPath, string outputDir)
