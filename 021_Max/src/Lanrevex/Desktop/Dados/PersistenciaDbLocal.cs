@@ -179,17 +179,23 @@ namespace Max.Desktop.Dados
         public static int ExecuteListCommand(List<IDbCommand> listCommand, bool Transacao = false)
         {
             IDbConnection connection = ObjectConnection();
+            IDbTransaction transacao = null;
             try
             {
                 connection.Open();
+                if (Transacao)
+                    transacao = connection.BeginTransaction();
                 int i = 0;
                 foreach (IDbCommand command in listCommand)
                 {
                     i++;
                     command.Connection = connection;
                     command.CommandTimeout = 120;
+                    command.Transaction = transacao;
                     command.ExecuteNonQuery();
                 }
+                if (transacao != null)
+                    transacao.Commit();
                 return i;
             }
             catch (Exception ex)
@@ -199,6 +205,8 @@ namespace Max.Desktop.Dados
             }
             finally
             {
+                if (transacao != null)
+                    transacao.Dispose();
                 connection.Close();
                 connection.Dispose();
             }
