@@ -62,6 +62,8 @@ namespace Max.Desktop.Dados
                     initConfig.StringConexao = $"{arr[4]};Initial Catalog=SoldarenNew;{arr[3]};{arr[1]}";
                     initConfig.NumeroLoja = numLoja;
                 }
+                else
+                    initConfig.StringConexao = Cripto.Decrypt(initConfig.StringConexao);
 
                 // These defaults overwrite whatever the saved file held, even when the updater
                 // file is missing.
