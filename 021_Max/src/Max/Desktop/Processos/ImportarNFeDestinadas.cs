@@ -177,7 +177,7 @@ namespace Max.Desktop.Processos
                     var resDoc = new resNFe()
                     {
                         chNFe = xmlDocOut.SelectSingleNode("n:nfeProc/n:protNFe/n:infProt/n:chNFe", nsmg).InnerText,
-                        CNPJ = xmlDocOut.SelectSingleNode("n:nfeProc/n:NFe/n:infNFe/n:emit/n:CNPJ", nsmg).InnerText,
+                        CNPJ = xmlDocOut.SelectSingleNode("n:nfeProc/n:NFe/n:infNFe/n:emit/n:CNPJ", nsmg)?.InnerText,
                         cSitNFe = "1",
                         dEmi =
                             xmlDocOut.SelectSingleNode("n:nfeProc/n:protNFe/n:infProt/n:dhRecbto", nsmg).InnerText
@@ -185,7 +185,7 @@ namespace Max.Desktop.Processos
                         dhRecbto = xmlDocOut.SelectSingleNode("n:nfeProc/n:protNFe/n:infProt/n:dhRecbto", nsmg).InnerText
                             .ToDateTime(),
                         digVal = xmlDocOut.SelectSingleNode("n:nfeProc/n:protNFe/n:infProt/n:digVal", nsmg).InnerText,
-                        IE = xmlDocOut.SelectSingleNode("n:nfeProc/n:NFe/n:infNFe/n:emit/n:IE", nsmg).InnerText ?? string.Empty,
+                        IE = xmlDocOut.SelectSingleNode("n:nfeProc/n:NFe/n:infNFe/n:emit/n:IE", nsmg)?.InnerText ?? string.Empty,
                         NSU = docZip.NSU,
                         tpNF = xmlDocOut.SelectSingleNode("n:nfeProc/n:NFe/n:infNFe/n:ide/n:tpNF", nsmg).InnerText,
                         vNF =
