@@ -24,7 +24,7 @@ namespace DalviZa.Db
                     try
                     {
                         DataBaseHelper ExterneDb = new DataBaseHelper(Cripto.Decrypt(Conexao.UrlConexao));
-                        var DataReaderExtenal = ExterneDb.GetDataReader("select IdLoja AS LOJA, COUNT(IdLoja) as QTDE_COMANDO from historico..comandoreplicacao group by IdLoja");
+                        using (var DataReaderExtenal = ExterneDb.GetDataReader("select IdLoja AS LOJA, COUNT(IdLoja) as QTDE_COMANDO from historico..comandoreplicacao group by IdLoja"))
 
                         while (DataReaderExtenal.Read())
                         {
