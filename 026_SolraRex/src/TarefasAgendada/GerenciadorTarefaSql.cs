@@ -48,8 +48,8 @@ namespace SolraRex.TarefasAgendada
            // never run. AND binds tighter than OR, so each OR branch is a full condition of its
            // own. With no data_ult_execucao, the COALESCE fakes a last run exactly one interval
            // ago, e.g. value 5 in 'minutos' gives a difference of 5 >= 5. The 'dia_do_mes' branch
-           // compares months only, so a run in December blocks the rest of the year because 12 is
-           // never below a later month. Tasks with more than 3 attempts are left out.
+           // requires the last run to fall in an earlier calendar month, counting the year as well.
+           // Tasks with more than 3 attempts are left out.
            string sql = string.Format(@"SELECT * FROM (
 	                            SELECT id as Id, comando_sql as ComandoSql, usar_parametro_empresa_xml as UsarParametroEmpresaXml, paralelismo, tentativas, is_ativo FROM HISTORICO..TarefaAgendada
 	                            WHERE DATEDIFF(DAY, COALESCE(data_ult_execucao, DATEADD(DAY, (repetir_tarefa_a_cada_valor* -1), GETDATE())), GETDATE()) >= repetir_tarefa_a_cada_valor
@@ -92,7 +92,7 @@ namespace SolraRex.TarefasAgendada
 	                            AND repetir_tarefa_a_cada_chave = 'dia_do_mes'
 	                            AND iniciar_em <= GETDATE()
 		                    	AND COALESCE(repetir_tarefa_as, '00:00') <= CAST(GETDATE() AS TIME)
-		                    	AND MONTH(COALESCE(data_ult_execucao, '01/01/1900')) < MONTH(GETDATE())
+		                    	AND DATEDIFF(MONTH, COALESCE(data_ult_execucao, '01/01/1900'), GETDATE()) > 0
 	                            OR repetir_tarefa_a_cada_chave = 'dia_do_mes'
 	                            AND iniciar_em <= GETDATE()
 	                            AND error IS NOT NULL
@@ -252,7 +252,11 @@ namespace SolraRex.TarefasAgendada
             {
                 _timerTarefasSequenciais.Stop();
 
-                ExecutarTarefaCadastrada();
+                try
+                {
+                    ExecutarTarefaCadastrada();
+                }
+                catch { }
 
                 if (_cancelationToken.IsCancellationRequested)
                 {
@@ -271,7 +275,11 @@ namespace SolraRex.TarefasAgendada
             {
                 _timerTarefasParalelas.Stop();
 
-                ExecutarTarefaCadastradaAsync();
+                try
+                {
+                    ExecutarTarefaCadastradaAsync();
+                }
+                catch { }
                 if (_cancelationToken.IsCancellationRequested)
                 {
                     if (_tarefasParalelasIniciadas.Count > 0)
