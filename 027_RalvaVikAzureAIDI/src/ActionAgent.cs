@@ -175,9 +175,9 @@ public class ActionAgent : IAgent, IReceivingAgent, IPublishesError, IUsesVariab
         // modelId properties read the values being edited.
         _config = new Configuration() { Parameters = parameters };
         var attributes = ParentOutputs.ToList();
-        // Without an API key and endpoint, the schema is just the parent's attributes, so the
-        // design surface still works before the credentials are filled in.
-        if ((!string.IsNullOrEmpty(apiKey)) && !string.IsNullOrEmpty(endpointUri))
+        // Without an API key, endpoint and model, the schema is just the parent's attributes, so the
+        // design surface still works before they are filled in.
+        if ((!string.IsNullOrEmpty(apiKey)) && !string.IsNullOrEmpty(endpointUri) && !string.IsNullOrEmpty(modelId))
         {
             var credential = new AzureKeyCredential(apiKey);
             var client = new DocumentIntelligenceAdministrationClient(new Uri(endpointUri), credential);
@@ -270,6 +270,15 @@ public class ActionAgent : IAgent, IReceivingAgent, IPublishesError, IUsesVariab
                                     {
                                         jo.Add(field.Key + "Currency", field.Value.ValueCurrency.CurrencyCode);
                                         jo.Add(field.Key, field.Value.ValueCurrency.Amount);
+                                    } else if (field.Value.ValueDouble != null)
+                                    {
+                                        jo.Add(field.Key, field.Value.ValueDouble.Value);
+                                    } else if (field.Value.ValueLong != null)
+                                    {
+                                        jo.Add(field.Key, field.Value.ValueLong.Value);
+                                    } else if (field.Value.ValueBoolean != null)
+                                    {
+                                        jo.Add(field.Key, field.Value.ValueBoolean.Value);
                                     } else
                                     {
                                         jo.Add(field.Key, field.Value.Content);
@@ -323,7 +332,7 @@ public class ActionAgent : IAgent, IReceivingAgent, IPublishesError, IUsesVariab
                                 DataTable dataTable = new DataTable();
                                 foreach (var cell in table.Cells.Where(c => c.Kind == "columnHeader").OrderBy(c => c.ColumnIndex))
                                 {
-                                    dataTable.Columns.Add(cell.Content);
+                                    dataTable.Columns.Add(UniqueColumnName(dataTable, cell.Content));
                                 }
                                 // When the model finds fewer header cells than the table's column
                                 // count, generic names fill the rest, starting after the headers
@@ -405,6 +414,14 @@ public class ActionAgent : IAgent, IReceivingAgent, IPublishesError, IUsesVariab
         if (string.IsNullOrEmpty(fileConfig))
             errors.Add($"Error {i++} : The file config is empty");
         return errors.ToArray();
+    }
+
+    private static string UniqueColumnName(DataTable table, string name)
+    {
+        var candidate = name;
+        for (var n = 2; !string.IsNullOrEmpty(candidate) && table.Columns.Contains(candidate); n++)
+            candidate = $"{name} {n}";
+        return candidate;
     }
 
     /// <summary>

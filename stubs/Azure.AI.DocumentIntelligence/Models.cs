@@ -48,6 +48,9 @@ namespace Azure.AI.DocumentIntelligence
             ValueDictionary = AnalyzeResult.Map(json["valueObject"], f => new DocumentField((JObject)f));
             if (json["valueCurrency"] is JObject currency)
                 ValueCurrency = new CurrencyValue { Amount = (double)currency["amount"], CurrencyCode = (string)currency["currencyCode"] };
+            ValueDouble = (double?)json["valueNumber"];
+            ValueLong = (long?)json["valueInteger"];
+            ValueBoolean = (bool?)json["valueBoolean"];
         }
 
         public DocumentFieldType Type { get; }
@@ -55,6 +58,9 @@ namespace Azure.AI.DocumentIntelligence
         public IReadOnlyList<DocumentField> ValueList { get; }
         public IReadOnlyDictionary<string, DocumentField> ValueDictionary { get; }
         public CurrencyValue ValueCurrency { get; }
+        public double? ValueDouble { get; }
+        public long? ValueLong { get; }
+        public bool? ValueBoolean { get; }
     }
 
     public class CurrencyValue
