@@ -240,18 +240,24 @@ namespace RalvaVik.Filter
                     }
                     else
                     {
-                        // Under negation an AND branch puts every child into must_not, which
-                        // excludes records matching any child, not only those matching all of
-                        // them.
+                        // Under negation an AND branch gathers its children into one bool clause
+                        // placed in must_not, so only records matching all of them are excluded;
+                        // an OR branch puts every child into must_not.
                         if (this.AndStatement)
                         {
-                            mustNot.Add(child);
+                            must.Add(child);
                         }
                         else
                         {
-                            shouldNot.Add(child);
+                            mustNot.Add(child);
                         }
                     }
+                }
+
+                if (this.Negate && this.AndStatement)
+                {
+                    mustNot.Add(@"{ ""bool"": {""must"": [" + String.Join(",", must) + "]}}");
+                    must.Clear();
                 }
             }
 
