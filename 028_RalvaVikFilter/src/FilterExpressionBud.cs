@@ -177,7 +177,11 @@ namespace RalvaVik.Filter
                     queryBody = "{ \"bool\": { \"must_not\":  { \"query_string\": { \"query\": " + right?.ToString() + ", \"default_field\": " + JsonConvert.ToString(LeftParameter) + ", \"analyze_wildcard\": true, \"allow_leading_wildcard\": true }}}}";
                     break;
                 case Comparisons.Equal:
-                    if (datatype == typeof(string))
+                    if (right == null)
+                    {
+                        queryBody = "{ \"bool\": { \"must_not\": {\"exists\": {\"field\": " + JsonConvert.ToString(LeftParameter) + " }}}}";
+                    }
+                    else if (datatype == typeof(string))
                     {
                         queryBody = "{ \"bool\": { \"must\": {\"match_phrase\": {" + JsonConvert.ToString(LeftParameter) + ": " + right?.ToString() + " }}}}";
                     }
@@ -187,7 +191,11 @@ namespace RalvaVik.Filter
                     }
                     break;
                 case Comparisons.NotEqual:
-                    if (datatype == typeof(string))
+                    if (right == null)
+                    {
+                        queryBody = "{ \"bool\": { \"must\": {\"exists\": {\"field\": " + JsonConvert.ToString(LeftParameter) + " }}}}";
+                    }
+                    else if (datatype == typeof(string))
                     {
                         queryBody = "{ \"bool\": { \"must_not\": {\"match_phrase\": {" + JsonConvert.ToString(LeftParameter) + ": " + right?.ToString() + " }}}}";
                     }
@@ -197,16 +205,16 @@ namespace RalvaVik.Filter
                     }
                     break;
                 case Comparisons.GreaterThan:
-                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"gt\": " + right?.ToString() + " }}}}}";
+                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"gt\": " + (right?.ToString() ?? "null") + " }}}}}";
                     break;
                 case Comparisons.GreaterThanOrEqual:
-                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"gte\": " + right?.ToString() + " }}}}}";
+                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"gte\": " + (right?.ToString() ?? "null") + " }}}}}";
                     break;
                 case Comparisons.LessThan:
-                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"lt\": " + right?.ToString() + " }}}}}";
+                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"lt\": " + (right?.ToString() ?? "null") + " }}}}}";
                     break;
                 case Comparisons.LessThanOrEqual:
-                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"lte\": " + right?.ToString() + " }}}}}";
+                    queryBody = "{ \"bool\": { \"filter\": { \"range\": {" + JsonConvert.ToString(LeftParameter) + ": { \"lte\": " + (right?.ToString() ?? "null") + " }}}}}";
                     break;
                 default:
                     queryBody = "";
