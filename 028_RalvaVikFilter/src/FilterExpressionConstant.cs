@@ -86,7 +86,7 @@ namespace RalvaVik.Filter
 
         public override string ConvertToQueryDSL()
         {
-            return GetOperandQueryDSL(ComparisonExpression, RightConstant, RightConstant.GetType());
+            return GetOperandQueryDSL(ComparisonExpression, RightConstant, RightConstant?.GetType());
         }
     }
 }
