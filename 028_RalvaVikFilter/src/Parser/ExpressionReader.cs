@@ -204,7 +204,7 @@ namespace RalvaVik.Filter.Parser
             switch (right.Type)
             {
                 case JTokenType.Integer:    eval.Right = right.Value<long>();     break;
-                case JTokenType.Float:      eval.Right = right.Value<float>();    break;
+                case JTokenType.Float:      eval.Right = right.Value<double>();   break;
                 case JTokenType.String:     eval.Right = right.Value<string>();   break;
                 case JTokenType.Boolean:    eval.Right = right.Value<bool>();     break;
                 case JTokenType.Date:       eval.Right = right.Value<DateTime>(); break;
