@@ -107,7 +107,7 @@ namespace RalvaVik.MLFlow
 
     public void Destroy()
     {
-      Logic.OnLogicError -= Logic_OnLogicError;
+      if (Logic != null) Logic.OnLogicError -= Logic_OnLogicError;
       // Logic is null if Create never ran.
       Logic?.DestroyAsync().GetAwaiter().GetResult();
     }
@@ -872,7 +872,7 @@ namespace RalvaVik.MLFlow
           }
           
           // A version in the configured stage becomes the new candidate, but it is only returned
-          // at once if the configured run has already been seen in that stage.
+          // at once if the configured run has already been seen.
           if (version.CurrentStage == stage)
           {
             // Example: the configured run appears first in the stage, and another version of the
@@ -890,14 +890,14 @@ namespace RalvaVik.MLFlow
             // no schema comparison follows.
             if (stage == "SpecificVersion") return (version, version);
             else if (newVer != null) return (version, newVer);
-            else if (version.CurrentStage == stage) oldVer = version;
+            else oldVer = version;
           }
         }
 
         
         // The configured run is still the one holding the stage, so old and new are the same
         // version.
-        if (oldVer != null) return (oldVer, oldVer);
+        if (oldVer != null && oldVer.CurrentStage == stage) return (oldVer, oldVer);
 
         // Reached when the configured run is not found in the stage; candidate versions seen in
         // the stage alone do not count.
