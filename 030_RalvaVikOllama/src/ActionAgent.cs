@@ -203,7 +203,7 @@ namespace RalvaVik.Ollama
         {
             if (endpoint == OutputEndpoint)
             {
-                var output = ParentOutputs;
+                var output = ParentOutputs.ToList();
                 output.Add(new Attribute(ATTR_OUT_RESP_COL, Types.String));
                 output.Add(new Attribute(ATTR_OUT_RESP_TIME_COL, Types.Double));
                 output.Add(new Attribute(ATTR_OUT_TOKENS_COL, Types.Decimal));
@@ -292,6 +292,7 @@ namespace RalvaVik.Ollama
 
             if (events.Count > 0)
             {
+                var answered = false;
                 foreach (JObject jObject in events)
                 {
                     var messages = new List<Dictionary<string, string>>();
@@ -354,13 +355,17 @@ namespace RalvaVik.Ollama
                         jObject.Add(ATTR_OUT_RESP_TIME_COL, responseTimeInSecs);
                         jObject.Add(ATTR_OUT_TOKENS_COL, responseTokenCount);
 
-                        OnPublish?.Invoke(this, new OnPublishArgs(events, OutputEndpoint));
+                        answered = true;
                     }
                     catch (Exception ex)
                     {
                         OnPublishError?.Invoke(this, new OnErrorArgs(UniqueId, DateTime.UtcNow, "RalvaVik.Ollama.ActionAgent.Receive", ex.Message, ex.InnerException?.Message ?? "", null));
                     }
                 }
+
+                // The batch goes out once, after each of its records has been sent to the server.
+                if (answered)
+                    OnPublish?.Invoke(this, new OnPublishArgs(events, OutputEndpoint));
             }
         }
 
@@ -452,7 +457,7 @@ namespace RalvaVik.Ollama
             }
             catch (HttpRequestException ex)
             {
-                throw new Exception($"Error communicating with Ollama API: {ex.Message}", ex);
+                throw new HttpRequestException($"Error communicating with Ollama API: {ex.Message}", ex);
             }
             catch (JsonException ex)
             {

@@ -304,9 +304,7 @@ namespace RalvaVik.Ollama
         {
             if (endpoint == OutputEndpoint)
             {
-                // This adds to the cached ParentOutputs list itself, so repeated calls append
-                // GeneratedText again.
-                var result = ParentOutputs;
+                var result = ParentOutputs.ToList();
                 result.Add(new Attribute(ATTR_OUTPUT_COL, Types.String));
                 return result;
             }
