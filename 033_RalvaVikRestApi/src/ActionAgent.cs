@@ -248,7 +248,7 @@ namespace RalvaVik.RestApi
 							// A blank mapping writes an empty string, not null.
 							var value = string.IsNullOrWhiteSpace(parameter) ? "" : item[parameter];
 							//handle dates
-							if (column.DataType == typeof(string) && ((JValue)value).Type == JTokenType.Date)
+							if (column.DataType == typeof(string) && value != null && ((JValue)value).Type == JTokenType.Date)
 							{
 								row[columnName] = ((JValue)value).ToString("o");
 							}
