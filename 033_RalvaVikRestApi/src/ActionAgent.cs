@@ -67,9 +67,9 @@ namespace RalvaVik.RestApi
 		/// Falls back to POST when the setting is missing or blank.
 		/// </summary>
 		private String CustomHeaderRestMethod => String.IsNullOrWhiteSpace(config["CustomHeaderRestMethod"]) ? "POST" : config["CustomHeaderRestMethod"];
-		private String CustomHeaderRestUrl => config["CustomHeaderRestUrl"];
+		private String CustomHeaderRestUrl => UseVariables ? CustomHeaderRestUrlVar : config["CustomHeaderRestUrl"];
 		private String CustomHeaderRestUrlVar => GetVariableValue(config["CustomHeaderRestUrlVar"]);
-		private String CustomHeaderRestBody => decrypt(config["CustomHeaderRestBody"]);
+		private String CustomHeaderRestBody => UseVariables ? CustomHeaderRestBodyVar : decrypt(config["CustomHeaderRestBody"]);
 		private String CustomHeaderRestBodyVar => GetVariableValue(config["CustomHeaderRestBodyVar"], true);
 		private String CustomHeaderRestJPath => config["CustomHeaderRestJPath"];
 		private String Operation => config["Operation"];

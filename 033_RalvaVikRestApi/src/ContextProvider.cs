@@ -62,9 +62,9 @@ namespace RalvaVik.RestApi
         /// An empty or whitespace setting falls back to POST.
         /// </summary>
         private string CustomHeaderRestMethod => !string.IsNullOrWhiteSpace(config["CustomHeaderRestMethod"]) ? config["CustomHeaderRestMethod"] : "POST";
-        private string CustomHeaderRestUrl => config["CustomHeaderRestUrl"];
+        private string CustomHeaderRestUrl => UseVariables ? CustomHeaderRestUrlVar : config["CustomHeaderRestUrl"];
         private string CustomHeaderRestUrlVar => GetVariableValue(config["CustomHeaderRestUrlVar"]);
-        private string CustomHeaderRestBody => decrypt(config["CustomHeaderRestBody"]);
+        private string CustomHeaderRestBody => UseVariables ? CustomHeaderRestBodyVar : decrypt(config["CustomHeaderRestBody"]);
         private string CustomHeaderRestBodyVar => GetVariableValue(config["CustomHeaderRestBodyVar"], true);
         private string CustomHeaderRestJPath => config["CustomHeaderRestJPath"];
         private string Operation => config["Operation"];
