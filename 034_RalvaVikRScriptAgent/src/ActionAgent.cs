@@ -124,10 +124,10 @@ namespace RalvaVik.RScriptAgent
                             delegates[output.Name] = (Func<JToken, int>)(j => j[output.Name].Value<int>());
                             break;
                         case XMIoT.Framework.Settings.Enums.Types.Long:
-                            // The cast to int wraps silently for values outside the Int32 range,
-                            // because an unchecked cast is used rather than Convert.ToInt32.
+                            // Convert.ToInt32 throws OverflowException for values outside the
+                            // Int32 range, as in single mode.
                             // Validate only warns about Long inputs.
-                            delegates[output.Name] = (Func<JToken, int>)(j => (int)j[output.Name].Value<long>());
+                            delegates[output.Name] = (Func<JToken, int>)(j => Convert.ToInt32(j[output.Name].Value<long>()));
                             break;
                         case XMIoT.Framework.Settings.Enums.Types.String:
                             delegates[output.Name] = (Func<JToken, string>)(j => j[output.Name].Value<string>());
