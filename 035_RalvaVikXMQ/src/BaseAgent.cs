@@ -589,27 +589,31 @@ namespace RalvaVik.XMQ
             {
                 Socket.ReceiveReady -= HandleDealerIncomingMessages;
                 Socket.SendReady -= HandleDealerOutgoingMessages;
-                // Tells the broker to drop this dealer and its subscriptions before the socket
-                // closes.
-                Socket.SendMoreFrame("CLS").SendFrame("CLS");
                 Poller.StopAsync();
                 Poller.Dispose();
+                // Tells the broker to drop this dealer and its subscriptions before the socket
+                // closes, without waiting when the message cannot be taken at once.
+                if (Socket.TrySendFrame("CLS", true))
+                    Socket.TrySendFrame("CLS");
                 Socket.Close();
                 Socket.Dispose();
             }
 
             private void HandleDealerOutgoingMessages(object sender, NetMQSocketEventArgs eventArgs)
             {
-                if (SendAck)
+                if (SendAck && Socket.TrySendFrame("ACK", true))
                 {
                     // Two frames, code then payload. The router adds the identity frame in front,
                     // giving the three frames Message expects.
-                    Socket.SendMoreFrame("ACK").SendFrame("ACK");
+                    Socket.SendFrame("ACK");
                     SendAck = false;
                 }
-                while (Messages.TryDequeue(out var message))
+                // A message leaves the queue only when the socket takes it at once, so the poller
+                // never waits on a broker that cannot be reached and can still be stopped.
+                while (Messages.TryPeek(out var message) && Socket.TrySendFrame(message.MsgCode, true))
                 {
-                    Socket.SendMoreFrame(message.MsgCode).SendFrame(message.Data);
+                    Socket.SendFrame(message.Data);
+                    Messages.TryDequeue(out _);
                 }
             }
 
