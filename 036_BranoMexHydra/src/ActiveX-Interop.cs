@@ -48,14 +48,14 @@ namespace BranoMex.Hydra
         [return: MarshalAs(UnmanagedType.I4)]
         int SetBorderSpace([In][MarshalAs(UnmanagedType.Struct)] ref tagRECT pborderwidths);
         /// <summary>
-        /// The object is passed by reference to an interface pointer, so the native side receives a
-        /// pointer to a pointer. Callers must keep that shape.
+        /// The object is passed as an interface pointer, so the native side receives the pointer
+        /// itself. Callers must keep that shape.
         /// </summary>
         [PreserveSig]
         [MethodImpl(MethodImplOptions.InternalCall)]
         [return: MarshalAs(UnmanagedType.I4)]
         int SetActiveObject(
-            [In][MarshalAs(UnmanagedType.Interface)] ref IOleInPlaceActiveObject pActiveObject,
+            [In][MarshalAs(UnmanagedType.Interface)] IOleInPlaceActiveObject pActiveObject,
             [In][MarshalAs(UnmanagedType.LPWStr)] string pszObjName);
     }
 
