@@ -47,6 +47,7 @@ namespace BranoMex.Hydra.Host.Java
 	public delegate void JNI_DeleteLocalRef(IntPtr env, IntPtr localReference);
 	public delegate void JNI_ExceptionClear(IntPtr env);
 	public delegate IntPtr JNI_ExceptionOccurred(IntPtr env);
+	[return: MarshalAs(UnmanagedType.U1)]
 	public delegate Boolean JNI_IsAssignableFrom(IntPtr env, IntPtr classId, IntPtr superclassId);
 	public delegate IntPtr JNI_NewGlobalRef(IntPtr env, IntPtr localReference);
 	public delegate IntPtr JNI_NewLocalRef(IntPtr env, IntPtr reference);
@@ -70,6 +71,7 @@ namespace BranoMex.Hydra.Host.Java
 	internal delegate IntPtr JNI_NewString(IntPtr env, String value, Int32 length);
 
 	// Calling Static methods
+	[return: MarshalAs(UnmanagedType.U1)]
 	internal delegate Boolean JNI_CallStaticBooleanMethod(IntPtr env, IntPtr classId, IntPtr methodId, JValue[] args);
 
 	internal delegate Byte JNI_CallStaticByteMethod(IntPtr env, IntPtr classId, IntPtr methodId, JValue[] args);
@@ -91,6 +93,7 @@ namespace BranoMex.Hydra.Host.Java
 	internal delegate void JNI_CallStaticVoidMethod(IntPtr env, IntPtr classId, IntPtr methodId, JValue[] args);
 
 	// Calling "normal" methods.
+	[return: MarshalAs(UnmanagedType.U1)]
 	internal delegate Boolean JNI_CallBooleanMethod(IntPtr env, IntPtr instanceId, IntPtr methodId, JValue[] args);
 
 	internal delegate Byte JNI_CallByteMethod(IntPtr env, IntPtr instanceId, IntPtr methodId, JValue[] args);
