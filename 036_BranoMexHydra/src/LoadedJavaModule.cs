@@ -135,6 +135,7 @@ namespace BranoMex.Hydra
             System.IntPtr classId = ((IJavaReflection)fJVM).GetClassId(jpd.PluginClass);
             if (classId == System.IntPtr.Zero)
             {
+                fJVM.ClearException();
                 throw new JavaPluginException("Cannot load plugin " + jpd.PluginClass);
             }
 

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Collections.Concurrent;
 using BranoMex.Hydra;
 
 namespace BranoMex.Hydra.Host.Java
@@ -15,14 +16,14 @@ namespace BranoMex.Hydra.Host.Java
 
         /// <summary>
         /// Shared by all bridge instances and never evicted; a class id cached here outlives any
-        /// single bridge or local frame, and a failed lookup is cached as IntPtr.Zero too.
+        /// single bridge or local frame, and a failed lookup is not cached.
         /// </summary>
-        private static readonly IDictionary<string, IntPtr> fClassIdCache = new Dictionary<string, IntPtr>(512);
+        private static readonly IDictionary<string, IntPtr> fClassIdCache = new ConcurrentDictionary<string, IntPtr>(Environment.ProcessorCount, 512);
         /// <summary>
         /// Keyed by class id, name and signature together, so overloads with different signatures
         /// get separate entries.
         /// </summary>
-        private static readonly IDictionary<string, IntPtr> fMethodIdCache = new Dictionary<string, IntPtr>(512);
+        private static readonly IDictionary<string, IntPtr> fMethodIdCache = new ConcurrentDictionary<string, IntPtr>(Environment.ProcessorCount, 512);
         private static IntPtr fThrowableClassId = IntPtr.Zero;
 
         /// <summary>
@@ -184,9 +185,15 @@ namespace BranoMex.Hydra.Host.Java
                 }
 
                 // Class names use JNI slash form, as in "java/lang/String"; a class that is not
-                // found is stored as IntPtr.Zero and returned from the cache on later calls.
+                // found returns IntPtr.Zero and is not cached.
                 classId = fJniInterface.FindClass(fEnvPtr, className);
-                fClassIdCache[className] = classId;
+                if (classId != IntPtr.Zero)
+                {
+                    IntPtr localClassId = classId;
+                    classId = fJniInterface.NewGlobalRef(fEnvPtr, localClassId);
+                    fJniInterface.DeleteLocalRef(fEnvPtr, localClassId);
+                    fClassIdCache[className] = classId;
+                }
 
                 return classId;
             }
@@ -219,7 +226,10 @@ namespace BranoMex.Hydra.Host.Java
                 }
 
                 methodId = fJniInterface.GetMethodID(fEnvPtr, classId, name, signature);
-                fMethodIdCache[methodCacheId] = methodId;
+                if (methodId != IntPtr.Zero)
+                {
+                    fMethodIdCache[methodCacheId] = methodId;
+                }
 
                 return methodId;
             }
@@ -243,10 +253,11 @@ namespace BranoMex.Hydra.Host.Java
             IntPtr baseClassId;
 
             classId = GetClassId(className);
-            baseClassId = GetClassId(baseClassName);
+            baseClassId = (classId == IntPtr.Zero) ? IntPtr.Zero : GetClassId(baseClassName);
 
             if (classId == IntPtr.Zero || baseClassId == IntPtr.Zero)
             {
+                ClearException();
                 throw new JvmException("At least one of the requested classes is not accessible: " + className + ", " + baseClassName);
             }
 
@@ -260,6 +271,7 @@ namespace BranoMex.Hydra.Host.Java
         public JavaObjectHandle CreateInstance(IntPtr classId)
         {
             IntPtr methodId = GetMethodId(classId, "<init>", "()V");
+            CheckException();
             IntPtr instanceId = fJniInterface.NewObjectA(fEnvPtr, classId, methodId, new JValue[0]);
             CheckException();
             return new JavaObjectHandle(this, instanceId);
