@@ -55,8 +55,9 @@ namespace BranoMex.Hydra
         {
             Type result = null;
 
-            // This first lookup runs without the lock; the check is repeated under the lock before
+            // This first lookup also runs under the lock; the check is repeated under the lock before
             // scanning.
+            lock (fJavaPluginWrappers)
             if (fJavaPluginWrappers.TryGetValue(className, out result))
             {
                 return result;
