@@ -95,14 +95,23 @@ namespace BranoMex.Hydra
 
                 // The module is constructed inside the new domain and comes back as a proxy,
                 // because LoadedModule derives from MarshalByRefObject.
-                LoadedManagedModule module = (LoadedManagedModule)newDomain.CreateInstanceAndUnwrap(
-                    typeof(LoadedManagedModule).Assembly.FullName,
-                    typeof(LoadedManagedModule).FullName,
-                    false, BindingFlags.Default, null, new object[] { filename, newDomain }, null, null, null);
+                LoadedManagedModule module;
+                try
+                {
+                    module = (LoadedManagedModule)newDomain.CreateInstanceAndUnwrap(
+                        typeof(LoadedManagedModule).Assembly.FullName,
+                        typeof(LoadedManagedModule).FullName,
+                        false, BindingFlags.Default, null, new object[] { filename, newDomain }, null, null, null);
 
-                // If the key already exists, Add throws after the domain was created, and that
-                // domain is never unloaded.
-                fModules.Add(Path.GetFileName(filename), module);
+                    // If the key already exists, Add throws after the domain was created, and that
+                    // domain is unloaded before the exception propagates.
+                    fModules.Add(Path.GetFileName(filename), module);
+                }
+                catch
+                {
+                    AppDomain.Unload(newDomain);
+                    throw;
+                }
 
                 RegisterPlugins(module);
                 TriggerModuleLoaded(module);
