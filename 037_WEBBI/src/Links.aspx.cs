@@ -10,11 +10,10 @@ namespace WEBBI
     public partial class Links : System.Web.UI.Page
     {
         /// <summary>
-        /// These fields are static, so they are shared by every session and request in the
-        /// application.
+        /// These fields belong to the page instance, so each request has its own values.
         /// </summary>
-        public static String codigoEmpresa;
-        public static String descricaoEmpresa;
+        public String codigoEmpresa;
+        public String descricaoEmpresa;
         Validacoes validacoes = new Validacoes();
         protected void Page_Load(object sender, EventArgs e)
         {
