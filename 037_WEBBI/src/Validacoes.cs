@@ -31,7 +31,7 @@ namespace WEBBI
             {
                 dataInicio = dataInicio.Replace(":", "");
                 dataFim = dataFim.Replace(":", "");
-                if (int.Parse(dataInicio) > int.Parse(dataFim))
+                if (int.Parse(dataInicio) >= int.Parse(dataFim))
                 {
                     return true;
                 }
