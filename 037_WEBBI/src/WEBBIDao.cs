@@ -42,7 +42,7 @@ namespace WEBBI
                 // Catalog=abc;User Id=u" becomes "Data Source=x;User Id=u", and the line below
                 // turns it into "Data Source=x;User Id=u;Initial Catalog=soldarenNEW".
                 string strApaga = conexao[indiceIni].ToString();
-                while (indiceIni < conexao.Length)
+                while (indiceIni < conexao.Length - 1)
                 {
                     indiceIni++;
                     strApaga += conexao[indiceIni].ToString();
@@ -188,7 +188,8 @@ namespace WEBBI
                             "LEFT JOIN EmpresaNf on EmpresaNf.CodEmpresa = CodEmpresa_cf ";
 
             sql = sql.Replace("[EMP]", codLoja.ToString()).Replace("[DATAI]", dataIni.ToString("dd/MM/yyyy")).Replace("[DATAF]", dataFim.ToString("dd/MM/yyyy")).Replace("@senhaSoldaren", Geral.GetSenha("SENHA_SOLDAREN_PLACEHOLDER"));
-            return Convert.ToDouble(DAL.ExecuteScalar(CommandSql.Select(sql)));
+            object valor = DAL.ExecuteScalar(CommandSql.Select(sql));
+            return valor is DBNull ? 0 : Convert.ToDouble(valor);
         }
 
         /// <summary>
@@ -232,7 +233,8 @@ namespace WEBBI
                             ") ) as Res";
 
             sql = sql.Replace("[EMP]", codloj.ToString()).Replace("[DATAI]", dataini.ToString("dd/MM/yyyy")).Replace("[DATAF]", dataFim.ToString("dd/MM/yyyy")).Replace("@senhaSoldaren", Geral.GetSenha("SENHA_SOLDAREN_PLACEHOLDER"));
-            return Convert.ToDouble(DAL.ExecuteScalar(CommandSql.Select(sql)));
+            object valor = DAL.ExecuteScalar(CommandSql.Select(sql));
+            return valor is DBNull ? 0 : Convert.ToDouble(valor);
         }
 
         /// <summary>
@@ -406,7 +408,7 @@ namespace WEBBI
             // Returned pre-sales use Preco * -1 with QuantSol as quantity, so they reduce the
             // hour's total by QuantSol * Preco.
             stb.Append("select PreVenda.CodEmpresa, PreVenda.NumPrevenda,prevenda.NumVendedor, CodProduto,QuantSol,Preco*-1,Data,'F',2 ");
-            stb.Append("from DETNEW..PreVenda inner join DETNEW..PreVendaProd on PreVendaProd.NumPrevenda = PreVenda.NumPrevenda ");
+            stb.Append("from DETNEW..PreVenda inner join DETNEW..PreVendaProd on PreVendaProd.NumPrevenda = PreVenda.NumPrevenda and PreVendaProd.CodEmpresa = PreVenda.CodEmpresa ");
             stb.Append("where Prevenda.CodEmpresa like ([EMP]) AND Status ='D'   and Data between '[DATAI] 00:00:00' and '[DATAF] 23:59:59' ");
             stb.Append("UNION ALL ");
             stb.Append(" select codempresa_Lc,Numero_Lc,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_Lc)) as int),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar),cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int),(cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2)) / cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int)) as PrecoUnitario_Cf, ");
@@ -575,12 +577,12 @@ namespace WEBBI
                         "and NfEntradaCab.CodEmpresa =NfEntradaBoletoItens.CodEmpresa " +
                         "where CAST ( NfEntradaCab.DataLanc as DATE) " +
                         "between ' [DataIni] 'and ' [DataFim] ' and LEN(NfEntradaCab.ChaveNFE)>0 " +
-                        "and NfEntradaCab.Status ='F' and NfEntradaCab.CodEmpresa like (' [CodEmpresa] ') " +
+                        "and NfEntradaCab.Status ='F' and NfEntradaCab.CodEmpresa like ('[CodEmpresa]') " +
                         "group by NfEntradaBoletoItens.CodEmpresa,NfEntradaBoletoItens.ChaveNfe;" +
                         "select CodLinha, Descricao,TotalItem,ValorProd" +
                         "  , (((TotalItem / ValorProd)*100 )-100)*-1 as PercDesc " +
                         "from (" +
-                        "select SUM(NfEntradaItens.TotalItem -((d.Desconto / d.qtd)*NfEntradaItens.quantidade)) as TotalItem ,SUM(NfEntradaItens.ValorProd) as ValorProd,SUM(NfEntradaItens.Quantidade) as Quantidade,ProdLinha.CodLinha,ProdLinha.Descricao " +
+                        "select SUM(NfEntradaItens.TotalItem -((COALESCE(d.Desconto, 0) / COALESCE(d.qtd, 1))*NfEntradaItens.quantidade)) as TotalItem ,SUM(NfEntradaItens.ValorProd) as ValorProd,SUM(NfEntradaItens.Quantidade) as Quantidade,ProdLinha.CodLinha,ProdLinha.Descricao " +
                         "from NfEntradaItens " +
                         "inner join DETNEW..NfEntradaCab on  NfEntradaCab.ChaveNFE = NfEntradaItens.ChaveNFE " +
                         "inner join DETNEW..Produto on Produto.CodProduto = NfEntradaItens.CodProduto " +
@@ -590,11 +592,11 @@ namespace WEBBI
                         " and NfEntradaItens.CodEmpresa = d.CodEmpresa " +
                         "where CAST ( NfEntradaCab.DataLanc as DATE) " +
                         "between ' [DataIni] 'and ' [DataFim] ' and LEN(NfEntradaItens.ChaveNFE)>0 " +
-                        "and NfEntradaCab.Status ='F' and NfEntradaCab.CodEmpresa like (' [CodEmpresa] ') " +
+                        "and NfEntradaCab.Status ='F' and NfEntradaCab.CodEmpresa like ('[CodEmpresa]') " +
                         "group by ProdLinha.CodLinha, ProdLinha.Descricao" +
                         ") as res";
 
-            // The placeholders sit inside quotes padded with spaces (' [DataIni] '), so the
+            // The date placeholders sit inside quotes padded with spaces (' [DataIni] '), so the
             // replaced values keep those spaces around them.
             sql = sql.Replace("[CodEmpresa]", (numloja ?? string.Empty).Replace("'", "''")).Replace("[DataIni]", dataInicio.ToString("dd/MM/yyyy")).Replace("[DataFim]", dataFinal.ToString("dd/MM/yyyy"));
             DataTable dt = DAL.GetDataTable(CommandSql.Select(sql));
