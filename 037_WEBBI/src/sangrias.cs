@@ -49,14 +49,14 @@ namespace WEBBI
             {
                 if (DataIni.Text == null || DataIni.Text == "" || DataIni.Text.IsDate() == false)
                 {
-                    Mensagem.Text = "DATA INICIAL INVALIDA: " + DataIni.Text;
+                    Mensagem.Text = "DATA INICIAL INVALIDA: " + Server.HtmlEncode(DataIni.Text);
                     Mensagem.Visible = true;
                     DataIni.Focus();
                     return;
                 }
                 if (numLoja.Text ==null || numLoja.Text== "" || !numLoja.Text.IsNumeric())
                 {
-                    Mensagem.Text = "LOJA INVALIDA: " + numLoja.Text;
+                    Mensagem.Text = "LOJA INVALIDA: " + Server.HtmlEncode(numLoja.Text);
                     Mensagem.Visible = true;
                     numLoja.Focus();
                     return;
