@@ -85,7 +85,6 @@ namespace WebConvenio.Adm
             try
             {
                 cmbUf.SelectedValue = _conveniados.BPessoa.UF;
-                if(cmbUf.SelectedValue !="GO")
                 { 
                 cmbCidade.DataSource = HttpContextHelper.DAL.Cidades.ListarCidades(cmbUf.Text);
                 cmbCidade.DataBind();
@@ -191,7 +190,7 @@ namespace WebConvenio.Adm
 
         protected void BtnExcluir_Click(object sender, EventArgs e)
         {
-            if (Convert.ToInt32(txtCodigo.Text) <= 0) return;
+            if (string.IsNullOrEmpty(txtCodigo.Text) || Convert.ToInt32(txtCodigo.Text) <= 0) return;
             Comunicacao comunicacao = HttpContextHelper.Comunicacao;
             HttpContextHelper.DAL.Conveniados.Excluir(Convert.ToInt32(txtCodigo.Text));       
             Limpar();

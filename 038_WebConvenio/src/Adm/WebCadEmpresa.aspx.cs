@@ -127,9 +127,8 @@ namespace WebConvenio.Adm
             try
             {
                 cmbUf.SelectedValue = Emp.BPessoa.UF;
-                // Page_Load already binds the GO cities. Any other state must rebind the city list
-                // before the city code can be selected from it.
-                if (cmbUf.SelectedValue != "GO")
+                // The city list is rebound for the loaded state before the city code can be
+                // selected from it; the list on screen may be another state's.
                 {
                     cmbCidade.DataSource = HttpContextHelper.DAL.Cidades.ListarCidades(cmbUf.Text);
                     cmbCidade.DataBind();
@@ -271,6 +270,7 @@ namespace WebConvenio.Adm
 
         protected void BtnExcluir_Click(object sender, EventArgs e)
         {
+            if (string.IsNullOrEmpty(txtCodPessoa.Text)) return;
             CarregarEstrutura();
             // Delete runs only for a record that has a person code, and it passes that code, not
             // CodConvenio.
