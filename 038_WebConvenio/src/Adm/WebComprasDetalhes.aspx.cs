@@ -79,12 +79,14 @@ namespace WebConvenio.Adm
                         node2 = new TreeNode(Convert.ToString(ole2.GetValue(0)) + "  " + Convert.ToString(ole2.GetValue(1)) + "  " + Convert.ToString(ole2.GetValue(2)) + "  " + Convert.ToString(ole2.GetValue(3)));
                         node.ChildNodes.Add(node2);
                     }
+                    ole2.Close();
 
                     treeView1.Nodes.Add(node);
 
                 }
 
             }
+            ole.Close();
         }
 
 
@@ -121,10 +123,13 @@ namespace WebConvenio.Adm
                             node3 = new TreeNode(Convert.ToString(ole2.GetValue(0)) + "  " + Convert.ToString(ole2.GetValue(1)) + "  " + Convert.ToString(ole2.GetValue(2)) + "  " + Convert.ToString(ole2.GetValue(3)));
                             node2.ChildNodes.Add(node3);
                         }
+                        ole2.Close();
                     }
                 }
+                ole.Close();
                 treeView1.Nodes.Add(node);
             }
+            ole3.Close();
         }
 
 
