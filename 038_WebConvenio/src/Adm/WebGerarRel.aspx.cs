@@ -26,8 +26,8 @@ namespace WebConvenio.Adm
         {
             if (IsPostBack)
                 return;
-            // Start each fresh visit with an empty table so ASPxGridView1_Load can read its
-            // Rows.Count without a null check.
+            // Start each fresh visit with an empty table so ASPxGridView1_Load finds a stored
+            // table to read Rows.Count from.
             Session["DT"] = new DataTable();
             CarregarEmpresa();
             CarregarFuncionarios();
@@ -239,7 +239,7 @@ namespace WebConvenio.Adm
         {
             // Rebind from session only once a list has been stored, so an empty table leaves the
             // grid's current binding as it is.
-            if (((DataTable)Session["DT"]).Rows.Count <= 0)
+            if (!(Session["DT"] is DataTable) || ((DataTable)Session["DT"]).Rows.Count <= 0)
                 return;
             ASPxGridView1.DataSource = Session["DT"];
             ASPxGridView1.DataBind();
