@@ -47,9 +47,9 @@ namespace WebConvenio.Adm
             try
             {
                 // A closing day that doesn't exist in the target month, such as 31 in a 30-day
-                // month, throws here, and the fallback is today's date. That fallback then drives
-                // both the listing and the closing date.
-                dt = new DateTime(Ano, Mes, Fecha);
+                // month, is moved to that month's last day. Any other invalid day falls back to
+                // today's date, which then drives both the listing and the closing date.
+                dt = new DateTime(Ano, Mes, Math.Min(Fecha, DateTime.DaysInMonth(Ano, Mes)));
             } catch {
                 dt = DateTime.Now;
             }
