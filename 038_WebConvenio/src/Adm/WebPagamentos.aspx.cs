@@ -115,11 +115,11 @@ namespace WebConvenio.Adm
 
         protected void LinkButton1_Click(object sender, EventArgs e)
         {
-            if (!validador())
+            if (!validador() || string.IsNullOrEmpty(txtNumero.Text.Trim()))
                 return;
 
-            // Runs only after validation; the invoice number comes from the selected row, so an
-            // empty number here throws on conversion.
+            // Runs only after validation; the invoice number comes from the selected row, and an
+            // empty number is rejected above.
             Classes.HttpContextHelper.DAL.FaturasConvenio.BaixarFatura(Convert.ToInt32(txtNumero.Text), Convert.ToDouble(txtPago.Text));
 
             Limpar();
@@ -274,6 +274,8 @@ namespace WebConvenio.Adm
 
         protected void LinkButton6_Click(object sender, EventArgs e)
         {
+            if (string.IsNullOrEmpty(txtNumero.Text.Trim()))
+                return;
             Classes.HttpContextHelper.DAL.FaturasConvenio.CancelarFatura(Convert.ToInt32(txtNumero.Text));
         }
 
@@ -329,6 +331,8 @@ namespace WebConvenio.Adm
 
         protected void LinkButton7_Click(object sender, System.EventArgs e)
         {
+            if (string.IsNullOrEmpty(txtNumero.Text.Trim()))
+                return;
             GridView1.DataSource = Classes.HttpContextHelper.DAL.FaturasConvenio.BuscaFatCliente(Convert.ToInt32(txtcodEmp.Text), Convert.ToInt32(txtNumero.Text));
             GridView1.DataBind();
         }
