@@ -90,7 +90,7 @@ namespace WebConvenio.Tests
         public void TheLookupAndReportWindowsNeedWhatTheCallingPageLeaves()
         {
             Assert.Contains("SyntaxErrorException", site.Http.GetAsync(Site.Url + "Loja/Consultas.aspx").Result.Content.ReadAsStringAsync().Result);
-            Assert.Contains("NullReferenceException", site.Http.GetAsync(Site.Url + "Adm/WebRelatorio.aspx").Result.Content.ReadAsStringAsync().Result);
+            Assert.Contains("id=\"CrystalReportViewer1\"", site.Http.GetAsync(Site.Url + "Adm/WebRelatorio.aspx").Result.Content.ReadAsStringAsync().Result);
         }
 
         [Fact]

@@ -19,6 +19,9 @@ namespace WebConvenio.Adm
                 return;
 
             // Takes the report that WebPagamentos stored just before opening this window.
+            if (Classes.HttpContextHelper.Comunicacao.dtr == null)
+                return;
+
             Rpt = (ReportDocument)Classes.HttpContextHelper.Comunicacao.dtr;
             ExportarPdf();
         }
@@ -41,6 +44,8 @@ namespace WebConvenio.Adm
             Rpt.Close();
             Rpt.Dispose();
             com.dtr = null;
+
+            Response.End();
 
         }
 
