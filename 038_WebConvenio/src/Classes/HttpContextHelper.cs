@@ -13,11 +13,10 @@ namespace WebConvenio.Classes
         {
             get
             {
-                if (HttpContext.Current.Cache.Get(ID_COMUNICACAO) == null)
-                    HttpContext.Current.Cache.Insert(ID_COMUNICACAO, new Comunicacao(), null, Cache.NoAbsoluteExpiration,
-                        Cache.NoSlidingExpiration);
+                if (HttpContext.Current.Session[ID_COMUNICACAO] == null)
+                    HttpContext.Current.Session[ID_COMUNICACAO] = new Comunicacao();
 
-                return (Comunicacao) HttpContext.Current.Cache[ID_COMUNICACAO];
+                return (Comunicacao) HttpContext.Current.Session[ID_COMUNICACAO];
             }
         }
 
@@ -35,8 +34,8 @@ namespace WebConvenio.Classes
 
         public static void FinishComunicacao()
         {
-            if (HttpContext.Current.Cache.Get(ID_COMUNICACAO) != null)
-                HttpContext.Current.Cache.Remove(ID_COMUNICACAO);
+            if (HttpContext.Current.Session[ID_COMUNICACAO] != null)
+                HttpContext.Current.Session.Remove(ID_COMUNICACAO);
         }
 
         public static void FinishDAL()
