@@ -125,7 +125,7 @@ namespace WebConvenio.Loja {
             Comunicacao sistema = HttpContextHelper.Comunicacao;
             sistema.ReadConsulta = HttpContextHelper.DAL.Conveniados.ListarConsulta();
             _dataView = new DataView(sistema.ReadConsulta);
-            _dataView.RowFilter = "Nome LIKE '" + TextBox1.Text.Replace("'", "''") + "'";
+            _dataView.RowFilter = "Nome LIKE '" + TextBox1.Text.Replace("'", "''") + "%'";
             GridView1.DataSource = _dataView;
             GridView1.DataBind();
 
