@@ -96,6 +96,8 @@ namespace WebConvenio.Loja
 
         protected void LinkButton2_Click(object sender, EventArgs e)
         {
+            if (string.IsNullOrEmpty(txtCodConv.Text))
+                return;
             double Valorpag = 0;
             if (string.IsNullOrEmpty(txtValPag.Text))
             {
