@@ -63,9 +63,11 @@ namespace WebConvenio.Loja {
                         TreeNode NewNode2 = new TreeNode(Convert.ToString(ole2.GetValue(0)) + "  " + Convert.ToString(ole2.GetValue(1)) + "  " + Convert.ToString(ole2.GetValue(2)) + "  " + Convert.ToString(ole2.GetValue(3)));
                         NewNode1.ChildNodes.Add(NewNode2);
                     }
+                    ole2.Close();
                     this.treeView1.Nodes.Add(NewNode1);
                 }
             }
+            ole.Close();
         }
 
         private void CarregarTreeEmpresa()
@@ -77,8 +79,8 @@ namespace WebConvenio.Loja {
                 i++;
                 // Node value is a running counter starting at 1, not the member code.
                 TreeNode NewNode1 = new TreeNode(Convert.ToString(ole3.GetValue(0)) + "  " + Convert.ToString(ole3.GetValue(1))  + "  " + Convert.ToString(ole3.GetValue(2)), Convert.ToString(i));
-                // Called with the company code for both arguments, the same for every member row.
-                ole = WebConvenio.Classes.HttpContextHelper.DAL.ComprasConvenio.BuscaAutorizacoesAbertasPorConveniadoAntesDoFechamento(CodigoConve, CodigoConve);
+                // Called with the member code of the row and the company code as the agreement.
+                ole = WebConvenio.Classes.HttpContextHelper.DAL.ComprasConvenio.BuscaAutorizacoesAbertasPorConveniadoAntesDoFechamento(Convert.ToInt32(ole3.GetValue(0)), CodigoConve);
                 while (ole.Read())
                 {
                     // autorizacao is not reset between members, so an authorization already shown
@@ -91,7 +93,7 @@ namespace WebConvenio.Loja {
                         this.autorizacao = Convert.ToInt64(ole.GetValue(0));
                         TreeNode NewNode2 = new TreeNode(Convert.ToString(ole.GetValue(1)) + "  " + Convert.ToString(ole.GetValue(2)) + "   " + Convert.ToString(ole.GetValue(3)), this.autorizacao.ToString());
                         NewNode1.ChildNodes.Add(NewNode2);
-                        ole2 = WebConvenio.Classes.HttpContextHelper.DAL.ComprasConvenio.BuscaProdutosPorAutorizacao(CodigoConve, this.autorizacao);
+                        ole2 = WebConvenio.Classes.HttpContextHelper.DAL.ComprasConvenio.BuscaProdutosPorAutorizacao(Convert.ToInt32(ole3.GetValue(0)), this.autorizacao);
                         while (ole2.Read())
                         {
                             TreeNode NewNode3 = new TreeNode(Convert.ToString(ole2.GetValue(0)) + "  " + Convert.ToString(ole2.GetValue(1)) + "  " + Convert.ToString(ole2.GetValue(2)) + "  " + Convert.ToString(ole2.GetValue(3)));
@@ -99,10 +101,13 @@ namespace WebConvenio.Loja {
 
 
                         }
+                        ole2.Close();
                     }
                 }
+                ole.Close();
                 this.treeView1.Nodes.Add(NewNode1);
             }
+            ole3.Close();
         }
     }
 }
