@@ -49,6 +49,7 @@ namespace WebConvenio.Telas
 
         protected void BtnGravar_Click(object sender, EventArgs e)
         {
+            if (!validador()) { return; }
             HttpContextHelper.DAL.Usuario.CadastraUsr(txtUsr.Text, Criptografar(txtSenha.Text),"A");
             Limpar();
         }
