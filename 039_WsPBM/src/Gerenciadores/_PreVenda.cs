@@ -30,6 +30,8 @@ namespace WsPBM.Gerenciadores
         /// seeded from the database only once.
         /// </summary>
         private static long NumTransacao;
+        private static readonly object TravaNumero = new object();
+        private static readonly object TravaTransacao = new object();
         private readonly _Persistencia _persistencia;
         /// <summary>
         /// Per-instance cache of pre-sales saved through this object; it is not reloaded from the
@@ -124,7 +126,7 @@ namespace WsPBM.Gerenciadores
                 Aut.DataReceita = Convert.ToDateTime(DadosPV.GetValue(16));
             Aut.Receita = Convert.ToString(DadosPV.GetValue(17));
             Aut.Gerente = Convert.ToString(DadosPV.GetValue(18));
-            Aut.NumChave = Convert.ToString(DadosPV.GetValue(19) as DBNull)??"";
+            Aut.NumChave = Convert.ToString(DadosPV.GetValue(19))??"";
             // Only the first price lookup's row count is checked: the product list is read after
             // the header fields, so a pre-sale with a header and no products yields an empty list,
             // not a missing one.
@@ -364,6 +366,8 @@ namespace WsPBM.Gerenciadores
             // The next number comes from MAX+1 on the first call only, then from an in-memory
             // static increment; other processes writing the same table are not seen after that.
             // The query has no CodEmpresa filter, so numbers are drawn across all companies.
+            lock (TravaNumero)
+            {
             if (Statica.NumProxVenda == 0)
             {
                 Statica.NumProxVenda =
@@ -375,11 +379,14 @@ namespace WsPBM.Gerenciadores
                 Statica.NumProxVenda++;
             }
             return Statica.NumProxVenda;
+            }
         }
         public long GetProxNSU()
         {
             // Seeded once from the highest stored NumInter, then incremented in memory, so the
             // first value is MAX+1, e.g. 41 when the highest is 40.
+            lock (TravaTransacao)
+            {
             if (NumTransacao == 0)
             {
                 NumTransacao =
@@ -389,6 +396,7 @@ namespace WsPBM.Gerenciadores
 
             NumTransacao++;
             return NumTransacao;
+            }
 
         }
         public List<Autorizacao> PesquisaPreVendas()
@@ -425,7 +433,7 @@ namespace WsPBM.Gerenciadores
                 LEFT JOIN PreVendaPBM on PreVendaPBM.NumPrevenda = Prevenda.NumPrevenda and PreVendaPBM.CodEmpresa = PreVenda.CodEmpresa  
                 LEFT JOIN PreVendaCupom on PreVendaCupom.NumPrevenda = Prevenda.NumPrevenda and PreVendaCupom.CodEmpresa = PreVenda.CodEmpresa  
                 LEFT JOIN PreVendaReceita on PreVendaReceita.NumPrevenda = Prevenda.NumPrevenda and PreVendaReceita.CodEmpresa = PreVenda.CodEmpresa  
-                WHERE Prevenda.CodEmpresa = {Statica.CodEmpresa}  AND Prevenda.Data between '{DataIni:dd/MM/yyyy 00:00:00}' AND '{DataF:dd/MM/yyyy 23:59:59}' {(!string.IsNullOrEmpty(Status) ? " and Status in(" + ListaStatus(Status) + ")" : "")}");
+                WHERE Prevenda.CodEmpresa = {Statica.CodEmpresa}  AND Prevenda.Data between '{DataIni:yyyyMMdd} 00:00:00' AND '{DataF:yyyyMMdd} 23:59:59' {(!string.IsNullOrEmpty(Status) ? " and Status in(" + ListaStatus(Status) + ")" : "")}");
             while (DadosPV.Read())
             {
                 var Aut = new Autorizacao();
