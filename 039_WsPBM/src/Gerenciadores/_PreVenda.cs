@@ -100,6 +100,8 @@ namespace WsPBM.Gerenciadores
                     LEFT JOIN PreVendaReceita on PreVendaReceita.NumPrevenda = Prevenda.NumPrevenda and PreVendaReceita.CodEmpresa = PreVenda.CodEmpresa 
                     WHERE Prevenda.CodEmpresa = {Statica.CodEmpresa}  AND Prevenda.NumPrevenda = {numero}");
 
+            using (DadosPV)
+            {
             // With no matching row the caller gets a blank Autorizacao whose Numero is 0, not
             // null.
             if (!DadosPV.HasRows)
@@ -138,6 +140,7 @@ namespace WsPBM.Gerenciadores
             // saved without a programme has no PreVendaIAdicio row, so the LEFT JOIN yields NULL
             // there.
             Aut.NumTrans = !DadosPV.IsDBNull(20) ? Convert.ToInt32(DadosPV.GetValue(20)) : 0;
+            }
             Aut.Entrega = entrega;
             Aut.Devolucao = devolucao;
             Aut.Fechamento = fechamentos;
@@ -162,6 +165,8 @@ namespace WsPBM.Gerenciadores
                 _persistencia.ExeculteReader(
                     $@"SELECT [NumPrevenda],[CodLoja], [Contato], [Telefone], [Endereco], [Bairro], [Cidade], [CodFormPagamento], [TaxaEntrega], [TrocoPara], [Trocado]  FROM DETNEW..[DadosEntrega] WHERE NumPrevenda = {prevenda} AND CodLoja = {loja}");
             var entrega = new DadosEntrega();
+            using (reader)
+            {
             // With no row an empty DadosEntrega is returned, not null; column types are read with
             // typed getters, so a NULL in any column throws and BuscarPreVenda then drops the
             // whole record.
@@ -179,6 +184,7 @@ namespace WsPBM.Gerenciadores
             entrega.TrocoP = reader.GetDecimal(9);
             entrega.Trocado = reader.GetBoolean(10);
             return entrega;
+            }
 
         }
         public DadosDevolucao GetDevolucao(long prevenda, int loja)
@@ -187,6 +193,8 @@ namespace WsPBM.Gerenciadores
                 _persistencia.ExeculteReader(
                     $@"SELECT [NumPreVenda] ,[CodEmpresa] ,[IsDevolucao] ,[CodVendedor] ,[Valor] FROM DETNEW..[DadosDevolucao] WHERE NumPreVenda = {prevenda} and CodEmpresa = {loja};");
             var devolucao = new DadosDevolucao();
+            using (reader)
+            {
             if (!reader.HasRows) return devolucao;
             reader.Read();
             devolucao.NumPrevenda = reader.GetInt64(0);
@@ -195,6 +203,7 @@ namespace WsPBM.Gerenciadores
             devolucao.CodVendedor = reader.GetInt32(3);
             devolucao.Valor = reader.GetDecimal(4);
             return devolucao;
+            }
 
         }
         public List<DadosFechamento> GetFechamentos(long prevenda, int loja)
@@ -202,6 +211,8 @@ namespace WsPBM.Gerenciadores
             var reader =
                 _persistencia.ExeculteReader($@"SELECT [NumPrevenda] ,[CodLoja] ,[CodFormaPagto] ,[Descricao] ,[Valor] FROM DETNEW..[DadosFechamento] WHERE NumPrevenda = {prevenda} and CodLoja = {loja};");
             var fechamentos = new List<DadosFechamento>();
+            using (reader)
+            {
             // Several closings can exist for one pre-sale, one per payment form.
             if (!reader.HasRows) return fechamentos;
             while (reader.Read())
@@ -217,6 +228,7 @@ namespace WsPBM.Gerenciadores
             }
 
             return fechamentos;
+            }
 
         }
 
@@ -498,6 +510,7 @@ namespace WsPBM.Gerenciadores
                     Aut.Convenio = PBM._Geral.BuscaConvenio(Aut.CodPBM, Aut.CodConvenio);
                 Autss.Add(Aut);
             }
+            DadosPV.Close();
             // The trailing comma is dropped; with no rows "0" is used so the IN list is never
             // empty.
             if (_num.ToString().Length > 0)

@@ -55,6 +55,8 @@ namespace WsPBM.Gerenciadores
                 left join DETNEW..ProdCodBarra  on ProdCodBarra.CodProduto = Produto.CodProduto
                 left join DETNEW..prodfpopular  on prodfpopular.codproduto = Produto.CodProduto");
 
+            try
+            {
             while (dr1.Read())
             {
                 pr= new PBM.ProdAutorizacao();
@@ -70,6 +72,11 @@ namespace WsPBM.Gerenciadores
 
                 Prods.Add(pr);
 
+            }
+            }
+            finally
+            {
+                dr1.Close();
             }
 
             Produtos = Prods;
@@ -92,6 +99,8 @@ namespace WsPBM.Gerenciadores
                 left join DETNEW..ProdPreco  on ProdPreco.CodProduto = Produto.CodProduto  and PrevendaProd.CodEmpresa  = {Statica.CodEmpresa}
                 LEFT JOIN DETNEW..ProdFPopular On ProdFPopular.codproduto = Produto.CodProduto Where PrevendaProd.CodEmpresa = {Statica.CodEmpresa}  AND PreVendaProd.NumPrevenda in ({numeros})  Order BY PreVendaProd.NumPrevenda");
 
+            try
+            {
             while (dr1.Read())
             {
 
@@ -119,6 +128,11 @@ namespace WsPBM.Gerenciadores
                 Prods.Add(pr);
 
             }
+            }
+            finally
+            {
+                dr1.Close();
+            }
 
             return Prods;
 
@@ -137,6 +151,8 @@ namespace WsPBM.Gerenciadores
                     left join DETNEW..ProdPreco  on ProdPreco.CodProduto = Produto.CodProduto  and PrevendaProd.CodEmpresa  = {Statica.CodEmpresa}
                     LEFT JOIN DETNEW..ProdFPopular On ProdFPopular.codproduto = Produto.CodProduto Where PrevendaProd.CodEmpresa = {Statica.CodEmpresa}  AND PreVendaProd.NumPrevenda = {NumeroPv}  Order BY DescricaoProduto");
 
+            try
+            {
             while (dr1.Read())
             {
 
@@ -160,6 +176,11 @@ namespace WsPBM.Gerenciadores
 
                 Prods.Add(pr);
 
+            }
+            }
+            finally
+            {
+                dr1.Close();
             }
 
             return Prods;
