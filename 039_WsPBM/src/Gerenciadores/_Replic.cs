@@ -51,7 +51,7 @@ namespace WsPBM.Gerenciadores
                 {
                     string GUID = Guid.NewGuid().ToString();
                     int INDX = Convert.ToInt32(_persistencia.ExeculteScalar("SELECT COALESCE(MAX(INDX),0)+1 FROM Historico..COMANDOS WHERE LOJA=" + ArquivoConexao.Conexao[x].Loja.ToString()));
-                    SB.Append(",(" + ArquivoConexao.Conexao[x].Loja.ToString() + "," + INDX.ToString() + ",'" + SQL + "','" + GUID + "')");
+                    SB.Append(",(" + ArquivoConexao.Conexao[x].Loja.ToString() + "," + INDX.ToString() + ",'" + SQL.Replace("'", "''") + "','" + GUID + "')");
 
                 }
 
@@ -68,7 +68,7 @@ namespace WsPBM.Gerenciadores
 
                     string GUID = Guid.NewGuid().ToString();
                     int INDX = Convert.ToInt32(_persistencia.ExeculteScalar("SELECT COALESCE(MAX(INDX),0)+1 FROM Historico..COMANDOS WHERE LOJA=" + (-1).ToString()));
-                    _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + (-1).ToString() + "," + INDX.ToString() + ",'" + SQL + "','" + GUID + "')");
+                    _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + (-1).ToString() + "," + INDX.ToString() + ",'" + SQL.Replace("'", "''") + "','" + GUID + "')");
 
                 }
             }
@@ -77,7 +77,7 @@ namespace WsPBM.Gerenciadores
 
                 string GUID = Guid.NewGuid().ToString();
                 int INDX = Convert.ToInt32(_persistencia.ExeculteScalar("SELECT COALESCE(MAX(INDX),0)+1 FROM Historico..COMANDOS WHERE LOJA=" + Loja.ToString()));
-                _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + Loja.ToString() + "," + INDX.ToString() + ",'" + SQL + "','" + GUID + "')");
+                _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + Loja.ToString() + "," + INDX.ToString() + ",'" + SQL.Replace("'", "''") + "','" + GUID + "')");
 
 
             }
@@ -99,7 +99,7 @@ namespace WsPBM.Gerenciadores
 
 
 
-                    _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + conn.Loja.ToString() + "," + INDX.ToString() + ",'" + SQL + "','" + GUID + "')");
+                    _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + conn.Loja.ToString() + "," + INDX.ToString() + ",'" + SQL.Replace("'", "''") + "','" + GUID + "')");
 
                 }
             }
@@ -116,7 +116,7 @@ namespace WsPBM.Gerenciadores
 
 
 
-                        _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + conn.Loja.ToString() + "," + INDX.ToString() + ",'" + SQL + "','" + GUID + "')");
+                        _persistencia.ExeculteNoQuerySR("INSERT INTO Historico..COMANDOS(loja,indx,comando,guid) values(" + conn.Loja.ToString() + "," + INDX.ToString() + ",'" + SQL.Replace("'", "''") + "','" + GUID + "')");
                     }
                 }
             }
