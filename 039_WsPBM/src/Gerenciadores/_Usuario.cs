@@ -42,6 +42,7 @@ namespace WsPBM.Gerenciadores
                 Usrs.Add(Convert.ToString(dr1.GetValue(0)));
 
             }
+            dr1.Close();
 
             return Usrs;
 
