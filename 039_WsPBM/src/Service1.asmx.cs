@@ -211,6 +211,7 @@ namespace WsPBM
         [WebMethod]
         public string ConnectionString()
         {
+            if (!Context.Request.IsLocal) return string.Empty;
             return Statica._Per.strconexao;
         }
 
