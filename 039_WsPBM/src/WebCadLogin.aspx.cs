@@ -38,7 +38,8 @@ namespace WsPBM
         
         protected void TolGravar_Click(object sender, ImageClickEventArgs e)
         {
-            _usuario.GravaUsr(txtUsr.Text, Criptografar(txtSenha.Text));
+            string senhaGravada = Convert.ToString(ViewState["UsrGravado"]) == txtUsr.Text ? ViewState["SenhaGravada"] as string : null;
+            _usuario.GravaUsr(txtUsr.Text, senhaGravada != null && txtSenha.Text == senhaGravada ? senhaGravada : Criptografar(txtSenha.Text));
             Limpar();
         }
 
@@ -67,6 +68,8 @@ namespace WsPBM
         {
             txtUsr.Text = "";
             txtSenha.Text = "";
+            ViewState.Remove("UsrGravado");
+            ViewState.Remove("SenhaGravada");
         }
 
         protected void Timer1_Tick(object sender, EventArgs e)
@@ -78,6 +81,8 @@ namespace WsPBM
                 _usuario.BuscaUsr(Convert.ToString(((Comunicacao)Session["Comunicacao"]).RetornoConsulta), out senha);
                 txtUsr.Text = Convert.ToString(((Comunicacao)Session["Comunicacao"]).RetornoConsulta);
                 txtSenha.Text = senha;
+                ViewState["UsrGravado"] = txtUsr.Text;
+                ViewState["SenhaGravada"] = senha;
                 ((Comunicacao)Session["Comunicacao"]).RetornoConsulta = null;
             }
         }
