@@ -91,7 +91,13 @@ namespace WsPBM
             {
                 ((Autorizacao)Session["AutorTemp"]).Produtos = (List<ProdAutorizacao>)Session["Prods"];
                 ((Autorizacao)Session["AutorTemp"]).NSU = txtNsu.Text;
-                ((Autorizacao)Session["AutorTemp"]).NumCupom = Convert.ToInt32(txtNumCupom.Text);
+                int numCupom;
+                if (!int.TryParse(txtNumCupom.Text, out numCupom))
+                {
+                    Label5.Text = "Informe o número do cupom";
+                    return;
+                }
+                ((Autorizacao)Session["AutorTemp"]).NumCupom = numCupom;
             }
 
             Autorizacao aut = (Autorizacao)Session["AutorTemp"];
