@@ -24,6 +24,8 @@ namespace WsPBM
         protected void TolGravar_Click(object sender, System.Web.UI.ImageClickEventArgs e)
         {
             ProdAutorizacao prod = (ProdAutorizacao)Session["ProdFp"];
+            if (prod == null)
+                return;
             prod.UN = txtUn.Text;
             prod.QuantEmb = Convert.ToInt32( txtQtdA.Text);
             prod.PrecoFP = Convert.ToDecimal( txtPreco.Text );
@@ -46,6 +48,8 @@ namespace WsPBM
         protected void TolExcluir_Click(object sender, System.Web.UI.ImageClickEventArgs e)
         {
             ProdAutorizacao prod = (ProdAutorizacao)Session["ProdFp"];
+            if (prod == null)
+                return;
 
             _Produtos Prod = new _Produtos();
             Prod.DeletaProdFp(prod);
