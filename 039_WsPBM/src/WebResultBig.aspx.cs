@@ -8,7 +8,7 @@ namespace WsPBM
         {
                 string v_NumCartao = Request.QueryString["NumCartao"];
                 Response.Clear();
-                Response.Write(v_NumCartao);
+                Response.Write(Server.HtmlEncode(v_NumCartao));
         }
 
     }
