@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Data.Common;
 using System.Security.Cryptography;
 using System.Text;
 using System.Web.Services;
@@ -213,7 +214,11 @@ namespace WsPBM.Ws
         public string ConnectionString()
         {
             _Persistencia persis = new _Persistencia();
-            return persis.strconexao;
+            DbConnectionStringBuilder builder = new DbConnectionStringBuilder();
+            builder.ConnectionString = persis.strconexao;
+            foreach (string chave in new[] { "Password", "Pwd", "User ID", "UID", "User" })
+                builder.Remove(chave);
+            return builder.ConnectionString;
         }
 
 		private PBM.Gerenciadores.PBM GetAutorizador(int Convenio)
