@@ -159,7 +159,7 @@ namespace SolroRel.Laximo.Client
 
 		public string GetCacheKey()
 		{
-			return $"lxreq:{Method}|{Vin}|{VinOrFrame}|{VehicleId}|{CategoryId}|{QuickGroupId}|{UnitId}";
+			return $"lxreq:{Method}|{Vin}|{VinOrFrame}|{VehicleId}|{CategoryId}|{QuickGroupId}|{UnitId}|{Frame}|{FrameNo}|{Catalog}|{Ssd}";
 		}
 
 		public byte[] SerializeToByteArray()
