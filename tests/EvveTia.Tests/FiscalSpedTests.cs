@@ -77,6 +77,15 @@ namespace EvveTia.Tests
         }
 
         [Fact]
+        public void SpedFiscal_E210_SalesRetentionAboveThePurchaseCredit_IsOwedAndNoCreditIsCarried()
+        {
+            var registro = new Fiscal.SpedRegE200eE210 { UF = "SP", ValorSubstTrib = 10m, ValorRetSubstTrib = 25m };
+
+            Assert.Equal("|E210|0|0,00|0,00|0,00|10,00|0,00|25,00|0,00|0,00|0,00|0,00|15,00|0,00|0,00|",
+                new Fiscal.BlocoEGerarTxt().GerarRegE210(registro).ToString());
+        }
+
+        [Fact]
         public void SpedContribuicoes_WritesOpeningEstablishmentInvoiceClosingAndOtherOperationRecords()
         {
             var b0 = new Contrib.Bloco0GerarTxt();
