@@ -54,6 +54,16 @@ namespace AlreLor.Base.Tests
         }
 
         [Fact]
+        public void Delimited_TypedColumnRenamedWithoutSuffixKeepsItsType()
+        {
+            var ve = new DelimitedFieldsValueExtractor(new DelimitedFieldsValueExtractor.Options(), "Name,Count__INT", "en-US", "(Count) as Total");
+            ve.Init();
+            ve.SetObject("a,42");
+            Assert.Equal("Total", ve.GetFieldCaption(1));
+            Assert.Equal(42L, ve.GetValue(1));
+        }
+
+        [Fact]
         public void W3C_TypesKnownFieldsAndReadsDashAsNull()
         {
             var ve = new LogW3CValueExtractor(new DelimitedFieldsValueExtractor.Options { DelimiterCharacter = "space" }, "date time s-port cs-uri-query", "en-US");
