@@ -28,6 +28,18 @@ namespace AlreLor.Base.Tests
         }
 
         [Fact]
+        public void PlainPatternWorksWhenPatternDirectoryIsMissing()
+        {
+            GrokAliasesCollection.DefaultGrokPatternsDirectory = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
+            GrokAliasesCollection.Reset();
+
+            var ve = new RegExValueExtractor(new GrokRegExConfiguration { RegExPattern = @"^(?<Level>\w+)\s" });
+            ve.Init();
+            ve.SetObject("ERROR rest");
+            Assert.Equal("ERROR", ve.GetValue(ve.GetFieldIndex("Level")));
+        }
+
+        [Fact]
         public void CircularAliasesAreRejected()
         {
             var resolver = new GrokAliasResolver(new[]
