@@ -26,6 +26,34 @@ namespace AlreLor.Base.Tests
             Assert.Equal("Name=a_b; When=2024-01-02; Child.X=3", GenericObjectSerializer.DumpObjectToParsableString(o));
         }
 
+        public class Tagged
+        {
+            public string[] Tags { get; set; }
+            public string Name { get; set; }
+        }
+
+        [Fact]
+        public void DumpObject_SeparatesElementsOfLeadingArray()
+        {
+            var o = new Tagged { Tags = new[] { "a", "b" }, Name = "n" };
+            Assert.Equal("Tags[1]=a; Tags[2]=b; Name=n", GenericObjectSerializer.DumpObjectToParsableString(o));
+        }
+
+        public class Node
+        {
+            public string Name { get; set; }
+            public Node Parent { get; set; }
+            public Node Child { get; set; }
+        }
+
+        [Fact]
+        public void DumpObject_SkipsBackReferenceToParent()
+        {
+            var parent = new Node { Name = "p" };
+            parent.Child = new Node { Name = "c", Parent = parent };
+            Assert.Equal("Name=p; Child.Name=c", GenericObjectSerializer.DumpObjectToParsableString(parent));
+        }
+
         [Fact]
         public void StreamFactory_ReadsGzipCompressedFile()
         {
