@@ -57,6 +57,23 @@ namespace AlreLorUniversalLogParserCommon.Tests
         }
 
         [Fact]
+        public void InputFormatIsFoundUnderATurkishCulture()
+        {
+            var log = WriteFile("app.log", "started\nstopped\n");
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("tr-TR");
+            try
+            {
+                Scalar($"CREATE VIRTUAL TABLE t USING ParsingModule('{log}', '-i:TextLine')");
+                Assert.Equal(2L, Scalar("SELECT COUNT(*) FROM t"));
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+            }
+        }
+
+        [Fact]
         public void TsvFileIsSplitOnTabs()
         {
             var tsv = WriteFile("a.tsv", "Name\tCount\nx\t2\ny\t5\n");
@@ -70,6 +87,18 @@ namespace AlreLorUniversalLogParserCommon.Tests
             Assert.Equal("b|a,b|b,c", Scalar("SELECT EXTRACT_TOKEN('a,b,c', 1) || '|' || EXTRACT_PREFIX('a,b,c', 1, ',') || '|' || EXTRACT_SUFFIX('a,b,c', 1, ',')"));
             Assert.Equal("c", Scalar("SELECT EXTRACT_TOKEN('a,b,c', -1, ',')"));
             Assert.Equal(DBNull.Value, Scalar("SELECT EXTRACT_TOKEN('a,b,c', 5, ',')"));
+        }
+
+        [Fact]
+        public void SuffixTakesTheDefaultSeparator()
+        {
+            Assert.Equal("b,c", Scalar("SELECT EXTRACT_SUFFIX('a,b,c', 1)"));
+        }
+
+        [Fact]
+        public void TokenFunctionsTakeTheDefaultSeparatorForNull()
+        {
+            Assert.Equal("a,b|b,c|b", Scalar("SELECT EXTRACT_PREFIX('a,b,c', 1, NULL) || '|' || EXTRACT_SUFFIX('a,b,c', 1, NULL) || '|' || EXTRACT_TOKEN('a,b,c', 1, NULL)"));
         }
 
         [Fact]
@@ -96,6 +125,13 @@ namespace AlreLorUniversalLogParserCommon.Tests
             Assert.Equal(1L, Convert.ToInt64(Scalar("SELECT GROK('status 404', 'status\\s%{NUMBER:code}')")));
             Assert.Equal(2L, Convert.ToInt64(Scalar("SELECT Rx_Matches_Count('a1b22', '[0-9]+')")));
             Assert.Equal("a#b#", Scalar("SELECT Rx_Replace('a1b22', '[0-9]+', '#')"));
+        }
+
+        [Fact]
+        public void RegexFunctionsGiveNullForNullArguments()
+        {
+            Assert.Equal(DBNull.Value, Scalar("SELECT GROK('status 404', NULL)"));
+            Assert.Equal(DBNull.Value, Scalar("SELECT Rx_Replace('a1b22', NULL, '#')"));
         }
 
         [Fact]
