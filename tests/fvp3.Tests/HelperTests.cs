@@ -50,6 +50,31 @@ namespace fvp3.Tests
             File.Delete(path);
         }
 
+        [Fact]
+        public void EmptySettingsFiles_StartFromDefaults()
+        {
+            string data = BatchTests.NewFolder();
+            System.Environment.SetEnvironmentVariable("XDG_DATA_HOME", data);
+            try
+            {
+                // the first start writes both files; here they are found empty at the next start
+                SettingsHelper.LoadLocalSettings();
+                SettingsHelper.LoadGlobalSettings();
+                string[] files = Directory.GetFiles(data, "*prefs.dat", SearchOption.AllDirectories);
+                Assert.Equal(2, files.Length);
+                foreach (string file in files) File.WriteAllText(file, "");
+
+                var local = SettingsHelper.LoadLocalSettings();
+                Assert.Equal(1024, local.WindowWidth);
+                Assert.True(local.HasShownWelcomeScreen);
+                Assert.True(SettingsHelper.LoadGlobalSettings().SingleWindowMode);
+            }
+            finally
+            {
+                System.Environment.SetEnvironmentVariable("XDG_DATA_HOME", null);
+            }
+        }
+
         [Theory]
         [InlineData("3.2.1", "3.2.0", true)]
         [InlineData("3.2.0", "3.2.0", false)]
