@@ -93,6 +93,24 @@ namespace Max.Tests
         }
 
         [Fact]
+        public void ConsultaPorNSU_NotaDeEmitenteComCpfEntraNaLista()
+        {
+            ConfigGeralTests.Parametrizar(Ambiente.Certificado(DateTime.Now.AddDays(-1), DateTime.Now.AddYears(1)));
+            var param = Parametrizacao.Consulta();
+            var nota = ProcNFe(Chave2).Replace("<CNPJ>11222333000181</CNPJ>", "<CPF>12345678909</CPF>");
+            using (new SefazLocal(p => p.Contains("<ultNSU>000000000000000</ultNSU>")
+                ? Lote("000000000000002", $"<docZip NSU=\"000000000000002\" schema=\"procNFe_v4.00.xsd\">{Zip(nota)}</docZip>") : Lote("000000000000002")))
+            {
+                var importar = new ImportarNFeDestinadas(param, Util.ValidaArquivoCertDigital(param.CertDig, param.SenhaCertDig), param.UltimoNsuRetSefaz);
+                importar.Importar();
+                var lida = Assert.Single(importar.ListaNFeDest);
+                Assert.Equal(Chave2, lida.chNFe);
+                Assert.Equal("123", lida.IE);
+                Assert.Equal("000000000000002", importar.GetUltimoNsuRetornado);
+            }
+        }
+
+        [Fact]
         public void DownloadXml_CarregaCadastrosNoSqlServerESalvaANotaBaixadaNaPastaDoMes()
         {
             var frm = new FrmDownloadXmlNFe();
