@@ -1,3 +1,4 @@
+using System.Threading.Tasks;
 using SolraRex.TarefasAgendada;
 using Xunit;
 
@@ -13,6 +14,19 @@ namespace SolraRex.Tests
             {
                 new GerenciadorTarefaSql().IniciarTarefas();
                 Assert.True(sql.Tentado());
+            }
+        }
+
+        [Fact]
+        public void TarefasSqlParamMesmoComOBancoFora()
+        {
+            using (var sql = new SqlServerAusente())
+            {
+                var gerenciador = new GerenciadorTarefaSql();
+                gerenciador.IniciarTarefas();
+                Assert.True(sql.Tentado());
+                // each side's tick ends even though the search failed, so both report that they stopped
+                Assert.True(Task.Run(() => gerenciador.PararTarefas(true)).Wait(30000));
             }
         }
 
