@@ -60,6 +60,21 @@ namespace RalvaVik.Tests
             }
         }
 
+        [Fact]
+        public void Action_agent_sends_an_empty_value_for_a_mapped_field_the_event_lacks()
+        {
+            using (var service = Service())
+            {
+                var run = Run(Job("RalvaVik.RestApi.ActionAgent, RalvaVikRestApi",
+                    Template(service.Url, "ActionAgent", Setting("DropDown", "AuthType", "Bearer"), Setting("TextBox", "BearerToken", "t-1"),
+                        Setting("Grid", "InputsGrid1", "[{'ParamName': 'id', 'ParamMap': 'OrderId'}, {'ParamName': 'currency', 'ParamMap': 'Currency'}]")),
+                    "OrderId:Long,Qty:Int,Currency:String", new[] { new[] { new { OrderId = 42, Qty = 3 } } }));
+
+                Assert.Equal(7.5, (double)run.Output().Single()["total"]);
+                Assert.StartsWith("POST /orders/42?currency= {\"qty\":3}", service.Requests.Single());
+            }
+        }
+
         [Theory]
         [InlineData("Bearer", "BearerToken", "t-1", "Bearer t-1")]
         [InlineData("CustomHeader", "CustomHeaderValue", "k-1", "k-1")]
