@@ -112,6 +112,25 @@ namespace RalvaVik.Tests
         }
 
         [Fact]
+        public void Context_provider_logs_in_at_the_endpoint_and_with_the_body_named_by_variables()
+        {
+            using (var service = Service())
+            {
+                var job = Job("RalvaVik.RestApi.ContextProvider, RalvaVikRestApi",
+                    Template(service.Url, "ContextProvider", Setting("DropDown", "AuthType", "CustomHeader"), Setting("CheckBox", "UseVariables", true),
+                        Setting("VariableBox", "vBaseUrl", "Base"), Setting("VariableBox", "vCustomHeaderKey", "Key"), Setting("CheckBox", "UseCustomHeaderRest", true),
+                        Setting("VariableBox", "CustomHeaderRestUrlVar", "LoginUrl"), Setting("VariableBox", "CustomHeaderRestBodyVar", "LoginBody"), Setting("TextBox", "CustomHeaderRestJPath", "data.token")));
+                job["Variables"] = new JObject { ["Base"] = service.Url, ["Key"] = "X-Key", ["LoginUrl"] = service.Url + "login", ["LoginBody"] = "{'user': 'u'}" };
+                job["Polls"] = 1;
+
+                var run = Run(job);
+
+                Assert.Equal(new[] { "A", "B" }, run.Output().Select(o => (string)o["sku"]));
+                Assert.Equal("POST /login {'user': 'u'}", service.Requests.First());
+            }
+        }
+
+        [Fact]
         public void Validate_lists_the_missing_settings_of_the_auth_type()
         {
             var errors = new RalvaVik.RestApi.ActionAgent().Validate(new System.Collections.Generic.Dictionary<string, string> { ["UseAuth"] = "true", ["AuthType"] = "OAuth", ["RefreshClientTokenInterval"] = "30" });
