@@ -36,6 +36,31 @@ namespace RalvaVik.Tests
         }
 
         [Fact]
+        public void A_decimal_constant_compares_equal_to_the_same_double_in_the_record()
+        {
+            var run = Run(Job("RalvaVik.Filter.Filter, RalvaVikFilter", new JArray(Setting("Filter", "Filter", "[\"Price\", \"=\", 19.99]")),
+                "Price:Double", new[] { new[] { new { Price = 19.99 }, new { Price = 20.0 } } }));
+
+            Assert.Equal(19.99, (double)run.Output("Output").Single()["Price"]);
+            Assert.Equal(20.0, (double)run.Output("False").Single()["Price"]);
+        }
+
+        [Fact]
+        public void Query_dsl_of_a_negated_or_branch_excludes_records_matching_any_child()
+        {
+            var filter = ExpressionReader.Evaluate("[\"!\", [\"Speed\", \">\", 50], \"or\", [\"Name\", \"=\", \"a\"]]");
+
+            Assert.Equal("{ \"bool\": {\"must_not\": [{ \"bool\": { \"filter\": { \"range\": {\"Speed\": { \"gt\": 50 }}}}},{ \"bool\": { \"must\": {\"match_phrase\": {\"Name\": \"a\" }}}}]}}", filter.ConvertToQueryDSL());
+        }
+
+        [Fact]
+        public void Query_dsl_of_a_comparison_with_null_asks_whether_the_field_exists()
+        {
+            Assert.Equal("{ \"bool\": { \"must_not\": {\"exists\": {\"field\": \"Name\" }}}}", ExpressionReader.Evaluate("[\"Name\", \"=\", null]").ConvertToQueryDSL());
+            Assert.Equal("{ \"bool\": { \"must\": {\"exists\": {\"field\": \"Name\" }}}}", ExpressionReader.Evaluate("[\"Name\", \"<>\", null]").ConvertToQueryDSL());
+        }
+
+        [Fact]
         public void Like_pattern_matches_sql_wildcards()
         {
             var like = ExpressionReader.Evaluate("[\"Name\", \"Like\", \"a_c%\"]");
