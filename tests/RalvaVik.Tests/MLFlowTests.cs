@@ -10,17 +10,20 @@ namespace RalvaVik.Tests
 {
     public class MLFlowTests
     {
-        private bool promoted;
+        private bool promoted, stagedListedFirst;
 
         /// <summary>An MLflow-like stand-in: a registry holding model "wine" (version 2 in Production,
-        /// or once promoted version 3 with version 2 moved to Staging), runs with a logged signature,
-        /// and a model server scoring quality = alcohol * 10 + acidity.</summary>
+        /// or once promoted version 3 with version 2 moved to Staging, listed after version 3 or,
+        /// with stagedListedFirst, before it), runs with a logged signature, and a model server
+        /// scoring quality = alcohol * 10 + acidity.</summary>
         private StandIn MLflow() => new StandIn((request, body) =>
         {
             var path = request.Url.AbsolutePath;
             if (path == "/api/2.0/mlflow/registered-models/search")
             {
-                var versions = promoted
+                var versions = stagedListedFirst
+                    ? "[{'version': '2', 'run_id': 'r2', 'current_stage': 'Staging', 'status': 'READY', 'last_updated_timestamp': 2}, {'version': '3', 'run_id': 'r3', 'current_stage': 'Production', 'status': 'READY', 'last_updated_timestamp': 3}]"
+                    : promoted
                     ? "[{'version': '3', 'run_id': 'r3', 'current_stage': 'Production', 'status': 'READY', 'last_updated_timestamp': 3}, {'version': '2', 'run_id': 'r2', 'current_stage': 'Staging', 'status': 'READY', 'last_updated_timestamp': 2}]"
                     : "[{'version': '1', 'run_id': 'r1', 'current_stage': 'Archived', 'status': 'READY', 'last_updated_timestamp': 1}, {'version': '2', 'run_id': 'r2', 'current_stage': 'Production', 'status': 'READY', 'last_updated_timestamp': 2}]";
                 return (200, "{'registered_models': [{'name': 'wine', 'latest_versions': " + versions + "}]}");
@@ -70,6 +73,19 @@ namespace RalvaVik.Tests
                 run.Stop();
 
                 Assert.Equal("3", (string)run.Output().Single()["ModelVersion"]);
+                Assert.Empty(run.Errors);
+            }
+        }
+
+        [Fact]
+        public void Starts_on_the_version_in_the_stage_when_the_configured_run_left_it_and_is_listed_first()
+        {
+            stagedListedFirst = true;
+            using (var mlflow = MLflow())
+            {
+                var run = Run(Wine(mlflow.Url));
+
+                Assert.Equal(new[] { "3", "3" }, run.Output().Select(e => (string)e["ModelVersion"]));
                 Assert.Empty(run.Errors);
             }
         }
