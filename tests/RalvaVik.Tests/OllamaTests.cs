@@ -32,7 +32,7 @@ namespace RalvaVik.Tests
                         Setting("DropDown", "SystemPrompt", "Be brief"), Setting("DropDown", "UserPrompt", "Question"), Setting("DropDown", "Temperature", "0.2")),
                     "Question:String", new[] { new[] { new { Question = "Why?" }, new { Question = "How?" } } }));
 
-                var answers = run.Published.Last().Events;
+                var answers = run.Published.Single().Events;
                 Assert.Equal(new[] { "system: Be brief | user: Why? @0.2", "system: Be brief | user: How? @0.2" }, answers.Select(a => (string)a["Response"]));
                 Assert.True((int)answers[0]["Tokens"] > 0);
                 Assert.Empty(run.Errors);
