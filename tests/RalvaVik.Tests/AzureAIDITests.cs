@@ -95,6 +95,18 @@ namespace RalvaVik.Tests
         }
 
         [Fact]
+        public void A_table_whose_header_cells_repeat_a_name_is_published_with_both_columns()
+        {
+            using (var service = Service())
+            {
+                var run = Run(Analyse(service.Url, "prebuilt-layout", Base64("Qty|Qty\n2|3")));
+
+                Assert.Empty(run.Errors);
+                Assert.Equal("[{\"Table 0\":\"[{\\\"Qty\\\":\\\"2\\\",\\\"Qty 2\\\":\\\"3\\\"}]\"}]", (string)run.Output().Single()["Tables"]);
+            }
+        }
+
+        [Fact]
         public void Output_attributes_follow_the_model_field_schema()
         {
             using (var service = Service())
