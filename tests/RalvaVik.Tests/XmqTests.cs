@@ -2,6 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
 using System.Threading;
 using AgentHost;
 using Newtonsoft.Json.Linq;
@@ -46,6 +48,32 @@ namespace RalvaVik.Tests
             {
                 sender.Stop();
                 listener.Stop();
+            }
+        }
+
+        [Fact]
+        public void Stopping_an_agent_returns_while_no_broker_can_be_reached()
+        {
+            // A plain TCP listener holds the port, so the agent cannot bind as broker and what it
+            // sends stays queued towards a peer that never answers.
+            var holder = new TcpListener(IPAddress.Loopback, 0);
+            holder.Start();
+            try
+            {
+                var sender = Agent("ActionAgent", "sender", "tcp://127.0.0.1:" + ((IPEndPoint)holder.LocalEndpoint).Port, "");
+                sender.Start();
+                var batch = JArray.Parse("[{\"Reading\": 4.5}]");
+                for (var i = 0; i < 1500; i++) sender.Receive(batch);
+                Thread.Sleep(1000);
+
+                var stop = new Thread(() => sender.Stop()) { IsBackground = true };
+                stop.Start();
+
+                Assert.True(stop.Join(TimeSpan.FromSeconds(10)));
+            }
+            finally
+            {
+                holder.Stop();
             }
         }
 
