@@ -17,6 +17,8 @@ namespace WEBBI.Tests
         public const string Url = "http://127.0.0.1:18371/";
         readonly Process server;
         public readonly HttpClient Http = new HttpClient { Timeout = TimeSpan.FromSeconds(90) };
+        /// <summary>The folder the site runs in, holding C:\SOLDAREN\SitePBM.xml.</summary>
+        public readonly string Run;
 
         public Site()
         {
@@ -25,6 +27,7 @@ namespace WEBBI.Tests
             // File.Exists looks for "C:\SOLDAREN/SitePBM.xml": a file in a folder named C:\SOLDAREN.
             string run = Path.Combine(Path.GetTempPath(), "webbi-" + Guid.NewGuid().ToString("N"));
             Process.Start("mkdir", "-p \"" + run + "/C:\\SOLDAREN\"").WaitForExit();
+            Run = run;
             server = Process.Start(new ProcessStartInfo("setsid", "bash .ci/serve-site.sh 037_WEBBI/src 18371 " + run) { WorkingDirectory = root, UseShellExecute = false });
             for (int i = 0; i < 60; i++)
             {
@@ -37,12 +40,18 @@ namespace WEBBI.Tests
         /// <summary>Loads the page, then posts it back with its hidden fields and the given fields.</summary>
         public string PostBack(string page, params string[] fields)
         {
-            string form = Http.GetStringAsync(Url + page).Result;
+            return PostBack(Http, page, fields);
+        }
+
+        /// <summary>The same through another client, which is another session.</summary>
+        public string PostBack(HttpClient http, string page, params string[] fields)
+        {
+            string form = http.GetStringAsync(Url + page).Result;
             var data = new List<KeyValuePair<string, string>>();
             foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
                 data.Add(new KeyValuePair<string, string>(m.Groups[1].Value, System.Net.WebUtility.HtmlDecode(m.Groups[2].Value)));
             for (int i = 0; i < fields.Length; i += 2) data.Add(new KeyValuePair<string, string>(fields[i], fields[i + 1]));
-            return Http.PostAsync(Url + page, new FormUrlEncodedContent(data)).Result.Content.ReadAsStringAsync().Result;
+            return http.PostAsync(Url + page, new FormUrlEncodedContent(data)).Result.Content.ReadAsStringAsync().Result;
         }
 
         public void Dispose()
@@ -104,6 +113,30 @@ namespace WEBBI.Tests
         public void ReportPagesReachTheDatabaseAndSayItIsUnreachable(string page, string store, string search)
         {
             Assert.Contains(Unreachable, site.PostBack(page, store, "1", search + ".x", "1", search + ".y", "1"));
+        }
+
+        [Fact]
+        public void AConnectionStringEndingInItsCatalogStillReachesTheDatabase()
+        {
+            // Each new session builds its WEBBIDao from C:\SOLDAREN\SitePBM.xml, whose connection string
+            // may end in "Initial Catalog=..." with no ';' after it. cp writes that file: under MONO_IOMAP
+            // a path holding '\' would be written with '/'.
+            string sample = Path.Combine(site.Run, "C:", "SOLDAREN", "SitePBM.xml");
+            string config = "\"" + site.Run + "/C:\\SOLDAREN/SitePBM.xml\"";
+            string changed = Path.GetTempFileName();
+            File.WriteAllText(changed, Regex.Replace(File.ReadAllText(sample), "<Conexao>[^<]*</Conexao>",
+                "<Conexao>" + Criptografia.EncryptPassword("Data Source=127.0.0.1,1;User Id=sa;Password=x;Initial Catalog=DETNEW") + "</Conexao>"));
+            try
+            {
+                Process.Start("cp", "\"" + changed + "\" " + config).WaitForExit();
+                using (var http = new HttpClient { Timeout = TimeSpan.FromSeconds(90) })
+                    Assert.Contains(Unreachable, site.PostBack(http, "sangrias.aspx", "numLoja", "1", "ImageButton1.x", "1", "ImageButton1.y", "1"));
+            }
+            finally
+            {
+                Process.Start("cp", "\"" + sample + "\" " + config).WaitForExit();
+                File.Delete(changed);
+            }
         }
 
         [Theory]
