@@ -41,7 +41,13 @@ namespace WebConvenio.Tests
             var data = new List<KeyValuePair<string, string>>();
             foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
                 data.Add(new KeyValuePair<string, string>(m.Groups[1].Value, System.Net.WebUtility.HtmlDecode(m.Groups[2].Value)));
-            for (int i = 0; i < fields.Length; i += 2) data.Add(new KeyValuePair<string, string>(prefix + fields[i], fields[i + 1]));
+            for (int i = 0; i < fields.Length; i += 2)
+            {
+                // A field that the page holds hidden (such as __EVENTTARGET) takes the given value.
+                int hidden = data.FindIndex(f => f.Key == fields[i]);
+                if (hidden >= 0) data[hidden] = new KeyValuePair<string, string>(fields[i], fields[i + 1]);
+                else data.Add(new KeyValuePair<string, string>(prefix + fields[i], fields[i + 1]));
+            }
             return Http.PostAsync(Url + page, new FormUrlEncodedContent(data)).Result.Content.ReadAsStringAsync().Result;
         }
 
@@ -112,6 +118,14 @@ namespace WebConvenio.Tests
         public void AMembersOpenPurchasesAreQueried()
         {
             Assert.Contains("SqlException", site.PostBack("Loja/PagConveniado.aspx", "txtCodConv", "7", "ImageButton1.x", "1", "ImageButton1.y", "1"));
+        }
+
+        [Fact]
+        public void SavingAPaymentBeforeAMemberIsLoadedLeavesThePageAsItIs()
+        {
+            string page = site.PostBack("Loja/PagConveniado.aspx", "__EVENTTARGET", "lnkGravar");
+            Assert.DoesNotContain("Exception", page);
+            Assert.Contains("id=\"txtCodConv\"", page);
         }
 
         [Theory]
