@@ -128,6 +128,19 @@ namespace WebConvenio.Tests
             Assert.Contains("id=\"txtCodConv\"", page);
         }
 
+        [Fact]
+        public void TheReportGeneratorPostedBackWithoutASessionRendersAgain()
+        {
+            // A client whose session is gone: no session cookie, and the page posted back.
+            using (var client = new HttpClient())
+            {
+                var form = new FormUrlEncodedContent(new[] { new KeyValuePair<string, string>("__VIEWSTATE", "") });
+                string page = client.PostAsync(Site.Url + "Adm/WebGerarRel.aspx", form).Result.Content.ReadAsStringAsync().Result;
+                Assert.DoesNotContain("NullReferenceException", page);
+                Assert.Contains("id=\"ctl00_ContentPlaceHolder1_cmdGerar\"", page);
+            }
+        }
+
         [Theory]
         [InlineData(typeof(WebConvenio.Telas.WebCadLogin))]
         [InlineData(typeof(WebConvenio.Adm.WebAltSenha))]
