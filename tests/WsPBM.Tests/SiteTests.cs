@@ -159,6 +159,12 @@ namespace WsPBM.Tests
         }
 
         [Fact]
+        public void CancellingWithNoCouponNumberAsksForIt()
+        {
+            Assert.Contains("id=\"ctl00_ContentPlaceHolder1_Label5\">Informe o número do cupom<", site.PostBack("WebCancelamento.aspx", "txtNumCupom", "", "cmdOK.x", "1", "cmdOK.y", "1"));
+        }
+
+        [Fact]
         public void TheCriticismTakesTheUploadedSheet()
         {
             // Mono's MapPath leaves "~\Arquivos" as "\Arquivos" (/Arquivos): the save or, where that folder exists, the import's connection fails.
