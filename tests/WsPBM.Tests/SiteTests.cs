@@ -165,6 +165,12 @@ namespace WsPBM.Tests
         }
 
         [Fact]
+        public void SavingAProgrammeProductBeforeOneIsLoadedLeavesThePageAsItIs()
+        {
+            Assert.Contains("id=\"ctl00_ContentPlaceHolder1_txtCodProd\"", site.PostBack("WebProdFp.aspx", "txtUn", "CX", "txtQtdA", "30", "txtPreco", "9,90", "TolGravar.x", "1", "TolGravar.y", "1"));
+        }
+
+        [Fact]
         public void TheCriticismTakesTheUploadedSheet()
         {
             // Mono's MapPath leaves "~\Arquivos" as "\Arquivos" (/Arquivos): the save or, where that folder exists, the import's connection fails.
