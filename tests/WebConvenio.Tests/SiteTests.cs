@@ -36,7 +36,12 @@ namespace WebConvenio.Tests
         /// <summary>Loads the page, then posts it back with its hidden fields and the given fields (names inside the master's content).</summary>
         public string PostBack(string page, params string[] fields)
         {
-            string form = Http.GetStringAsync(Url + page).Result;
+            return PostBack(Http, Http.GetStringAsync(Url + page).Result, page, fields);
+        }
+
+        /// <summary>Posts the page back from the given form, as the given client.</summary>
+        public string PostBack(HttpClient http, string form, string page, params string[] fields)
+        {
             string prefix = form.Contains("ctl00$ContentPlaceHolder1$") ? "ctl00$ContentPlaceHolder1$" : "";
             var data = new List<KeyValuePair<string, string>>();
             foreach (Match m in Regex.Matches(form, "<input type=\"hidden\" name=\"([^\"]+)\" id=\"[^\"]*\" value=\"([^\"]*)\""))
@@ -48,7 +53,7 @@ namespace WebConvenio.Tests
                 if (hidden >= 0) data[hidden] = new KeyValuePair<string, string>(fields[i], fields[i + 1]);
                 else data.Add(new KeyValuePair<string, string>(prefix + fields[i], fields[i + 1]));
             }
-            return Http.PostAsync(Url + page, new FormUrlEncodedContent(data)).Result.Content.ReadAsStringAsync().Result;
+            return http.PostAsync(Url + page, new FormUrlEncodedContent(data)).Result.Content.ReadAsStringAsync().Result;
         }
 
         public void Dispose()
@@ -139,6 +144,22 @@ namespace WebConvenio.Tests
                 Assert.DoesNotContain("NullReferenceException", page);
                 Assert.Contains("id=\"ctl00_ContentPlaceHolder1_cmdGerar\"", page);
             }
+        }
+
+        [Fact]
+        public void ALookupCancelledByAnotherUserIsNotTakenAsThisUsersAnswer()
+        {
+            using (var other = new HttpClient())
+            {
+                // Another user cancels the lookup window (posted with no state: it opens only from a calling page).
+                var empty = new FormUrlEncodedContent(new[] { new KeyValuePair<string, string>("__VIEWSTATE", "") });
+                string form = other.PostAsync(Site.Url + "Loja/Consultas.aspx", empty).Result.Content.ReadAsStringAsync().Result;
+                site.PostBack(other, form, "Loja/Consultas.aspx", "ImageButton1.x", "1", "ImageButton1.y", "1");
+            }
+            // This user's login page then polls for the answer of its own lookup.
+            string page = site.PostBack("Telas/WebCadLogin.aspx", "__EVENTTARGET", "ctl00$ContentPlaceHolder1$Timer1");
+            Assert.Contains("id=\"ctl00_ContentPlaceHolder1_txtUsr\"", page);
+            Assert.DoesNotContain("value=\"-1\"", page);
         }
 
         [Theory]
