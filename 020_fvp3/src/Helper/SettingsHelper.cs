@@ -46,12 +46,10 @@ namespace fvp3.Helper {
                 }
             } catch(Exception e) {
                 Console.WriteLine("Error loading local settings: " + e.Message);
-                // The file exists, so this is not a first run. Defaults are used but the welcome
-                // screen is marked as shown so it does not appear again.
-                local = GetDefaultLocalSettings();
-                local.HasShownWelcomeScreen = true;
             }
             if(local == null) {
+                // The file exists, so this is not a first run. Defaults are used but the welcome
+                // screen is marked as shown so it does not appear again.
                 local = GetDefaultLocalSettings();
                 local.HasShownWelcomeScreen = true;
             }
@@ -134,7 +132,6 @@ namespace fvp3.Helper {
                 }
             } catch(Exception e) {
                 Console.WriteLine("Error loading global settings: " + e.Message);
-                global = GetDefaultGlobalSettings();
             }
             if(global == null) {
                 global = GetDefaultGlobalSettings();
