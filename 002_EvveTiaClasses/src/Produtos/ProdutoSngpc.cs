@@ -50,7 +50,7 @@ namespace EvveTia.Classes.Produtos {
             DataTable dataTable = dbHelper.GetDataTable("select ps.CodProduto,p.DescricaoProduto,p.CodBarra,UN,ClasseTer,p.NumRegistroMS,Lista,TipoRec,CodDCB from DETNEW..ProdSngpc ps left join DETNEW..Produto p on p.CodProduto = ps.CodProduto where p.MedControlado='S'");
             return (from dataRow in dataTable.Rows.Cast<DataRow>()
                     select new ProdutoSngpc {
-                        ClasseTer = Convert.ToByte(dataRow["ClasseTer"] is DBNull ? ((object)(byte)0) : dataRow["ClasseTer"]),
+                        ClasseTer = Convert.ToByte(dataRow["ClasseTer"] is DBNull ? (byte)0 : dataRow["ClasseTer"]),
                         CodDCB = dataRow["CodDCB"]?.ToString() ?? "",
                         Codigo = dataRow["CodProduto"]?.ToString() ?? "",
                         Descricao = dataRow["DescricaoProduto"]?.ToString() ?? "",
@@ -58,7 +58,7 @@ namespace EvveTia.Classes.Produtos {
                         Lista = dataRow["Lista"]?.ToString() ?? "",
                         Ms = dataRow["NumRegistroMS"]?.ToString() ?? "",
                         TipoRec = Convert.ToInt32("0" + dataRow["TipoRec"]?.ToString()),
-                        Un = Convert.ToByte(dataRow["UN"] is DBNull ? ((object)(byte)0) : dataRow["UN"])
+                        Un = Convert.ToByte(dataRow["UN"] is DBNull ? (byte)0 : dataRow["UN"])
                     }).ToList();
         }
         public static bool ProdSngpcValidar(string id) {
@@ -71,7 +71,7 @@ namespace EvveTia.Classes.Produtos {
             DataTable dataTable = dbHelper.GetDataTable("select ps.CodProduto,p.DescricaoProduto,p.CodBarra,UN,ClasseTer,p.NumRegistroMS,Lista,TipoRec,CodDCB,p.MedControlado, IsBalancete from DETNEW..ProdSngpc ps left join DETNEW..Produto p on p.CodProduto = ps.CodProduto where ps.CodProduto = '" + Sql(id) + "' ");
             ProdutoSngpc produtoSngpc = new ProdutoSngpc();
             foreach (DataRow dataRow in dataTable.Rows) {
-                produtoSngpc.ClasseTer = Convert.ToByte(dataRow["ClasseTer"] is DBNull ? ((object)(byte)0) : dataRow["ClasseTer"]);
+                produtoSngpc.ClasseTer = Convert.ToByte(dataRow["ClasseTer"] is DBNull ? (byte)0 : dataRow["ClasseTer"]);
                 produtoSngpc.CodDCB = dataRow["CodDCB"]?.ToString() ?? "";
                 produtoSngpc.Codigo = dataRow["CodProduto"]?.ToString() ?? "";
                 produtoSngpc.Descricao = dataRow["DescricaoProduto"]?.ToString() ?? "";
@@ -79,9 +79,9 @@ namespace EvveTia.Classes.Produtos {
                 produtoSngpc.Lista = dataRow["Lista"]?.ToString() ?? "";
                 produtoSngpc.Ms = dataRow["NumRegistroMS"]?.ToString() ?? "";
                 produtoSngpc.TipoRec = Convert.ToInt32("0" + dataRow["TipoRec"]?.ToString());
-                produtoSngpc.Un = Convert.ToByte(dataRow["UN"] is DBNull ? ((object)(byte)0) : dataRow["UN"]);
+                produtoSngpc.Un = Convert.ToByte(dataRow["UN"] is DBNull ? (byte)0 : dataRow["UN"]);
                 produtoSngpc.MedControlado = dataRow["MedControlado"]?.ToString() ?? "N";
-                produtoSngpc.IsBalancete = Convert.ToBoolean(dataRow["IsBalancete"] is DBNull ? ((object)false) : dataRow["IsBalancete"]);
+                produtoSngpc.IsBalancete = Convert.ToBoolean(dataRow["IsBalancete"] is DBNull ? false : dataRow["IsBalancete"]);
             }
             return produtoSngpc;
         }
