@@ -107,7 +107,7 @@ namespace EvveTia
         public static bool ExistsForeignKey<T>(T objectType)
         {
             // A null scalar is treated as 0.
-            int intRetorno = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.ExistsForeignKey(objectType)) ?? (object)0);
+            int intRetorno = Convert.ToInt32(DAL.ExecuteScalar(CommandSql.ExistsForeignKey(objectType)) ?? 0);
             return (intRetorno > 0 ? true : false);
           
         }
