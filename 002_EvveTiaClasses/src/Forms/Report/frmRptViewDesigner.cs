@@ -282,7 +282,7 @@ namespace EvveTia.Classes.Forms.Report
                         // The next report number is the current maximum NumRelatorio plus one; an
                         // empty table yields null, which falls back to 0, so the first report gets
                         // 1. Two saves at the same time can read the same maximum.
-                        int numRelatorio = Convert.ToInt32(Gerenciador.MaxValue<ReportView>(new ReportView(), "NumRelatorio") ?? (object)0) + 1;
+                        int numRelatorio = Convert.ToInt32(Gerenciador.MaxValue<ReportView>(new ReportView(), "NumRelatorio") ?? 0) + 1;
                         ReportView reportView = new ReportView();
                         reportView.NumRelatorio = numRelatorio;
                         reportView.NomeRelatorio = txtNomeRelatorio.Text;
