@@ -325,6 +325,6 @@ namespace EvveTia.Classes._Transferencia
         /// <summary>
         /// Overwrites any earlier saved transfer.
         /// </summary>
-        public static void SalvaUltimaTransfJson( Transf transf ) => File.WriteAllText( "UltimaTransf.json", JsonConvert.SerializeObject( ( object )transf ) );
+        public static void SalvaUltimaTransfJson( Transf transf ) => File.WriteAllText( "UltimaTransf.json", JsonConvert.SerializeObject( transf ) );
     }
 }
