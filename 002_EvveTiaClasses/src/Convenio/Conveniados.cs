@@ -293,7 +293,7 @@ from Historico..ComprasConvenio
             bd.LimparParametros();
             // Returns the affected row count; the delete is replicated with the DELETAR mode,
             // passing this store's number.
-            return bd.ExecuteNonQuery($"DELETE FROM [soldarenNEW].[dbo].[Conveniados] WHERE  CodPessoa = {idConveniado}", eTipoReplicacao.DELETAR, new int[] { (int)GerenciadorStatico.NumeroLoja });
+            return bd.ExecuteNonQuery($"DELETE FROM [soldarenNEW].[dbo].[Conveniados] WHERE  CodPessoa = {idConveniado}", eTipoReplicacao.DELETAR, new int[] { GerenciadorStatico.NumeroLoja });
         }
     }
     [DalviZa.Db.DataBase(NOME = "DETNEW..")]
