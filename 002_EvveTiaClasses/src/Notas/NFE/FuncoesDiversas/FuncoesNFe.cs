@@ -84,7 +84,7 @@ namespace EvveTia.Classes.Notas.NFE.FuncoesDiversas
                     OmitXmlDeclaration = false,
                     Encoding = Encoding.UTF8
                 };
-                System.IO.Stream stream = (System.IO.Stream)new System.IO.MemoryStream();
+                System.IO.Stream stream = new System.IO.MemoryStream();
                 var writer = XmlWriter.Create(stream, xwSettings);
                 writer.WriteStartDocument();
                 writer.WriteStartElement("evento", "http://www.portalfiscal.inf.br/nfe");
