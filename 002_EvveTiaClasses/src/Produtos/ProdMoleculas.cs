@@ -30,13 +30,13 @@ namespace EvveTia.Classes.Produtos
         {
             System.Text.StringBuilder SQL = new System.Text.StringBuilder();
             SQL.Append("select CodMolecula,Descricao from ProdMolecula");
-            return (List<ProdMoleculas>)AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
+            return AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
         }
         public static List<ProdMoleculas> Buscar(string Where)
         {
             System.Text.StringBuilder SQL = new System.Text.StringBuilder();
             SQL.Append("select CodMolecula,Descricao from ProdMoleculas" + Where);
-            return (List<ProdMoleculas>)AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
+            return AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
         }
 
         public static int MaxCodigo()
@@ -47,19 +47,19 @@ namespace EvveTia.Classes.Produtos
         {
             System.Text.StringBuilder SQL = new System.Text.StringBuilder();
             SQL.Append("select CodMolecula,Descricao from sagsystem..CadMoleculas where CodMolecula > 0");
-            return (List<ProdMoleculas>)AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
+            return AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
         }
         public static List<ProdMoleculas> BuscarProdMolecula(long CodProduto)
         {
             System.Text.StringBuilder SQL = new System.Text.StringBuilder();
             SQL.Append($"select CodProduto,CodMolecula from SAGSYSTEM..CadMoleculasProd where CodProduto = {CodProduto}");
-            return (List<ProdMoleculas>)AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
+            return AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
         }
         public static List<ProdMoleculas> BuscarMoleculas(string Where)
         {
             System.Text.StringBuilder SQL = new System.Text.StringBuilder();
             SQL.Append("select CodMolecula,Descricao from sagsystem..CadMoleculas " + Where);
-            return (List<ProdMoleculas>)AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
+            return AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
         }
     }
 
