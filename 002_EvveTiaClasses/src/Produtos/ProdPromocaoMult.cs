@@ -255,7 +255,7 @@ and CAST(CASE WHEN COALESCE(datavalpromocao,'01/01/1900')<='01/01/2000' THEN DAT
         /// </summary>
         public static decimal RetornaPrecoPromoMult(ProdutoGeral Prd, int Qtd)
         {
-            int pQt = (int)Qtd;
+            int pQt = Qtd;
 
             List<ProdPromocaoMult> lstpromo = new List<ProdPromocaoMult>();
 
