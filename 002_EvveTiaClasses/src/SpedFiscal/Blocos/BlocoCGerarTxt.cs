@@ -228,7 +228,7 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
                 //Série do documento fiscal | C | 003 | Série do documento fiscal
                 SER = notaCab.SerieNF,
                 //Tamanho válido de 1 a 9
-                NUM_DOC = (string)String.Format("{0:000000000}", Convert.ToInt64(notaCab.NumNF)),
+                NUM_DOC = String.Format("{0:000000000}", Convert.ToInt64(notaCab.NumNF)),
                 //Chave da Nota Fiscal Eletrônica | C | 044 | Chave de acesso da NF-e, para documentos
                 //emitidos por optantes pela NF-e
                 CHV_NFE = notaCab.ChaveNFE,
@@ -549,7 +549,7 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
                 //|C170|
                 //+++++ FROM SPED DOCUMENTATION +++++
                 //Número sequencial do item | N | 003 |35.1
-                NUM_ITEM = (String)String.Format("{0:000}", notaItem.SeqItem),
+                NUM_ITEM = String.Format("{0:000}", notaItem.SeqItem),
                 //Código do item (campo 02 do Registro 0200) | C  |  35.2
                 COD_ITEM = (notaItem.CodProduto).ToString(),
                 //Descrição complementar do item como adotado no documento fiscal | C | – | 35.3
@@ -994,7 +994,7 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
             var registro = new RegC405()
             {
                 DT_DOC = dadosReducaoZ.DataEmissao.ToString("ddMMyyyy"),
-                CRO = (string)String.Format("{0:000}", Convert.ToInt64(dadosReducaoZ.CRO)),
+                CRO = String.Format("{0:000}", Convert.ToInt64(dadosReducaoZ.CRO)),
                 CRZ = dadosReducaoZ.CRZ,
                 NUM_COO_FIN = dadosReducaoZ.COO,
                 GT_FIN = dadosReducaoZ.GTFinal.ToString("0.00"),
