@@ -67,14 +67,14 @@ namespace EvveTia.Classes.Geral
         /// </summary>
         public bool CheckCurrentVersion(string pcName, string pcIp, string currentVersion, Modulo modulo, int codEmpresa)
         {
-            var cnt = ((object)new DbHelper().ExecuteScalar(DbHelper.CriarComando(string.Format("SELECT COUNT(PcName) " +
+            var cnt = new DbHelper().ExecuteScalar(DbHelper.CriarComando(string.Format("SELECT COUNT(PcName) " +
                                                                     "FROM DETNEW..PcCurrentVersion " +
                                                                     "WHERE PcName = '{0}' " +
                                                                     "AND PcIp = '{1}' " +
                                                                     "AND MODULO = {2} " +
                                                                     "AND CurrentVersion = '{3}' " +
                                                                     "AND CODEMPRESA = {4};",
-                                                                    pcName?.Replace("'", "''"), pcIp?.Replace("'", "''"), (int)modulo, currentVersion?.Replace("'", "''"), codEmpresa), 120, System.Data.CommandType.Text), false)).ToInt32();
+                                                                    pcName?.Replace("'", "''"), pcIp?.Replace("'", "''"), (int)modulo, currentVersion?.Replace("'", "''"), codEmpresa), 120, System.Data.CommandType.Text), false).ToInt32();
             return cnt > 0;
         }
 
