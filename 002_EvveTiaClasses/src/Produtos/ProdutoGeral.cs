@@ -455,7 +455,7 @@ namespace EvveTia.Classes.Produtos
                                     CodComissao = Convert.ToInt32(dr[6]),
                                     Classe = Convert.ToString(dr[7]),
                                     CodSecao = Convert.ToString(dr[46]) + "   Grupo.: " + Convert.ToString(dr[8]),
-                                    CodPrecificacao = -1,
+                                    CodPrecificacao = COD_PADRAO_PRECIF_PROX_VENC,
                                     Demanda = dr[10] != DBNull.Value ? Convert.ToSingle(dr[10]) : 0,
                                     Texto = Convert.ToString(dr[29])
                                 },
