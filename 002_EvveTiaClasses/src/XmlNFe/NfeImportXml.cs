@@ -841,8 +841,7 @@ namespace EvveTia.Classes.XmlNFe
             {
                 dictionaryFields.Add(item.CAMPO_NFE, item.NOME);
             }
-            Dictionary<string, string> dictionary = dictionaryFields;
-            return dictionary;
+            return dictionaryFields;
         }
 
         /// <summary>
