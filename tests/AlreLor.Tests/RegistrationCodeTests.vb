@@ -1,6 +1,6 @@
 Imports AlreLor.Services.RunningApplication
 
-''' <summary>Issue 26: a well-formed registration code reaches the licence checks (which refuse it here); another is refused by its form.</summary>
+''' <summary>A well-formed registration code reaches the licence checks (which refuse it here); another is refused by its form.</summary>
 Public Class RegistrationCodeTests
     Public Sub New()
         EnsureServices()
