@@ -1,4 +1,4 @@
-''' <summary>Issue 26: a C# plug-in compiles with the default reference assemblies under Mono's compiler.</summary>
+''' <summary>A C# plug-in compiles with the default reference assemblies under Mono's compiler.</summary>
 Public Class CustomPluginDefaultsTests
 
     <Fact>
