@@ -44,8 +44,8 @@ namespace AlreLor.UniversalLogParser.Common
                 return CursorTypeMismatchError(cursor, typeof(ParsingModuleVirtualCursor));
             if (parsingModuleVirtualCursor.EndOfEnumerator)
                 return CursorEndOfEnumeratorError(cursor);
-            ILogParserInputContext context1 = parsingModuleVirtualCursor.Current;
-            object obj = context1.GetValue(index);
+            ILogParserInputContext reader = parsingModuleVirtualCursor.Current;
+            object obj = reader.GetValue(index);
             if (obj == null)
             {
                 context.SetNull();
@@ -53,7 +53,7 @@ namespace AlreLor.UniversalLogParser.Common
             }
             // This type mapping must match GetSqlForDeclareTable so the values returned fit the
             // declared column types.
-            FieldType fieldType = (FieldType)context1.GetFieldType(index);
+            FieldType fieldType = (FieldType)reader.GetFieldType(index);
             switch (fieldType)
             {
                 case FieldType.Integer:
