@@ -89,10 +89,10 @@ namespace AlreLor.UniversalLogParser.Common
                 sqlBuilder.Append("(");
                 ILogParserInputContext reader = table.Reader;
                 int columnCount = reader.GetFieldCount();
-                bool flag = true;
+                bool isFirstColumn = true;
                 for (int index = 0; index < columnCount; ++index)
                 {
-                    if (!flag)
+                    if (!isFirstColumn)
                         sqlBuilder.Append(", ");
                     sqlBuilder.Append(commandBuilder.QuoteIdentifier(reader.GetFieldName(index)));
                     FieldType fieldType = (FieldType)reader.GetFieldType(index);
@@ -111,7 +111,7 @@ namespace AlreLor.UniversalLogParser.Common
                             sqlBuilder.Append(" TEXT");
                             break;
                     }
-                    flag = false;
+                    isFirstColumn = false;
                 }
                 sqlBuilder.Append(")");
                 return sqlBuilder.ToString();
