@@ -214,8 +214,7 @@ namespace AlreLor.UniversalLogParser.Common
                 return CursorEndOfEnumeratorError(cursor);
             // The row id is the cursor's running index, which goes up once per record read, not a
             // value stored in the file.
-            int rowIndex = cursor.GetRowIndex();
-            rowId = rowIndex;
+            rowId = cursor.GetRowIndex();
             return SQLiteErrorCode.Ok;
         }
     }
