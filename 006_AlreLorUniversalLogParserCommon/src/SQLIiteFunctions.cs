@@ -128,8 +128,7 @@ namespace AlreLor.UniversalLogParser.Common
             // The reader has already opened its input in the constructor, so the schema comes from
             // the real file; if declaring the table fails, the table is disposed so the input does
             // not stay open.
-            string sqlForDeclareTable = GetSqlForDeclareTable(virtualTable);
-            if (DeclareTable(connection, sqlForDeclareTable, ref error) == SQLiteErrorCode.Ok)
+            if (DeclareTable(connection, GetSqlForDeclareTable(virtualTable), ref error) == SQLiteErrorCode.Ok)
             {
                 table = virtualTable;
                 return SQLiteErrorCode.Ok;
@@ -141,8 +140,7 @@ namespace AlreLor.UniversalLogParser.Common
         public override SQLiteErrorCode Connect(SQLiteConnection connection, nint pClientData, string[] arguments, ref SQLiteVirtualTable table, ref string error)
         {
             ParsingModuleVirtualTable virtualTable = new ParsingModuleVirtualTable(arguments);
-            string sqlForDeclareTable = GetSqlForDeclareTable(virtualTable);
-            if (DeclareTable(connection, sqlForDeclareTable, ref error) == SQLiteErrorCode.Ok)
+            if (DeclareTable(connection, GetSqlForDeclareTable(virtualTable), ref error) == SQLiteErrorCode.Ok)
             {
                 table = virtualTable;
                 return SQLiteErrorCode.Ok;
