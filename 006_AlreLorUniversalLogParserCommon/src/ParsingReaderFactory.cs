@@ -254,9 +254,7 @@ namespace AlreLor.UniversalLogParser.Common
             //Overwrite with any command-line properties
             SerializationHelpers.SetObjectFromCmdLineString(ref output, lplArgs, "");
 
-            ILogParserInputContext formatReader = (ILogParserInputContext)output;
-
-            return formatReader;
+            return (ILogParserInputContext)output;
         }
 
         /// <summary>
