@@ -179,9 +179,7 @@ namespace AlreLor.UniversalLogParser.Common
 
         private static string GetSampleQuery(ParsingReaderFactory.InputTypes CurrentLogType)
         {
-            string sampleQuery = "SELECT * FROM 'c:\\LogFiles\\*.log' LIMIT 100";
-
-            return sampleQuery;
+            return "SELECT * FROM 'c:\\LogFiles\\*.log' LIMIT 100";
         }
 
         /// <summary>
