@@ -235,15 +235,15 @@ namespace AlreLor.UniversalLogParser.Common
             }
 
             //initialize default recordreader object according to the input type
-            bool bUseFactoryDefaularts = true;
+            bool bUseDefaultsCache = true;
             // The value passed to GetInputFormatPropertiesObject is false only when
             // usefactorydefaults is present and parses as true. A value that is not a boolean
             // makes Convert.ToBoolean throw.
             if (null != lplArgs["usefactorydefaults"] && Convert.ToBoolean(lplArgs["usefactorydefaults"]))
             {
-                bUseFactoryDefaularts = false;
+                bUseDefaultsCache = false;
             }
-            object output = ParsingReaderFactory.GetInputFormatPropertiesObject(inputType.ToString(), bUseFactoryDefaularts);
+            object output = ParsingReaderFactory.GetInputFormatPropertiesObject(inputType.ToString(), bUseDefaultsCache);
 
             //Overwrite defaults with all the config file properities if any.
             foreach (CommandLineArguments configObject in allCommandLineArgs)
