@@ -22,12 +22,11 @@ Public Class CommonRegularExpressions
 
 
     Shared m_FilePathExtractRegEx As New Lazy(Of Regex)(Function()
-                                                            Dim result = New Regex("(?<drive>(?:[a-z]:)|\\) # local drive letter 
+                                                            Return New Regex("(?<drive>(?:[a-z]:)|\\) # local drive letter 
       (?<folder>\\[^:*?""'<>\r\n]+\\) #some folder path
       (?:(?<file>[^:*?""'<>\r\n]*) #filename
       (?<extesntion>\.[^:*?""'<>\n\s.]*){1} #extension (usually don't have spaces)
       ){0,1}", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace Or RegexOptions.Singleline)
-                                                            Return result
                                                         End Function)
 
     Public Shared ReadOnly Property FilePathExtractRegEx As Regex
@@ -38,8 +37,7 @@ Public Class CommonRegularExpressions
 
 
     Shared m_NumberExtractRegEx As New Lazy(Of Regex)(Function()
-                                                          Dim result = New Regex("\b(([0-9]*\.[0-9]+([Ee][\+\-]?[0-9]+)?)|([0-9]+[Ee][\+\-]?[0-9]+)|(\d+))\b", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace)
-                                                          Return result
+                                                          Return New Regex("\b(([0-9]*\.[0-9]+([Ee][\+\-]?[0-9]+)?)|([0-9]+[Ee][\+\-]?[0-9]+)|(\d+))\b", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace)
                                                       End Function)
 
     Public Shared ReadOnly Property NumberExtractRegEx As Regex
@@ -69,8 +67,7 @@ Public Class CommonRegularExpressions
     End Property
 
     Shared m_GuidExtractRegEx As New Lazy(Of Regex)(Function()
-                                                        Dim result = New Regex("(?i)\b(?<brace>(?<curly>\{)|(?<round>\())?[\dA-F]{8}(?(brace)(?<sep>-)|(?<sep>-)?)(?:[\dA-Z]{4}(?(sep)-)){3}[\dA-F]{12}(?(curly)\})(?(round)\))\b", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace)
-                                                        Return result
+                                                        Return New Regex("(?i)\b(?<brace>(?<curly>\{)|(?<round>\())?[\dA-F]{8}(?(brace)(?<sep>-)|(?<sep>-)?)(?:[\dA-Z]{4}(?(sep)-)){3}[\dA-F]{12}(?(curly)\})(?(round)\))\b", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace)
                                                     End Function)
 
     Public Shared ReadOnly Property GuidExtractRegEx As Regex
@@ -90,8 +87,7 @@ Public Class CommonRegularExpressions
     End Property
 
     Shared m_HexNumberExtractRegEx As New Lazy(Of Regex)(Function()
-                                                             Dim result = New Regex("\b0x[0-9a-f]+\b", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace)
-                                                             Return result
+                                                             Return New Regex("\b0x[0-9a-f]+\b", RegexOptions.IgnoreCase Or RegexOptions.Compiled Or RegexOptions.IgnorePatternWhitespace)
                                                          End Function)
 
     Public Shared ReadOnly Property HexNumberExtractRegEx As Regex
