@@ -322,8 +322,7 @@ Namespace DataSourceClasses
             Dim pattern As String = blocks & nonBlocks & stringLiterals & "|" & tableNameLiterals & "|" & commentString2
             ' Singleline lets "." cross line breaks inside block comments. IgnorePatternWhitespace
             ' allows the layout and the # remarks in the block pattern.
-            Dim result As String = Regex.Replace(input, pattern, replacer, RegexOptions.Singleline Or RegexOptions.IgnorePatternWhitespace)
-            Return result
+            Return Regex.Replace(input, pattern, replacer, RegexOptions.Singleline Or RegexOptions.IgnorePatternWhitespace)
         End Function
     End Class
 
