@@ -22,11 +22,7 @@ Public Class GrokRecrodInputFormat
     ''' Records are read lazily, so no stream is opened until the caller starts enumerating.
     ''' </summary>
     Public Overrides Function GetEnumerator() As Collections.IEnumerator
-        Dim records = GetEntries()
-
-        Dim all = records.GetEnumerator()
-
-        Return all
+        Return GetEntries().GetEnumerator()
     End Function
 
     Public Overrides Function GetInputTypeCode() As String
