@@ -51,8 +51,7 @@ namespace AlreLor.InputOutput
             // The index is advanced before the open, so a file that fails to open is skipped on
             // the next call.
             Stream inStream = StreamFactory.GetStream(this._streamURIs[this._currentStreamIndex++]);
-            AdvancedTextReader reader = new AdvancedTextReader(inStream, this.Options);
-            return reader;
+            return new AdvancedTextReader(inStream, this.Options);
         }
 
         public override int Read()
