@@ -14,9 +14,7 @@ namespace AlreLor.InputOutput
         /// </summary>
         public static MultiFileTextReader GetMultiFileTextReader(string from, int recurse = -1, AdvancedTextReaderOptions options = null)
         {
-            Queue<string> _streamURIs = UnglobFilesRecurse(from, recurse);
-            MultiFileTextReader Streams = new MultiFileTextReader(_streamURIs.ToArray(), options);
-            return Streams;
+            return new MultiFileTextReader(UnglobFilesRecurse(from, recurse).ToArray(), options);
         }
 
         public static Queue<string> UnglobFilesRecurse(string from, int recurse = -1, bool bIgnoreError = false)
