@@ -217,9 +217,7 @@ Implements ILogParserInputContext
 		End If
 
 		Dim ft = FieldType.String
-		Dim k = ValueExtractor.GetFieldType(index)
-
-		Dim valueType As Type = k
+		Dim valueType As Type = ValueExtractor.GetFieldType(index)
 		Dim nonNullableType As Type = If(valueType.IsGenericType AndAlso valueType.GetGenericTypeDefinition() = GetType(Nullable(Of )),
 				Nullable.GetUnderlyingType(valueType), valueType)
 
