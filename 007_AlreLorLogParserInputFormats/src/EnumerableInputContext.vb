@@ -102,7 +102,7 @@ Public MustInherit Class EnumerableInputContext
 
       Select Case (index - fieldsCount)
         Case 0
-          Return 1
+          Return FieldType.Integer
         Case Else
           Throw New IndexOutOfRangeException(String.Format("Index {0} is out of range for a collection with {1} elements.", index, fieldsCount))
       End Select
