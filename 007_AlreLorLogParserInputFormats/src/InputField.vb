@@ -92,7 +92,7 @@ Class Field
     End Property
 
     Public Overrides Function ToString() As String
-        Return String.Format("Name: {0}" & vbLf & "Type: {1}" & vbLf & "Format: {2}", _name, CType(_type, FieldType).ToString("G"), _format)
+        Return String.Format("Name: {0}" & vbLf & "Type: {1}" & vbLf & "Format: {2}", _name, _type.ToString("G"), _format)
     End Function
 End Class
 
