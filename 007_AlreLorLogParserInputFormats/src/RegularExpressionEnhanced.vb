@@ -311,7 +311,7 @@ Public Class RegularExpressionEnhanced
         ' is always 0 and the full-record regex supplies the fields.
         If EntireFileIsOneRecord Then
             _CurrentRecordNumber += 1
-            _fields(1).Value = CInt(0)
+            _fields(1).Value = 0
             _fields(2).Value = _CurrentRecordNumber
             If IncludeFullRecord = True Or _regExFullRecord IsNot Nothing Then fullRecordStringBuilder = New StringBuilder(_currLine)
 
