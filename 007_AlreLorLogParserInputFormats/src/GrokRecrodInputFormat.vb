@@ -117,7 +117,7 @@ Public Class GrokRecrodInputFormat
         Dim tVE = New AlreLor.InputOutput.ValueExtractors.RegExValueExtractor(LineRegExConfiguration, Culture)
         ' Init runs before the assignment, so if it throws, ValueExtractor keeps its previous
         ' value.
-        CType(tVE, IValuesExtractor).Init()
+        tVE.Init()
         Me.ValueExtractor = tVE
     End Sub
 End Class
