@@ -227,10 +227,9 @@ Public Class CustomDotNetPlugin
             End If
         End If
 
-        Dim assem As Reflection.Assembly = compileRes.CompiledAssembly
         ' Assembly.CreateInstance returns Nothing when no type has this full name, for example
         ' when a full-mode script declares a different namespace or class name.
-        Dim res As Object = assem.CreateInstance([Namespace] + "." + ClassName)
+        Dim res As Object = compileRes.CompiledAssembly.CreateInstance([Namespace] + "." + ClassName)
 
         If res Is Nothing Then Throw New NullReferenceException("Error executing DotNet script code - cannot create an instance of type: " + [Namespace] + "." + ClassName)
 
