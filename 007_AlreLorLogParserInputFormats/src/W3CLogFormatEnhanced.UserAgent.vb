@@ -52,17 +52,17 @@ Partial Public Class W3CLogFormatEnhanced
 				If Not String.IsNullOrEmpty(deviceInfo) Then
 					result.Append("Device=")
 					' ";" separates pairs in the result, so it becomes "+" inside values.
-					result.Append(deviceInfo.ToString().ToString().Replace(";", "+"))
+					result.Append(deviceInfo.Replace(";", "+"))
 					result.Append(";")
 				End If
 				If Not String.IsNullOrEmpty(brandInfo) Then
 					result.Append("DeviceBrand=")
-					result.Append(brandInfo.ToString().ToString().Replace(";", "+"))
+					result.Append(brandInfo.Replace(";", "+"))
 					result.Append(";")
 				End If
 				If Not String.IsNullOrEmpty(modelInfo) Then
 					result.Append("DeviceModel=")
-					result.Append(modelInfo.ToString().ToString().Replace(";", "+"))
+					result.Append(modelInfo.Replace(";", "+"))
 					result.Append(";")
 				End If
 			Else
