@@ -480,9 +480,8 @@ Public Class MediaFilesMetaDataInputFormat
                 mf.Dispose()
 
             Catch ex As Exception
-                Dim exc As Exception = ex
                 ret = New MediaMetaDataRecord
-                ret.CorruptionReasons = exc.Message
+                ret.CorruptionReasons = ex.Message
                 ret.PossiblyCorrupt = True
                 ret.Name = fname
                 ' The length is retried here on its own. A missing or stream-only path then
