@@ -487,8 +487,7 @@ Public Class MediaFilesMetaDataInputFormat
                 ' The length is retried here on its own. A missing or stream-only path then
                 ' leaves LengthInBytes at 0 instead of failing the error record.
                 Try
-                    Dim la = New FileInfo(ret.Name).Length
-                    ret.LengthInBytes = la
+                    ret.LengthInBytes = New FileInfo(ret.Name).Length
                 Catch
 
                 End Try
