@@ -259,7 +259,6 @@ Public Class EvtxECmdEventLogParser
                 Next
             Catch ex As Exception
                 ' Records already yielded from a stream that later fails stay in the output.
-                Dim LocalException As Exception = ex
                 ErrosToIgnore -= 1
                 If ErrosToIgnore <= 0 Then
                     Throw
