@@ -52,8 +52,7 @@ Public Class ServiceProviders
                     Throw New ArgumentException("There is already a service provider of type " + GetType(Tprovider).Name)
                 End If
             End If
-            Dim tobj = New Tprovider()
-            AddProvider(Of Tprovider)(tobj, bCheckIfExists)
+            AddProvider(Of Tprovider)(New Tprovider(), bCheckIfExists)
         End SyncLock
     End Sub
 
