@@ -11,29 +11,29 @@ Public Class DataTableOperations
     ''' <summary>
     ''' Relational Project Operator on the DataTable
     ''' </summary>
-    ''' <param name="Table__1">Input Table on which Project operation is to be performed.</param>
-    ''' <param name="Columns__2">List of Columns passed in as DataColumn, to be acted upon</param>
+    ''' <param name="Table">Input Table on which Project operation is to be performed.</param>
+    ''' <param name="Columns">List of Columns passed in as DataColumn, to be acted upon</param>
     ''' <param name="Include">Option to either include the passed in column names, or exclude them</param>
     ''' <remarks>Returns the Resultant Table to the calling method/procedure</remarks>
     ''' <returns>Returns the DataTable as result of the Project Operation on the passed in DataTable 'Table'.</returns>
-    Public Overloads Shared Function Project(Table__1 As DataTable, Columns__2() As DataColumn, Include As Boolean) As DataTable
+    Public Overloads Shared Function Project(Table As DataTable, Columns() As DataColumn, Include As Boolean) As DataTable
         ' Works on a copy, so the caller's table keeps all its columns and only the copy loses
         ' any.
-        Dim Result As DataTable = Table__1.Copy
+        Dim Result As DataTable = Table.Copy
         Result.TableName = "Project"
 
         ' Number of columns to drop. Example: with 5 columns and 2 passed, Include True gives 3
         ' and Include False gives 2. Each passed column must name a different column of Table, or
         ' this count won't match the matches found below.
-        Dim nDeleteCol As Integer = CInt(If(Include, Table__1.Columns.Count - Columns__2.Length, Columns__2.Length))
+        Dim nDeleteCol As Integer = CInt(If(Include, Table.Columns.Count - Columns.Length, Columns.Length))
         Dim DeletedColumns(nDeleteCol - 1) As String
         Dim cDelCol As Integer = 0
 
         For i = 0 To Result.Columns.Count - 1
             Dim CurrentColumnName As String = Result.Columns.Item(i).ColumnName
             Dim Match As Boolean = False
-            For j = 0 To Columns__2.Length - 1
-                If CurrentColumnName = Columns__2(j).ColumnName Then
+            For j = 0 To Columns.Length - 1
+                If CurrentColumnName = Columns(j).ColumnName Then
                     Match = True
                     Exit For
                 End If
@@ -67,14 +67,14 @@ Public Class DataTableOperations
     ''' Relational Project Operator on the <see cref="DataTable"/>
     ''' </summary>
     ''' <param name="Table">Input Table on which Project operation is to be performed</param>
-    ''' <param name="Columns__1">List of Columns passed in as column names, to be acted upon</param>
+    ''' <param name="Columns">List of Columns passed in as column names, to be acted upon</param>
     ''' <remarks>Returns the Resultant <see cref="DataTable"/> to the calling method/procedure</remarks>
     ''' <returns>Returns the <see cref="DataTable"/> as result of the Project Operation on the passed in <see cref="DataTable"/> 'Table'.</returns>
-    Public Overloads Shared Function Project(Table As DataTable, ParamArray Columns__1() As String) As DataTable
+    Public Overloads Shared Function Project(Table As DataTable, ParamArray Columns() As String) As DataTable
         ' Names are looked up in Table, and each one must exist there.
-        Dim _Columns(Columns__1.Length - 1) As DataColumn
-        For i = 0 To Columns__1.Length - 1
-            _Columns(i) = Table.Columns.Item(Columns__1(i))
+        Dim _Columns(Columns.Length - 1) As DataColumn
+        For i = 0 To Columns.Length - 1
+            _Columns(i) = Table.Columns.Item(Columns(i))
         Next
         Return Project(Table, _Columns, True)
     End Function
@@ -83,14 +83,14 @@ Public Class DataTableOperations
     ''' Relational Project Operator on the <see cref="DataTable"/>
     ''' </summary>
     ''' <param name="Table">Input <see cref="DataTable"/> on which Project operation is to be performed</param>
-    ''' <param name="Columns__1">Names of the Column as <see cref="String"/>s, to be acted upon</param>
+    ''' <param name="Columns">Names of the Column as <see cref="String"/>s, to be acted upon</param>
     ''' <param name="Include">Option to either include the passed in column names, or exclude them. Passing True implies that you want to include only the passed in columns, and vice versa.</param>
     ''' <remarks>Returns the Resultant <see cref="DataTable"/> to the calling method/procedure</remarks>
     ''' <returns>Returns the <see cref="DataTable"/> as result of the Project Operation on the passed in <see cref="DataTable"/> 'Table'.</returns>
-    Public Overloads Shared Function Project(Table As DataTable, Include As Boolean, ParamArray Columns__1() As String) As DataTable
-        Dim _Columns(Columns__1.Length - 1) As DataColumn
-        For i = 0 To Columns__1.Length - 1
-            _Columns(i) = Table.Columns.Item(Columns__1(i))
+    Public Overloads Shared Function Project(Table As DataTable, Include As Boolean, ParamArray Columns() As String) As DataTable
+        Dim _Columns(Columns.Length - 1) As DataColumn
+        For i = 0 To Columns.Length - 1
+            _Columns(i) = Table.Columns.Item(Columns(i))
         Next
         Return Project(Table, _Columns, Include)
     End Function
@@ -359,10 +359,10 @@ Public Class DataTableOperations
     ''' <summary>
     ''' Relational Duplicate-eliminating projection on one or more columns of a table
     ''' </summary>
-    ''' <param name="Table__1">Table on which operation is to be performed</param>
+    ''' <param name="Table">Table on which operation is to be performed</param>
     ''' <param name="Columns">Columns of the table on which Distinct is to be performed</param>
     ''' <returns>Resulting <see cref="DataTable"/></returns>
-    Public Overloads Shared Function Distinct(Table__1 As DataTable, Columns() As DataColumn) As DataTable
+    Public Overloads Shared Function Distinct(Table As DataTable, Columns() As DataColumn) As DataTable
         Dim Result As New DataTable("Distinct")
         Dim SortExpression As String = String.Empty
         For i = 0 To Columns.Length - 1
@@ -373,7 +373,7 @@ Public Class DataTableOperations
         Next
         ' Sorting puts equal tuples next to each other, so comparing with the previous row alone
         ' removes every duplicate. The output follows this sort order.
-        Dim DistinctColumns() As DataRow = Table__1.Select(String.Empty, SortExpression.Substring(0, SortExpression.Length - 1))
+        Dim DistinctColumns() As DataRow = Table.Select(String.Empty, SortExpression.Substring(0, SortExpression.Length - 1))
         Dim PreviousValues(), CurrentValues() As Object
         PreviousValues = Nothing
         CurrentValues = Nothing
@@ -419,12 +419,12 @@ Public Class DataTableOperations
     ''' Relational Duplicate-eliminating projection on one or more columns of a table
     ''' </summary>
     ''' <param name="Table">Table on which operation is to be performed</param>
-    ''' <param name="Columns__1">Columns of the table on which Distinct is to be performed</param>
+    ''' <param name="Columns">Columns of the table on which Distinct is to be performed</param>
     ''' <returns>Resulting <see cref="DataTable"/></returns>
-    Public Overloads Shared Function Distinct(Table As DataTable, ParamArray Columns__1() As String) As DataTable
-        Dim _C(Columns__1.Length - 1) As DataColumn
-        For i = 0 To Columns__1.Length - 1
-            _C(i) = Table.Columns(Columns__1(i))
+    Public Overloads Shared Function Distinct(Table As DataTable, ParamArray Columns() As String) As DataTable
+        Dim _C(Columns.Length - 1) As DataColumn
+        For i = 0 To Columns.Length - 1
+            _C(i) = Table.Columns(Columns(i))
         Next
         Return Distinct(Table, _C)
     End Function
@@ -468,13 +468,13 @@ Public Class DataTableOperations
     ''' <summary>
     ''' Apply Transitive Closure on a <see cref="DataTable"/>
     ''' </summary>
-    ''' <param name="Input__1">Input <see cref="DataTable"/> on which Transitive Closure is to be applied</param>
+    ''' <param name="Input">Input <see cref="DataTable"/> on which Transitive Closure is to be applied</param>
     ''' <param name="ParentColumn">Parent Column colum Name</param>
     ''' <param name="ChildColumn">Child Column Name</param>
     ''' <returns>Resulting <see cref="DataTable"/> with the specified Transitive Closure</returns>
-    Public Shared Function TClose(ByVal Input__1 As DataTable, ByVal ParentColumn As String, ByVal ChildColumn As String) As DataTable
+    Public Shared Function TClose(ByVal Input As DataTable, ByVal ParentColumn As String, ByVal ChildColumn As String) As DataTable
         ' Only the parent and child columns take part.
-        Dim Result As DataTable = Project(Input__1.Copy, ParentColumn, ChildColumn)
+        Dim Result As DataTable = Project(Input.Copy, ParentColumn, ChildColumn)
         Dim T1 As DataTable = Result.Copy
         T1.TableName = "temp"
         Dim T2 As DataTable = Result.Copy
