@@ -25,7 +25,7 @@ Public Class DataTableOperations
         ' Number of columns to drop. Example: with 5 columns and 2 passed, Include True gives 3
         ' and Include False gives 2. Each passed column must name a different column of Table, or
         ' this count won't match the matches found below.
-        Dim nDeleteCol As Integer = CInt(If(Include, Table.Columns.Count - Columns.Length, Columns.Length))
+        Dim nDeleteCol As Integer = If(Include, Table.Columns.Count - Columns.Length, Columns.Length)
         Dim DeletedColumns(nDeleteCol - 1) As String
         Dim cDelCol As Integer = 0
 
