@@ -332,9 +332,9 @@ Public Class DataTableOperations
         For i = 0 To SJC.Length - 1
             SJC(i) = Second.Columns(i)
         Next
-        Dim YT As DataTable = Join(First, Second, FJC, SJC)
-        YT.TableName = "Intersect"
-        Return YT
+        Dim IntersectTable As DataTable = Join(First, Second, FJC, SJC)
+        IntersectTable.TableName = "Intersect"
+        Return IntersectTable
     End Function
 
     ''' <summary>
