@@ -114,7 +114,7 @@ Public Class SqlServerDataSource
 
 
     <Description("Command execution timeout in seconds")>
-    <DefaultValue(CInt(300))>
+    <DefaultValue(300)>
     Public Property CommandTimeout As Integer
 
     Public Overrides Function GetData(Command As String) As Object
