@@ -123,23 +123,23 @@ Public Class SqlServerDataSource
 
         Dim cns As String = Me.DbConnectionString
 
-        Dim m_connection As SqlConnection = m_DbConnections.GetOrAdd($"{m_connectionid.ToString()}_{cns}")
-        Dim m_command As SqlCommand = m_connection.CreateCommand
-        m_command.CommandText = Command
-        m_command.CommandTimeout = Me.CommandTimeout
+        Dim connection As SqlConnection = m_DbConnections.GetOrAdd($"{m_connectionid.ToString()}_{cns}")
+        Dim cmd As SqlCommand = connection.CreateCommand
+        cmd.CommandText = Command
+        cmd.CommandTimeout = Me.CommandTimeout
 
         Try
             ' The shared connection stays open between calls and is opened here only when it is
             ' Closed.
-            If m_connection.State = ConnectionState.Closed Then m_connection.Open()
+            If connection.State = ConnectionState.Closed Then connection.Open()
         Catch ex As SqlException
             Throw
         End Try
 
-        Dim m_adapter As New SqlDataAdapter(m_command)
+        Dim adapter As New SqlDataAdapter(cmd)
         Dim ds As New DataSet
         ' Each result set of the command becomes one table in ds.
-        m_adapter.Fill(ds)
+        adapter.Fill(ds)
 
         If ds IsNot Nothing Then
             For Each dataTable As DataTable In ds.Tables
