@@ -143,27 +143,27 @@ Public Class SqlServerDataSource
 
         If ds IsNot Nothing Then
             For Each dataTable As DataTable In ds.Tables
-                Dim intColIndex1 As New List(Of Integer)
-                Dim intColIndex2 As New List(Of Integer)
+                Dim intGeographyColIndexes As New List(Of Integer)
+                Dim intGeometryColIndexes As New List(Of Integer)
                 For Each column As DataColumn In dataTable.Columns
                     If column.DataType Is GetType(SqlGeography) Then
-                        intColIndex1.Add(column.Ordinal)
+                        intGeographyColIndexes.Add(column.Ordinal)
                     ElseIf column.DataType Is GetType(SqlGeometry) Then
-                        intColIndex2.Add(column.Ordinal)
+                        intGeometryColIndexes.Add(column.Ordinal)
                     End If
                 Next
-                If intColIndex1.Count > 0 Then
+                If intGeographyColIndexes.Count > 0 Then
                     'Suspend the Table events 
                     dataTable.BeginLoadData()
                     ' New columns are appended at the end, so the ordinals collected above stay
                     ' valid. A result column already named "<col>.Latitude" or "<col>.Longitude"
                     ' makes Add throw DuplicateNameException.
-                    For Each intColIndex As Integer In intColIndex1
+                    For Each intColIndex As Integer In intGeographyColIndexes
                         dataTable.Columns.Add(dataTable.Columns(intColIndex).ColumnName + ".Latitude", GetType(Double))
                         dataTable.Columns.Add(dataTable.Columns(intColIndex).ColumnName + ".Longitude", GetType(Double))
 
                     Next
-                    For Each intColIndex As Integer In intColIndex1
+                    For Each intColIndex As Integer In intGeographyColIndexes
                         Dim colName As String = dataTable.Columns(intColIndex).ColumnName
                         Dim NewLatColName As String = colName + ".Latitude"
                         Dim NewLongColName As String = colName + ".Longitude"
@@ -179,16 +179,16 @@ Public Class SqlServerDataSource
                     Next
                     dataTable.EndLoadData()
                 End If
-                If intColIndex2.Count > 0 Then
+                If intGeometryColIndexes.Count > 0 Then
                     dataTable.BeginLoadData()
-                    For Each intColIndex As Integer In intColIndex2
+                    For Each intColIndex As Integer In intGeometryColIndexes
                         ' Geometry columns get "<col>.STX" and "<col>.STY", built the same way as
                         ' the geography pair above.
                         dataTable.Columns.Add(dataTable.Columns(intColIndex).ColumnName + ".STX", GetType(Double))
                         dataTable.Columns.Add(dataTable.Columns(intColIndex).ColumnName + ".STY", GetType(Double))
 
                     Next
-                    For Each intColIndex As Integer In intColIndex2
+                    For Each intColIndex As Integer In intGeometryColIndexes
                         Dim colName As String = dataTable.Columns(intColIndex).ColumnName
                         Dim NewLatColName As String = colName + ".STX"
                         Dim NewLongColName As String = colName + ".STY"
