@@ -56,8 +56,7 @@ Namespace DataSourceClasses
         ''' </summary>
         Private Shared m_DbConnections As New LockingConcurrentDictionary(Of String, SQLiteConnection)(Function(x)
                                                                                                            Dim connStr = x.Substring(x.IndexOf("_") + 1)
-                                                                                                           Dim sc As New SQLiteConnection(connStr)
-                                                                                                           Return sc
+                                                                                                           Return New SQLiteConnection(connStr)
                                                                                                        End Function)
 
         Public Sub New()
