@@ -141,32 +141,32 @@ Public Class VBEvalProvider
         Dim evaluator As Object = Nothing
         Dim returnValue As Object = Nothing
 
-        Dim cSharpCode As New System.Text.StringBuilder("")
+        Dim scriptCode As New System.Text.StringBuilder("")
 
         Dim lineNumOffset As Integer = 0
 
 
         If Not m_ProvideFullCode Then
             For Each fName In [Imports]
-                cSharpCode.Append("Imports " & fName & vbCrLf)
+                scriptCode.Append("Imports " & fName & vbCrLf)
             Next
-            cSharpCode.Append("Namespace AlreLor.ScriptingServices" & vbCrLf)
-            cSharpCode.Append("Class EvalRunTime " & vbCrLf)
-            cSharpCode.Append("Public Function EvaluateIt(parameters as String) As Object " & vbCrLf)
+            scriptCode.Append("Namespace AlreLor.ScriptingServices" & vbCrLf)
+            scriptCode.Append("Class EvalRunTime " & vbCrLf)
+            scriptCode.Append("Public Function EvaluateIt(parameters as String) As Object " & vbCrLf)
 
             ' Counts the wrapper lines above the snippet. With the 8 default imports plus 3 header
             ' lines there are 11 line breaks, so Split gives 12 parts and the offset is 11.
-            lineNumOffset = cSharpCode.ToString.Split(Chr(13)).Length - 1
-            cSharpCode.Append(vbCode & vbCrLf)
-            cSharpCode.Append("End Function " & vbCrLf)
-            cSharpCode.Append("End Class " & vbCrLf)
-            cSharpCode.Append("End Namespace" & vbCrLf)
-            Logger.Debug("Running the following .Net script:" & vbCrLf & cSharpCode.ToString(), Nothing)
+            lineNumOffset = scriptCode.ToString.Split(Chr(13)).Length - 1
+            scriptCode.Append(vbCode & vbCrLf)
+            scriptCode.Append("End Function " & vbCrLf)
+            scriptCode.Append("End Class " & vbCrLf)
+            scriptCode.Append("End Namespace" & vbCrLf)
+            Logger.Debug("Running the following .Net script:" & vbCrLf & scriptCode.ToString(), Nothing)
         Else
-            cSharpCode.Append(vbCode)
+            scriptCode.Append(vbCode)
         End If
 
-        results = provider.CompileAssemblyFromSource(CompilerParameters, cSharpCode.ToString)
+        results = provider.CompileAssemblyFromSource(CompilerParameters, scriptCode.ToString)
 
         If (results.Errors.Count <> 0) Then
             ' Replaces the collection rather than filling it, so a collection obtained before this
