@@ -76,8 +76,7 @@ Public Class VBEvalProvider
         If String.IsNullOrWhiteSpace(folder) Then Return
         If Not Directory.Exists(folder) Then Return
         ' Scans subfolders too, so nested add-in folders are referenced.
-        For Each fi As String In Directory.GetFiles(folder, "*.dll", SearchOption.AllDirectories)
-            Dim fileName = fi
+        For Each fileName As String In Directory.GetFiles(folder, "*.dll", SearchOption.AllDirectories)
             Try
                 AddRefferenceAssemly(cParmas, fileName)
             Catch ex As Exception
