@@ -230,31 +230,31 @@ Public Class SerializationHelpers
                         Dim sName As String = prp.PropertyType.Name
                         If sName = GetType(Integer).Name Then
                             Dim val As Integer = CInt(sValue)
-                            If prp.GetValue(obj, Nothing) <> CInt(val) Then
-                                prp.SetValue(obj, CInt(val), Nothing)
+                            If prp.GetValue(obj, Nothing) <> val Then
+                                prp.SetValue(obj, val, Nothing)
                             End If
                         ElseIf sName = GetType(Double).Name Then
                             Dim val As Double = CDbl(sValue)
-                            If prp.GetValue(obj, Nothing) <> CDbl(val) Then
-                                prp.SetValue(obj, CDbl(val), Nothing)
+                            If prp.GetValue(obj, Nothing) <> val Then
+                                prp.SetValue(obj, val, Nothing)
                             End If
                         ElseIf sName = GetType(Decimal).Name Then
                             Dim val As Decimal = CDec(sValue)
-                            If prp.GetValue(obj, Nothing) <> CDec(val) Then
-                                prp.SetValue(obj, CDec(val), Nothing)
+                            If prp.GetValue(obj, Nothing) <> val Then
+                                prp.SetValue(obj, val, Nothing)
                             End If
                         ElseIf sName = GetType(DateTime).Name Then
                             Dim val As DateTime = CDate(sValue)
                             If prp.GetValue(obj, Nothing) <> val Then
-                                prp.SetValue(obj, CDate(val), Nothing)
+                                prp.SetValue(obj, val, Nothing)
                             End If
                         ElseIf sName = GetType(Boolean).Name Then
                             sValue = sValue.ToUpper()
                             Select Case sValue
                                 Case "1", "ON", "TRUE", "T"
-                                    prp.SetValue(obj, CBool(True), Nothing)
+                                    prp.SetValue(obj, True, Nothing)
                                 Case "0", "OFF", "FALSE", "F"
-                                    prp.SetValue(obj, CBool(False), Nothing)
+                                    prp.SetValue(obj, False, Nothing)
                                 Case Else
                             End Select
                         ElseIf sName = GetType(String).Name Then
