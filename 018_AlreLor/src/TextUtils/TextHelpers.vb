@@ -30,8 +30,8 @@ Public Class TextHelpers
             Dim mc As MatchCollection = r.Matches(l)
             sb.AppendLine(l.Trim(vbCrLf, vbLf))
             If (mc.Count > 0) Then
-                Dim sKeyword As String = mc.Item(0).Groups.Item("kwrd").Value.ToString().ToUpper().Replace("_", "").Replace(" ", "")
-                Dim sFileName = mc.Item(0).Groups.Item("val").Value.ToString()
+                Dim sKeyword As String = mc.Item(0).Groups.Item("kwrd").Value.ToUpper().Replace("_", "").Replace(" ", "")
+                Dim sFileName = mc.Item(0).Groups.Item("val").Value
                 If (Not (sKeyword = "INSERTFILE" Or sKeyword = "IMPORTFILE" Or sKeyword = "INCLUDEFILE")) Then
                     Continue For
                 End If
