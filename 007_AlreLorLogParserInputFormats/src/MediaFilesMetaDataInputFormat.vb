@@ -109,8 +109,7 @@ Public Class MediaFilesMetaDataInputFormat
             End If
 
             If m_IncludeMediaProperties Then
-                Dim mm As String = Utilities.GenericObjectSerializer.DumpObjectToReadableStringWithNewLines(p, "")
-                MediaProperties = mm
+                MediaProperties = Utilities.GenericObjectSerializer.DumpObjectToReadableStringWithNewLines(p, "")
             End If
 
             If p.Codecs IsNot Nothing Then
