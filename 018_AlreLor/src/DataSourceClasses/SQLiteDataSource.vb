@@ -82,9 +82,8 @@ Namespace DataSourceClasses
         Public Overrides Function GetData(Command As String) As Object
 
             Output.Length = 0
-            Dim connectionString As String = DbConnectionString
 
-            Dim sqlCon = m_DbConnections.GetOrAdd(m_connectionid.ToString & "_" & connectionString)
+            Dim sqlCon = m_DbConnections.GetOrAdd(m_connectionid.ToString & "_" & DbConnectionString)
             Dim sccmd As SQLiteCommand = sqlCon.CreateCommand
             sccmd.CommandText = Command
             sccmd.CommandTimeout = Me.CommandTimeout
