@@ -121,9 +121,7 @@ Public Class SqlServerDataSource
         ' Output is reset on every call, so it only holds text from the current command.
         Output.Length = 0
 
-        Dim cns As String = Me.DbConnectionString
-
-        Dim connection As SqlConnection = m_DbConnections.GetOrAdd($"{m_connectionid.ToString()}_{cns}")
+        Dim connection As SqlConnection = m_DbConnections.GetOrAdd($"{m_connectionid.ToString()}_{Me.DbConnectionString}")
         Dim cmd As SqlCommand = connection.CreateCommand
         cmd.CommandText = Command
         cmd.CommandTimeout = Me.CommandTimeout
