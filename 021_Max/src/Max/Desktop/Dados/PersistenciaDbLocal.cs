@@ -134,8 +134,7 @@ namespace Max.Desktop.Dados
                 objectCommand.Connection = connection;
                 // CommandTimeout is in seconds.
                 objectCommand.CommandTimeout = 12000;
-                object valor = objectCommand.ExecuteNonQuery();
-                return valor;
+                return objectCommand.ExecuteNonQuery();
             }
             catch (Exception ex)
             {
@@ -157,8 +156,7 @@ namespace Max.Desktop.Dados
                 connection.Open();
                 objectCommand.Connection = connection;
                 objectCommand.CommandTimeout = 12000;
-                object valor = objectCommand.ExecuteScalar();
-                return valor;
+                return objectCommand.ExecuteScalar();
             }
             catch (Exception ex)
             {
