@@ -261,7 +261,7 @@ namespace Max.Desktop.Forms
                     // Integer division gives the wait in whole minutes between rounds. With the
                     // defaults of 60 and 19 it is 3 minutes. The check above keeps the result at
                     // least 1.
-                    var delay = (int)downloadACadaMinutos/ qtdDownloadConfigurado;
+                    var delay = downloadACadaMinutos/ qtdDownloadConfigurado;
                     
                     // On the first pass this uses the time stored by an earlier session, so the
                     // gap between rounds also holds after a restart.
