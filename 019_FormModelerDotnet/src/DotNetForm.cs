@@ -107,7 +107,7 @@ namespace FormModeler_Dotnet
                     _exportThread.Abort();
                 }
 
-                _exportThread = new System.Threading.Thread((ThreadStart)(() =>
+                _exportThread = new System.Threading.Thread(() =>
                 {
                     if (DevExpress.XtraSplashScreen.SplashScreenManager.Default != null && DevExpress.XtraSplashScreen.SplashScreenManager.Default.IsSplashFormVisible)
                     {
@@ -125,7 +125,7 @@ namespace FormModeler_Dotnet
 
                     DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm();
                     System.Windows.Forms.Application.Run(m_exportdataform);
-                }));
+                });
 
                 _exportThread.SetApartmentState(ApartmentState.STA);
                 _exportThread.Start();
@@ -147,10 +147,10 @@ namespace FormModeler_Dotnet
                     _euroThread.Abort();
                 }
 
-                _euroThread = new System.Threading.Thread((ThreadStart)(() =>
+                _euroThread = new System.Threading.Thread(() =>
                 {
                     result = DotNetForm.ShowEUROSelectFunc();
-                }));
+                });
                 _euroThread.SetApartmentState(System.Threading.ApartmentState.STA);
                 _euroThread.IsBackground = true;
                 _euroThread.Name = "EUROForm";
@@ -186,10 +186,10 @@ namespace FormModeler_Dotnet
             Monitor.Enter(DotNetForm.lockObject);
             try
             {
-                _thread = new System.Threading.Thread((ThreadStart)(() =>
+                _thread = new System.Threading.Thread(() =>
                 {
                     result = DotNetForm.ShowPatternSettingFunc();
-                }));
+                });
                 _thread.SetApartmentState(System.Threading.ApartmentState.STA);
                 _thread.IsBackground = true;
                 _thread.Name = "PatternForm";
@@ -225,10 +225,10 @@ namespace FormModeler_Dotnet
             Monitor.Enter(DotNetForm.lockObject);
             try
             {
-                _thread = new System.Threading.Thread((ThreadStart)(() =>
+                _thread = new System.Threading.Thread(() =>
                 {
                     result = DotNetForm.ShowEditCornerFunc(type, size);
-                }));
+                });
                 _thread.SetApartmentState(System.Threading.ApartmentState.STA);
                 _thread.IsBackground = true;
                 _thread.Name = "EditCorner";
@@ -277,10 +277,10 @@ namespace FormModeler_Dotnet
             Monitor.Enter(DotNetForm.lockObject);
             try
             {
-                _thread = new System.Threading.Thread((ThreadStart)(() =>
+                _thread = new System.Threading.Thread(() =>
                 {
                     result = DotNetForm.ShowEditFormworkFunc(type, size);
-                }));
+                });
                 _thread.SetApartmentState(System.Threading.ApartmentState.STA);
                 _thread.IsBackground = true;
                 _thread.Name = "EditFormwork";
@@ -324,10 +324,10 @@ namespace FormModeler_Dotnet
             Monitor.Enter(DotNetForm.lockObject);
             try
             {
-                _thread = new System.Threading.Thread((ThreadStart)(() =>
+                _thread = new System.Threading.Thread(() =>
                 {
                     result = DotNetForm.ShowSettingFormFunc(type);
-                }));
+                });
                 _thread.SetApartmentState(System.Threading.ApartmentState.STA);
                 _thread.IsBackground = true;
                 _thread.Name = "SettingForm";
