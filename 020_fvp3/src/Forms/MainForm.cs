@@ -570,7 +570,7 @@ namespace fvp3.Forms
 
                             gaHelper.TrackOpenFileEvent(filePath, fileType, Globals.LicenseStateFvp, GAHelper.GAFileOpenResult.Canceled);
 
-                            // Case where canceling out of opening form fires off FVP-213
+                            // Case where canceling out of opening form leaves no tab open
                             if (tabbedView1.Documents.ToArray().Length == 0)
                             {
                                 loadHomeControl();
@@ -632,7 +632,7 @@ namespace fvp3.Forms
                 {
                     XtraMessageBox.Show(Resources.strings.FileLoadCancelledMessage, Resources.strings.Cancelled, MessageBoxButtons.OK);
 
-                    // Case where canceling out of opening form fires off FVP-213
+                    // Case where canceling out of opening form leaves no tab open
                     if (tabbedView1.Documents.ToArray().Length == 0)
                     {
                         loadHomeControl();
