@@ -621,14 +621,14 @@ namespace fvp3.Forms
             if (!Globals.RichEditHasLoaded)
             {
                 var loadTask = new RichEditLoadTask("", null);
-                var test = new LoadTaskForm(loadTask);
-                test.SetStrings(Resources.strings.Loading, Resources.strings.TextLoadingProgress);
+                var loadTaskForm = new LoadTaskForm(loadTask);
+                loadTaskForm.SetStrings(Resources.strings.Loading, Resources.strings.TextLoadingProgress);
                 Globals.AllowDragAndDrop = false;
-                test.ShowDialog(this);
+                loadTaskForm.ShowDialog(this);
                 Globals.AllowDragAndDrop = true;
                 Globals.RichEditHasLoaded = true;
 
-                if (test.Cancelled())
+                if (loadTaskForm.Cancelled())
                 {
                     XtraMessageBox.Show(Resources.strings.FileLoadCancelledMessage, Resources.strings.Cancelled, MessageBoxButtons.OK);
 
@@ -1427,14 +1427,14 @@ namespace fvp3.Forms
         {
             CheckForUpdateTask cfu = new CheckForUpdateTask("", null);
 
-            var test = new LoadTaskForm(cfu);
-            test.SetStrings(Resources.strings.CheckForUpdatesTitle, Resources.strings.CheckingForUpdates);
-            test.SetCancelMessage(Resources.strings.CheckingForUpdatesCancel);
+            var loadTaskForm = new LoadTaskForm(cfu);
+            loadTaskForm.SetStrings(Resources.strings.CheckForUpdatesTitle, Resources.strings.CheckingForUpdates);
+            loadTaskForm.SetCancelMessage(Resources.strings.CheckingForUpdatesCancel);
             Globals.AllowDragAndDrop = false;
-            test.ShowDialog(this);
+            loadTaskForm.ShowDialog(this);
             Globals.AllowDragAndDrop = true;
 
-            if (test.Cancelled())
+            if (loadTaskForm.Cancelled())
             {
                 return;
             }
