@@ -379,23 +379,23 @@ namespace FormModeler_Dotnet
 
             if (jRESULT["INCORNER"].HasValues)
             {
-                JObject jb1 = (JObject)jRESULT["INCORNER"];
+                JObject incorner = (JObject)jRESULT["INCORNER"];
             }
             if (jRESULT["OUTCORNER"].HasValues)
             {
-                JObject jb2 = (JObject)jRESULT["OUTCORNER"];
+                JObject outcorner = (JObject)jRESULT["OUTCORNER"];
             }
             if (jRESULT["JOINTFILLER"].HasValues)
             {
-                JObject jb3 = (JObject)jRESULT["JOINTFILLER"];
+                JObject jointFiller = (JObject)jRESULT["JOINTFILLER"];
             }
             if (jRESULT["FLATTIE"].HasValues)
             {
-                JObject jb4 = (JObject)jRESULT["FLATTIE"];
+                JObject flattie = (JObject)jRESULT["FLATTIE"];
             }
             if (jRESULT["BOTTOM"].HasValues)
             {
-                JObject jb5 = (JObject)jRESULT["BOTTOM"];
+                JObject bottom = (JObject)jRESULT["BOTTOM"];
             }
         }
 
