@@ -11,7 +11,7 @@ namespace BranoMex.Hydra
     /// Each DispId ties the member to the control's dispatch identifiers.
     /// </summary>
     [Guid("1FB839CC-116C-4C9B-AE8E-3DBB6496E326")]
-    [TypeLibType((short)4288)]
+    [TypeLibType(4288)]
     [ComImport]
     internal interface IXcpControl
     {
@@ -20,43 +20,43 @@ namespace BranoMex.Hydra
         /// even though their names differ.
         /// </summary>
         [DispId(32)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string get_Soruce();
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(32)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void set_Source([In][MarshalAs(UnmanagedType.BStr)] string Value);
         [DispId(46)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         bool get_IsLoaded();
         [DispId(49)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.IDispatch)]
         object get_Content();
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(50)]
         [return: MarshalAs(UnmanagedType.IDispatch)]
         object get_Settings();
         [DispId(44)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.Struct)]
         object get_OnLoad();
         [DispId(44)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void set_OnLoad([In][MarshalAs(UnmanagedType.Struct)] object Value);
         [DispId(38)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.Struct)]
         object get_OnError();
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(38)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void set_OnError([In][MarshalAs(UnmanagedType.Struct)] object Value);
@@ -73,11 +73,11 @@ namespace BranoMex.Hydra
         bool IsVersionSupported([In][MarshalAs(UnmanagedType.BStr)] string v);
         [DispId(51)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string get_InitParams();
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(51)]
         void set_InitParams([In][MarshalAs(UnmanagedType.BStr)] string Value);
     }
@@ -88,48 +88,48 @@ namespace BranoMex.Hydra
     /// same ids.
     /// </summary>
     [Guid("1C3294F9-891F-49B1-BBAE-492A68BA10CC")]
-    [TypeLibType((short)4288)]
+    [TypeLibType(4288)]
     [ComImport]
     internal interface IXcpControl2 
     {
         [DispId(32)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string get_Soruce();
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(32)]
         void set_Source([In][MarshalAs(UnmanagedType.BStr)] string Value);
         [DispId(46)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         bool get_IsLoaded();
         [DispId(49)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.IDispatch)]
         object get_Content();
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(50)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.IDispatch)]
         object get_Settings();
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(44)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         [return: MarshalAs(UnmanagedType.Struct)]
         object get_OnLoad();
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(44)]
         void set_OnLoad([In][MarshalAs(UnmanagedType.Struct)] object Value);
         [DispId(38)]
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [return: MarshalAs(UnmanagedType.Struct)]
         object get_OnError();
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(38)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         void set_OnError([In][MarshalAs(UnmanagedType.Struct)] object Value);
@@ -141,11 +141,11 @@ namespace BranoMex.Hydra
         [MethodImpl(MethodImplOptions.InternalCall)]
         bool IsVersionSupported([In][MarshalAs(UnmanagedType.BStr)] string v);
         [DispId(51)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         [return: MarshalAs(UnmanagedType.BStr)]
         string get_InitParams();
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(51)]
         void set_InitParams([In][MarshalAs(UnmanagedType.BStr)] string Value);
@@ -160,23 +160,23 @@ namespace BranoMex.Hydra
         /// The value is marshaled as a VARIANT, so any object the marshaler can wrap, including
         /// null, can be stored as the handler.
         /// </summary>
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(57)]
         [return: MarshalAs(UnmanagedType.Struct)]
         object get_OnSourceDownloadComplete();
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(57)]
         void set_OnSourceDownloadComplete([In][MarshalAs(UnmanagedType.Struct)] object Value);
         [MethodImpl(MethodImplOptions.InternalCall)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         [DispId(56)]
         [return: MarshalAs(UnmanagedType.Struct)]
         object get_OnSourceDownloadProgressChanged();
         [MethodImpl(MethodImplOptions.InternalCall)]
         [DispId(56)]
-        [TypeLibFunc((short)12)]
+        [TypeLibFunc(12)]
         void set_OnSourceDownloadProgressChanged([In][MarshalAs(UnmanagedType.Struct)] object Value);
     }
 
