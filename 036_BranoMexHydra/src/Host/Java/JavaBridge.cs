@@ -523,7 +523,7 @@ namespace BranoMex.Hydra.Host.Java
             var classId = GetClassId("com/branomex/hydra/PluginLoader");
             var methodId = GetStaticMethodId(classId, "loadDescriptorsForInterop", "(Ljava/lang/String;)[Ljava/lang/String;");
             // A null array from Java would fail on Length below.
-            var descriptorStrs = (string[])CallStaticMethod<string[]>(classId, methodId, filename);
+            var descriptorStrs = CallStaticMethod<string[]>(classId, methodId, filename);
             var descriptors = new List<IJarClassDescriptor>(descriptorStrs.Length);
             var deserializer = new JarClassDescriptorDeserializer();
 
