@@ -133,7 +133,7 @@ namespace BranoMex.Hydra
             }
 
             // A zero class id means the bridge could not resolve the class.
-            System.IntPtr classId = ((IJavaReflection)fJVM).GetClassId(jpd.PluginClass);
+            System.IntPtr classId = fJVM.GetClassId(jpd.PluginClass);
             if (classId == System.IntPtr.Zero)
             {
                 fJVM.ClearException();
