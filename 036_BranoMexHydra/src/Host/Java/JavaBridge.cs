@@ -769,8 +769,7 @@ namespace BranoMex.Hydra.Host.Java
             for (int i = 0; i < arrayLength; i++)
             {
                 IntPtr elementPtr = fJniInterface.GetObjectArrayElement(fEnvPtr, value, i);
-                string element = ConvertToString(elementPtr);
-                result[i] = element;
+                result[i] = ConvertToString(elementPtr);
             }
 
             return result;
