@@ -278,10 +278,9 @@ namespace BranoMex.Hydra
 
             // The host is passed to the module controller only on this path; the type-specific
             // Load methods do not set it.
-            LoadedModule lModule = module;
-            if (fHost != null && lModule != null)
-				if (lModule.ModuleController != null)
-					lModule.ModuleController.Host = fHost;
+            if (fHost != null && module != null)
+				if (module.ModuleController != null)
+					module.ModuleController.Host = fHost;
             
             return module;
         }
