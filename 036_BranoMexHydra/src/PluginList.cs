@@ -91,8 +91,7 @@ namespace BranoMex.Hydra
 					try {
 						while (valEnum.MoveNext())
 						{
-							PluginDescriptor plugin = (PluginDescriptor)valEnum.Current;
-							plugins[count] = plugin;
+							plugins[count] = (PluginDescriptor)valEnum.Current;
 							count++;
 						}
 					} finally {
