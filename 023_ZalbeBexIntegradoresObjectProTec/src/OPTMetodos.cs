@@ -29,9 +29,7 @@ namespace ZalbeBex.Integradores.ObjectProTecnologia
 
                 string clienteFidelidadeOPT = await response.Content.ReadAsStringAsync();
 
-                ClienteFidelidadeOPT cliente = JsonConvert.DeserializeObject<ClienteFidelidadeOPT>(clienteFidelidadeOPT);
-
-                return cliente;
+                return JsonConvert.DeserializeObject<ClienteFidelidadeOPT>(clienteFidelidadeOPT);
             }
         }
 
@@ -54,8 +52,7 @@ namespace ZalbeBex.Integradores.ObjectProTecnologia
 
                 string resultado = await response.Content.ReadAsStringAsync();
 
-                var produtoFidelidadeRetornoDescontoOPT = JsonConvert.DeserializeObject<ProdutoFidelidadeRetornoDescontoOPT>(resultado);
-                return produtoFidelidadeRetornoDescontoOPT;
+                return JsonConvert.DeserializeObject<ProdutoFidelidadeRetornoDescontoOPT>(resultado);
             }
         }
 
