@@ -7,8 +7,7 @@ namespace ZalbeBex.Integradores.ObjectProTecnologia
     {
         public static string RetornaErroStatusOPT(StatusCodeRetorno codigoErro)
         {
-            string erroRetorno = codigoErro.GetDescription();
-            return erroRetorno;
+            return codigoErro.GetDescription();
         }
     }
 
