@@ -56,9 +56,9 @@ namespace ZalbeBex.Integradores.ObjectProTecnologia
 
         public static RedeAssociativaOPT GetRedeAssociada(RedeAssociativa redeAssociativa)
         {
-            var redes = GetRedeAssociativaOpts().FirstOrDefault(o => o.Associativa == redeAssociativa);
-            if (redes != null && !string.IsNullOrEmpty(UrlServidor)) redes.Url = UrlServidor;
-            return redes;
+            var rede = GetRedeAssociativaOpts().FirstOrDefault(o => o.Associativa == redeAssociativa);
+            if (rede != null && !string.IsNullOrEmpty(UrlServidor)) rede.Url = UrlServidor;
+            return rede;
         }
     }
 }
