@@ -66,7 +66,7 @@ namespace DalviZa.Db
             // UNION ALL pairs columns by position, so the live branch must follow the column order
             // of ir.*. For idloja 12, the live rows get IdLoja 12 and take LojaLocal from
             // CodEmpresa 12.
-            var dados = DataBaseHelper.GetListaObjetos<InfoReplicacao>(string.Format(@"  SELECT
+            return DataBaseHelper.GetListaObjetos<InfoReplicacao>(string.Format(@"  SELECT
                                                                     ir.*                        ,
                                                                     emp.RazaoSocial        AS LojaLocal,
                                                                     empComando.RazaoSocial AS LojaOrigem
@@ -105,7 +105,6 @@ namespace DalviZa.Db
                                                                     cr.IdLoja      ,
                                                                     emp.RazaoSocial,
                                                                     empComando.RazaoSocial", idloja, idloja));
-            return dados;
         }        
     }
 }
