@@ -7,7 +7,7 @@ using Newtonsoft.Json.Linq;
 
 namespace RalvaVik.Filter
 {
-    internal class FilterExpressionConstant : FilterExpressionBud
+    internal class FilterExpressionConstant : FilterExpressionLeaf
     {
         public object RightConstant { get; }
 

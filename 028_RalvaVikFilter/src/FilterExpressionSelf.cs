@@ -3,7 +3,7 @@ using Newtonsoft.Json.Linq;
 
 namespace RalvaVik.Filter 
 {
-    internal class FilterExpressionSelf : FilterExpressionBud
+    internal class FilterExpressionSelf : FilterExpressionLeaf
     {
         public string RightParameter { get; }
 

@@ -4,12 +4,12 @@ using Newtonsoft.Json;
 
 namespace RalvaVik.Filter
 {
-    internal abstract class FilterExpressionBud : FilterExpressionBase
+    internal abstract class FilterExpressionLeaf : FilterExpressionBase
     {
         public string LeftParameter { get; }
         public Comparisons ComparisonExpression { get; }
 
-        protected FilterExpressionBud(bool negate, string leftParam, Comparisons op) : base(negate)
+        protected FilterExpressionLeaf(bool negate, string leftParam, Comparisons op) : base(negate)
         {
             LeftParameter = leftParam;
             ComparisonExpression = op;
