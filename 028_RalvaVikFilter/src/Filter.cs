@@ -245,12 +245,12 @@ namespace RalvaVik.Filter
         /// </summary>
         internal static IEnumerable<string> FindFieldNames(ExpressionReaderNode node)
         {
-            ExpressionReaderBud bud = node as ExpressionReaderBud;
-            if (bud != null)
+            ExpressionReaderLeaf leaf = node as ExpressionReaderLeaf;
+            if (leaf != null)
             {
-                yield return bud.Left;
+                yield return leaf.Left;
 
-                string right = bud.Right as string;
+                string right = leaf.Right as string;
                 if (right != null && right.StartsWith("{") && right.EndsWith("}"))
                 {
                     // Strips only the outer braces, so "{}" yields an empty name, which then fails

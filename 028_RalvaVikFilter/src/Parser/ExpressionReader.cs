@@ -23,7 +23,7 @@ namespace RalvaVik.Filter.Parser
         }
     }
 
-    internal class ExpressionReaderBud : ExpressionReaderNode
+    internal class ExpressionReaderLeaf : ExpressionReaderNode
     {
         public bool Negate { get; set; }
         public string Left { get; set; }
@@ -58,7 +58,7 @@ namespace RalvaVik.Filter.Parser
                 return new FilterExpressionBranch(node1.Negate, node1.And, children);
             }
 
-            if (node is ExpressionReaderBud node2)
+            if (node is ExpressionReaderLeaf node2)
             {
                 if (node2.Right is string data && data.Length > 0 && data[0] == '{' && data[data.Length - 1] == '}')
                 {
@@ -143,9 +143,9 @@ namespace RalvaVik.Filter.Parser
 
             return branch;
         }
-        private static ExpressionReaderBud ExtractStatement(JArray statement)
+        private static ExpressionReaderLeaf ExtractStatement(JArray statement)
         {
-            var eval = new ExpressionReaderBud();
+            var eval = new ExpressionReaderLeaf();
             int next = 0;
             
             if (statement.Count == 4)
