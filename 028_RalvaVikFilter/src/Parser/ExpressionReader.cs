@@ -52,21 +52,21 @@ namespace RalvaVik.Filter.Parser
         {
             while (node is ExpressionReaderBranch branch && branch.Children.Count == 1 && branch.Negate == false) node = branch.Children[0];
 
-            if (node is ExpressionReaderBranch node1)
+            if (node is ExpressionReaderBranch branchNode)
             {
-                IEnumerable<FilterExpressionBase> children = node1.Children.Select(child => ConvertToFilter(child));
-                return new FilterExpressionBranch(node1.Negate, node1.And, children);
+                IEnumerable<FilterExpressionBase> children = branchNode.Children.Select(child => ConvertToFilter(child));
+                return new FilterExpressionBranch(branchNode.Negate, branchNode.And, children);
             }
 
-            if (node is ExpressionReaderLeaf node2)
+            if (node is ExpressionReaderLeaf leafNode)
             {
-                if (node2.Right is string data && data.Length > 0 && data[0] == '{' && data[data.Length - 1] == '}')
+                if (leafNode.Right is string data && data.Length > 0 && data[0] == '{' && data[data.Length - 1] == '}')
                 {
-                    return new FilterExpressionSelf(node2.Negate, node2.Left, node2.Comparison, data.Substring(1, data.Length - 2));
+                    return new FilterExpressionSelf(leafNode.Negate, leafNode.Left, leafNode.Comparison, data.Substring(1, data.Length - 2));
                 }
                 else
                 {
-                    return new FilterExpressionConstant(node2.Negate, node2.Left, node2.Comparison, node2.Right);
+                    return new FilterExpressionConstant(leafNode.Negate, leafNode.Left, leafNode.Comparison, leafNode.Right);
                 }
             }
 
