@@ -36,16 +36,14 @@ namespace RalvaVik.Filter.Parser
         public static ExpressionReaderNode Inspect(string source)
         {
             var data   = JArray.Parse(source);
-            var result = EvaluateExpression(data);
-            return result;
+            return EvaluateExpression(data);
         }
 
         public static FilterExpressionBase Evaluate(string source)
         {
             var data     = JArray.Parse(source);
             var reader   = EvaluateExpression(data);
-            var exResult = ConvertToFilter(reader);
-            return exResult;
+            return ConvertToFilter(reader);
         }
 
         private static FilterExpressionBase ConvertToFilter(ExpressionReaderNode node)
