@@ -241,8 +241,8 @@ public class ActionAgent : IAgent, IReceivingAgent, IPublishesError, IUsesVariab
                     // events in one batch are analyzed one after another. A failure here is
                     // reported through OnPublishError for this event only, and the loop moves on
                     // to the next event.
-                    var occupations = _client.AnalyzeDocumentAsync(Azure.WaitUntil.Completed, modelId, analyzeRequest).Result;
-                    var result = occupations.Value;
+                    var operation = _client.AnalyzeDocumentAsync(Azure.WaitUntil.Completed, modelId, analyzeRequest).Result;
+                    var result = operation.Value;
                     var outputEvents = new JArray();
                     if (result != null)
                     {
