@@ -177,11 +177,11 @@ namespace RalvaVik.XMQ
                     }
                     else
                     {
-                        CheckBox checkBox = settings.Find<CheckBox>("UseVariables");
+                        CheckBox useVariables = settings.Find<CheckBox>("UseVariables");
                         // Exactly one of the literal key and the key variable is shown and
                         // required, following UseVariables.
-                        serverKey.Visible = serverKey.Required = !checkBox.Value;
-                        serverKeyVar.Visible = serverKeyVar.Required = checkBox.Value;
+                        serverKey.Visible = serverKey.Required = !useVariables.Value;
+                        serverKeyVar.Visible = serverKeyVar.Required = useVariables.Value;
                     }
                 }
 
@@ -189,19 +189,19 @@ namespace RalvaVik.XMQ
                 // Current parameters are populated before the visibility logic, because that logic
                 // reads the checkbox values.
                 new Populator(Configuration.Parameters, true).Populate(settings);
-                CheckBox checkBox1 = settings.Find<CheckBox>("UseVariables");
-                TextBox textBox1 = settings.Find<TextBox>("zMQIdentity");
-                TextBox textBox2 = settings.Find<TextBox>("zMQAddress");
-                VariableBox variableBox1 = settings.Find<VariableBox>("zMQAddressVar");
-                TokenBox tokenBox = settings.Find<TokenBox>("zMQSubscriptions");
-                textBox2.Visible = textBox2.Required = !checkBox1.Value;
-                variableBox1.Visible = variableBox1.Required = checkBox1.Value;
+                CheckBox useVariablesBox = settings.Find<CheckBox>("UseVariables");
+                TextBox identityBox = settings.Find<TextBox>("zMQIdentity");
+                TextBox addressBox = settings.Find<TextBox>("zMQAddress");
+                VariableBox addressVarBox = settings.Find<VariableBox>("zMQAddressVar");
+                TokenBox subscriptionsBox = settings.Find<TokenBox>("zMQSubscriptions");
+                addressBox.Visible = addressBox.Required = !useVariablesBox.Value;
+                addressVarBox.Visible = addressVarBox.Required = useVariablesBox.Value;
                 HandleAuthSettings(settings);
                 HandleKeyGeneration(settings);
-                if (string.IsNullOrEmpty(textBox1.Value))
-                    textBox1.Value = $"{new Commerce("en").Color()}-{new Hacker("en").Noun()}".Replace(" ", "-");
-                if (string.IsNullOrEmpty(textBox2.Value))
-                    textBox2.Value = "tcp://127.0.0.1:5555";
+                if (string.IsNullOrEmpty(identityBox.Value))
+                    identityBox.Value = $"{new Commerce("en").Color()}-{new Hacker("en").Noun()}".Replace(" ", "-");
+                if (string.IsNullOrEmpty(addressBox.Value))
+                    addressBox.Value = "tcp://127.0.0.1:5555";
                 return settings.ToString();
             }
 
