@@ -335,14 +335,13 @@ namespace RalvaVik.XMQ
         /// </summary>
         public virtual IEnumerable<Attribute> GetOutputAttributes(string endpoint, IDictionary<string, string> parameters)
         {
-            Attribute[] attributeArray = new Attribute[4]
+            return new Attribute[4]
             {
                 new Attribute("Identity", Types.String),
                 new Attribute("Action", Types.String),
                 new Attribute("Data", Types.String),
                 new Attribute("Timestamp", Types.String)
             };
-            return attributeArray;
         }
 
         /// <summary>
