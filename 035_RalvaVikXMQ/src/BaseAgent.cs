@@ -326,8 +326,8 @@ namespace RalvaVik.XMQ
 
         public string GetConfigurationTemplate(string template, IDictionary<string, string> parameters)
         {
-            Config p = new Config(this, parameters);
-            return p.GetConfigurationTemplate(template);
+            Config config = new Config(this, parameters);
+            return config.GetConfigurationTemplate(template);
         }
 
         /// <summary>
