@@ -50,8 +50,7 @@ namespace RalvaVik.XMQ
         /// </summary>
         public void Receive(string endpointName, Newtonsoft.Json.Linq.JArray events)
 		{
-			var eventGroup = events.ToString();
-			AgentLogic.Receive(eventGroup);
+			AgentLogic.Receive(events.ToString());
 
 			Publish(new OnPublishArgs(events, StreamOutputEndpoint));
 		}
