@@ -59,9 +59,7 @@ namespace RalvaVik.MLFlow
       var _InputRun = api.GetRunAsync(runid).GetAwaiter().GetResult();
       var InputRun = _InputRun.Run;
       JArray inputSchema = InputRun.GetInputSchema();
-      var InputColumns = MLFlowHelper.ReadSchema(inputSchema);
-
-      return InputColumns;
+      return MLFlowHelper.ReadSchema(inputSchema);
     }
 
     public IEnumerable<Attribute> GetOutputAttributes(string endpoint, IDictionary<string, string> parameters)
