@@ -523,8 +523,7 @@ namespace RalvaVik.RestApi
 			{
 				try
 				{
-					var newAuthToken = rest.GetBoonOAuthToken(BaseUrl, Username, Password);
-					return newAuthToken;
+					return rest.GetBoonOAuthToken(BaseUrl, Username, Password);
 				}
 				catch (Exception ex)
 				{
