@@ -241,11 +241,11 @@ namespace RalvaVik.Python
             mapping.Options = ParentOutputs.Select(l => new Option { DisplayMemeber = l.Name, ValueMemeber = l.Name }).ToList();
 
 
-            Regex rgx2 = new Regex(@".py$");
+            Regex pyExtension = new Regex(@".py$");
             if (inputsGrid != null && bytes != null)
             {
                 var fileName = file.Value.Name;
-                if (rgx2.IsMatch(fileName))
+                if (pyExtension.IsMatch(fileName))
                 {
 
                     List<string> inputs = new List<string>();
