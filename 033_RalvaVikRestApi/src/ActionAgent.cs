@@ -205,8 +205,7 @@ namespace RalvaVik.RestApi
 					{
 						foreach (DataColumn dc in dt.Columns)
 						{
-							var columnName = dc.ColumnName;
-							string key = columnName;
+							string key = dc.ColumnName;
 							var attribute = new XMIoT.Framework.Attribute(key, dc.DataType.GetIoTType());
 							// Parent output names take precedence; a result column with the same
 							// name is not added a second time.
