@@ -145,8 +145,7 @@ namespace RalvaVik.RestApi
                     if (table.TableName == entity)
                         foreach (DataColumn col in table.Columns)
                         {
-                            var name = col.ColumnName;
-                            var key = name;
+                            var key = col.ColumnName;
                             var attribute = new XMIoT.Framework.Attribute(key, col.DataType.GetIoTType());
                             // Only the first column with a given name is kept.
                             if (!outputs.Any(o => o.Name == key))
