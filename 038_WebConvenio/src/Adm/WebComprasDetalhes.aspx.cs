@@ -58,9 +58,9 @@ namespace WebConvenio.Adm
             TreeNode node;
             TreeNode node2;
 
-            int codConveniado = ComprasConvenio.BuscaCodigoConvenioDoConveniado(CodigoConve);
+            int codConvenio = ComprasConvenio.BuscaCodigoConvenioDoConveniado(CodigoConve);
 
-            ole = HttpContextHelper.DAL.ComprasConvenio.BuscaAutorizacoesAbertasPorConveniadoAntesDoFechamento(CodigoConve, codConveniado);
+            ole = HttpContextHelper.DAL.ComprasConvenio.BuscaAutorizacoesAbertasPorConveniadoAntesDoFechamento(CodigoConve, codConvenio);
 
             while (ole.Read())
             {
