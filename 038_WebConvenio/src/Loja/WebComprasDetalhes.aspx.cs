@@ -41,8 +41,8 @@ namespace WebConvenio.Loja {
         {
             // Looks up the agreement the member belongs to, used to bound open authorizations
             // before closing.
-            int CodigoCres = EvveTia.Classes.Convenio.ComprasConvenio.BuscaCodigoConvenioDoConveniado(CodigoConve);
-            ole = WebConvenio.Classes.HttpContextHelper.DAL.ComprasConvenio.BuscaAutorizacoesAbertasPorConveniadoAntesDoFechamento(CodigoConve, CodigoCres);
+            int codConvenio = EvveTia.Classes.Convenio.ComprasConvenio.BuscaCodigoConvenioDoConveniado(CodigoConve);
+            ole = WebConvenio.Classes.HttpContextHelper.DAL.ComprasConvenio.BuscaAutorizacoesAbertasPorConveniadoAntesDoFechamento(CodigoConve, codConvenio);
             while (ole.Read())
             {
                 // Rows come one per product line, so an authorization repeats; a node is made only
