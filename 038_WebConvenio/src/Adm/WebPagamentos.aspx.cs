@@ -239,7 +239,7 @@ namespace WebConvenio.Adm
             // Refreshes the panel so the enabled timer reaches the client.
             UpdatePanel2.Update();
 
-            Comunicacao com = (Comunicacao)Classes.HttpContextHelper.Comunicacao;
+            Comunicacao com = Classes.HttpContextHelper.Comunicacao;
             // Cleared first so the timer does not pick up an answer from an earlier search.
             com.RetornoConsulta = null;
             Timer1.Enabled = true;
@@ -261,7 +261,7 @@ namespace WebConvenio.Adm
 
         protected void Timer1_Tick(object sender, EventArgs e)
         {
-            Comunicacao com = (Comunicacao)Classes.HttpContextHelper.Comunicacao;
+            Comunicacao com = Classes.HttpContextHelper.Comunicacao;
             // Polls until the search window stores the chosen member, then fills the code, stops
             // polling and loads that member's purchases.
             if (com.RetornoConsulta == null)
