@@ -64,7 +64,7 @@ namespace WebConvenio.Emp
                     Convert.ToInt32(Session["Funcionario"]), Status));
                 dtr.Load(Server.MapPath("~/Relatorios/ComprasConveniado.rpt"));
                 Comu.DtRepot = dt;
-                dtr.SetDataSource((DataSet)dt);
+                dtr.SetDataSource(dt);
                 Comu.dtr = dtr;
                 Response.Redirect("~/Adm/WebRelatorio.aspx");
             }
