@@ -111,7 +111,7 @@ namespace WEBBI
 
             // The query fills two tables by reference; this page binds retorno, the first one,
             // while ContasReceber binds the second.
-            Contas.BuscaMovimentacaoPeriodo(Convert.ToInt16(lojas.Text), datas, (byte)0, Convert.ToDateTime(DataIni.Text),
+            Contas.BuscaMovimentacaoPeriodo(Convert.ToInt16(lojas.Text), datas, 0, Convert.ToDateTime(DataIni.Text),
             Convert.ToDateTime(DataFim.Text), ref retorno, ref pagar);
             GridView1.DataSource = retorno;
             GridView1.DataBind();
