@@ -104,7 +104,7 @@ namespace WEBBI
 
                 // The same call used by Contasapagar; the receivables come back in the second
                 // table.
-                Contas.BuscaMovimentacaoPeriodo(Convert.ToInt16(tbloja.Text), datas, (byte)0, Convert.ToDateTime(DataIni.Text),
+                Contas.BuscaMovimentacaoPeriodo(Convert.ToInt16(tbloja.Text), datas, 0, Convert.ToDateTime(DataIni.Text),
                 Convert.ToDateTime(DataFim.Text), ref retorno, ref receber);
                 // Binding receber, not retorno, is what makes this page list receivables.
                 GridView1.DataSource = receber;
