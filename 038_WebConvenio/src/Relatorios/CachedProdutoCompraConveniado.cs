@@ -58,8 +58,7 @@ namespace WebConvenio.Relatorios
 		/// </summary>
 		public virtual string GetCustomizedCacheKey(RequestContext request)
 		{
-			string key = null;
-			return key;
+			return null;
 		}
 	}
 }
