@@ -20,8 +20,7 @@ namespace WsPBM.Gerenciadores
 
         private string RetornaLetra(int Numero)
         {
-            String letra = Convert.ToString(Convert.ToChar(65 + Numero));
-            return letra;
+            return Convert.ToString(Convert.ToChar(65 + Numero));
         }
 
         public string LimparCaracteres(string texto, string Filtrar)
