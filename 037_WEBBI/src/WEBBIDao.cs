@@ -599,9 +599,7 @@ namespace WEBBI
             // The date placeholders sit inside quotes padded with spaces (' [DataIni] '), so the
             // replaced values keep those spaces around them.
             sql = sql.Replace("[CodEmpresa]", (numloja ?? string.Empty).Replace("'", "''")).Replace("[DataIni]", dataInicio.ToString("dd/MM/yyyy")).Replace("[DataFim]", dataFinal.ToString("dd/MM/yyyy"));
-            DataTable dt = DAL.GetDataTable(CommandSql.Select(sql));
-
-            return dt;
+            return DAL.GetDataTable(CommandSql.Select(sql));
         }
 
         /// <summary>
