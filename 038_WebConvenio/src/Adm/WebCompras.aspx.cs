@@ -122,15 +122,7 @@ namespace WebConvenio.Adm
             // chosen purchase.
             Timer1.Enabled = true;
 
-            System.Data.DataTable tabela;
-
-
-            tabela = HttpContextHelper.DAL.ComprasConvenio.BuscaCompras(Convert.ToInt32(txtCodConv.Text), Convert.ToDateTime(dtDe.Text), Convert.ToDateTime(dtAte.Text), "%");
-
-            
-
-
-            obj.ReadConsulta = tabela;
+            obj.ReadConsulta = HttpContextHelper.DAL.ComprasConvenio.BuscaCompras(Convert.ToInt32(txtCodConv.Text), Convert.ToDateTime(dtDe.Text), Convert.ToDateTime(dtAte.Text), "%");
 
             ScriptManager.RegisterStartupScript(this, GetType(), "Ok", "AbrirModal();", true);
         }
