@@ -1,7 +1,7 @@
 // Stand-in for DevExpress.DataAccess (SQL data source, its connections, storage service and wizard UI):
 // the members 009 and 013 use. The data source keeps its name, connection parameters and SQL queries and
 // round-trips them through XML; in place of the wizards, one plain dialog asks for the connection's name and
-// connection string, or for the query's name and SQL (its Fill is in Misc.013.cs).
+// connection string, or for the query's name and SQL (its Fill is in Misc.SqlFillAndZipArchive.cs).
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
