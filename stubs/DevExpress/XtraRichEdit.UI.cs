@@ -109,7 +109,7 @@ namespace DevExpress.XtraRichEdit.Forms.Design
     public partial class RepositoryItemFloatingObjectOutlineWeight : DevExpress.XtraEditors.Repository.RepositoryItemComboBox { public object Control { get; set; } }
 }
 
-// Items that XtraRichEdit.UI.013.cs derives from the nearest plain bar item: the members the designer files set on them.
+// Items that XtraRichEdit.UI.DesignerItems.cs derives from the nearest plain bar item: the members the designer files set on them.
 namespace DevExpress.XtraRichEdit.UI
 {
     public partial class ChangeFloatingObjectOutlineWeightItem { public DevExpress.XtraEditors.Repository.RepositoryItem Edit { get; set; } public int EditWidth { get; set; } }
