@@ -1,5 +1,5 @@
 // Stand-in for DevExpress.XtraSpreadsheet localizer and conditional-format icon sets (the control itself
-// is in XtraSpreadsheet.020.cs): plain names and blank icon strips.
+// is in XtraSpreadsheet.ControlAndCommands.cs): plain names and blank icon strips.
 using System;
 using System.Drawing;
 
