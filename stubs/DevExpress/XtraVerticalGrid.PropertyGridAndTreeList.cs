@@ -76,7 +76,7 @@ namespace DevExpress.XtraTreeList
     {
         readonly TreeList owner;
         public TreeListColumnCollection(TreeList owner) { this.owner = owner; }
-        public void AddRange(params TreeListColumn[] columns) { base.AddRange(columns); foreach (var c in columns) owner.Columns2.Add(c.Caption, c.Width); }
+        public void AddRange(params TreeListColumn[] columns) { base.AddRange(columns); foreach (var c in columns) owner.HeaderColumns.Add(c.Caption, c.Width); }
     }
     public partial class TreeListNodes : List<TreeListNode>
     {
@@ -89,7 +89,7 @@ namespace DevExpress.XtraTreeList
     public partial class TreeList : ListView, ISupportInitialize
     {
         public TreeList() { View = View.Details; FullRowSelect = true; Columns = new TreeListColumnCollection(this); Nodes = new TreeListNodes(this); }
-        internal ColumnHeaderCollection Columns2 { get { return base.Columns; } }
+        internal ColumnHeaderCollection HeaderColumns { get { return base.Columns; } }
         public void BeginInit() { }
         public void EndInit() { }
         public new TreeListColumnCollection Columns { get; }
