@@ -9,7 +9,7 @@ namespace DevExpress.XtraEditors.Controls
     {
         readonly ListBox owner;
         public ListBoxItemCollection(ListBox owner) { this.owner = owner; }
-        ListBox.ObjectCollection Inner { get { return ((ListBox)owner).Items; } }
+        ListBox.ObjectCollection Inner { get { return owner.Items; } }
         public void BeginUpdate() { owner.BeginUpdate(); }
         public void EndUpdate() { owner.EndUpdate(); }
         public int Add(object item) { return Inner.Add(item); }
