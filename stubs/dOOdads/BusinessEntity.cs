@@ -131,8 +131,8 @@ namespace MyGeneration.dOOdads
                 if (parameters != null)
                     foreach (DictionaryEntry p in parameters)
                     {
-                        var sp2 = (SqlParameter)p.Key;
-                        cmd.Parameters.Add(new SqlParameter(sp2.ParameterName, sp2.SqlDbType, sp2.Size) { Value = p.Value ?? DBNull.Value });
+                        var parameter = (SqlParameter)p.Key;
+                        cmd.Parameters.Add(new SqlParameter(parameter.ParameterName, parameter.SqlDbType, parameter.Size) { Value = p.Value ?? DBNull.Value });
                     }
                 var dt = new DataTable(MappingName);
                 new SqlDataAdapter(cmd).Fill(dt);
