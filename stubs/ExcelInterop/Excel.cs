@@ -84,8 +84,8 @@ namespace Microsoft.Office.Interop.Excel
         public Workbook Add(object template = null) { var wb = new Workbook(); base.Add(wb); App.ActiveWorkbook = wb; return wb; }
 
         /// <summary>Reads a tab- or semicolon-separated text file into the first sheet (no .xls reader here).</summary>
-        public Workbook Open(string fileName, object a1 = null, object a2 = null, object a3 = null, object a4 = null, object a5 = null, object a6 = null,
-            object a7 = null, object a8 = null, object a9 = null, object a10 = null, object a11 = null, object a12 = null, object a13 = null, object a14 = null)
+        public Workbook Open(string fileName, object updateLinks = null, object readOnly = null, object format = null, object password = null, object writeResPassword = null, object ignoreReadOnlyRecommended = null,
+            object origin = null, object delimiter = null, object editable = null, object notify = null, object converter = null, object addToMru = null, object local = null, object corruptLoad = null)
         {
             var wb = Add();
             var lines = File.ReadAllLines(fileName);
