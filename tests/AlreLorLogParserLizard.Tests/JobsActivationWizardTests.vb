@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Drawing
 Imports AlreLor.WinForms
 
-''' <summary>Issue 35, gap 3: the activation wizard's usage page takes one use at a time. Issue 39: its links answer a click.</summary>
+''' <summary>The activation wizard's usage page takes one use at a time. Its links answer a click.</summary>
 <Collection("Jobs")>
 Public Class JobsActivationWizardTests
 
