@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 Imports AlreLor.LogParserLizard
 
-''' <summary>Issue 31, gap 2: All Queries shows the query set's rows below its ribbon and opens the selected query.</summary>
+''' <summary>All Queries shows the query set's rows below its ribbon and opens the selected query.</summary>
 <Collection("Jobs")>
 Public Class JobsAllQueriesTests
 
