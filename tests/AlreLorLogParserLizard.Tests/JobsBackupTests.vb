@@ -1,6 +1,6 @@
 Imports AlreLor.LogParserLizard
 
-''' <summary>Issue 8: closing the main window, ten days after the last backup, zips the user's query set, snippets, constants and favourites into the Backup folder.</summary>
+''' <summary>Closing the main window, ten days after the last backup, zips the user's query set, snippets, constants and favourites into the Backup folder.</summary>
 <Collection("Jobs")>
 Public Class JobsBackupTests
 
