@@ -2,7 +2,7 @@ Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
 ''' <summary>
-''' Issue 25: the command-line jobs as a user runs them, LogParserLizard.exe with its switches in a process of its own on
+''' The command-line jobs as a user runs them, LogParserLizard.exe with its switches in a process of its own on
 ''' the tests' display, for a fresh user (the starting files copied, the trial from its first run), over a saved query
 ''' file on a small CSV. The activation wizard that the trial shows stays unanswered while the run goes on.
 ''' </summary>
@@ -94,7 +94,7 @@ Public Class JobsCommandLineRunTests
         Assert.Equal({"plum,2", "apple,3", "pear,5"}, shown.Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & "," & r(1).ToString()))
     End Sub
 
-    ''' <summary>Issues 32, 36 and 39: the command line that Run with Parameters copies for a saved query of the sample set, with the
+    ''' <summary>The command line that Run with Parameters copies for a saved query of the sample set, with the
     ''' output folder it offers by default (ending in a backslash) and a command that quotes the query's name (it holds spaces), runs
     ''' it, saves into that folder and runs the command.</summary>
     <Fact>
