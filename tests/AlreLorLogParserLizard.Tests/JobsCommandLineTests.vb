@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.RunningApplication
 
-''' <summary>Issue 8, job 2: a command line opens a saved query from a query set, runs it, writes its output file and starts the web server.</summary>
+''' <summary>A command line opens a saved query from a query set, runs it, writes its output file and starts the web server.</summary>
 <Collection("Jobs")>
 Public Class JobsCommandLineTests
 
