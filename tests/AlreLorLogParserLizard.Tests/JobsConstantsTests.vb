@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
-''' <summary>Issue 31, gap 1: the Constants and Code Snippets grids take new rows, which the query editor's Insert menu lists. Issue 35, gap 1: a refused new row.</summary>
+''' <summary>The Constants and Code Snippets grids take new rows, which the query editor's Insert menu lists. A refused new row.</summary>
 <Collection("Jobs")>
 Public Class JobsConstantsTests
 
