@@ -1,6 +1,6 @@
 Imports AlreLor.LogParserLizard
 
-''' <summary>Issue 28: the dashboard viewer's Save Image asks for the file name and saves the image there.</summary>
+''' <summary>The dashboard viewer's Save Image asks for the file name and saves the image there.</summary>
 <Collection("Jobs")>
 Public Class JobsDashboardViewerTests
 
