@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 
 ''' <summary>
-''' Issue 8: a run's saved file is e-mailed with the default e-mail options through the SMTP server the options
+''' A run's saved file is e-mailed with the default e-mail options through the SMTP server the options
 ''' name: Python's debugging SMTP server (Debian's python3.11) that the test starts on 127.0.0.1.
 ''' </summary>
 <Collection("Jobs")>
