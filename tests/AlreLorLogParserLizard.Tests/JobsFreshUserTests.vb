@@ -2,7 +2,7 @@ Imports System.Threading
 Imports AlreLor.LogParserLizard
 
 ''' <summary>
-''' Issue 26: a fresh user's jobs with the starting files the first start copies: a RegEx log query with the
+''' A fresh user's jobs with the starting files the first start copies: a RegEx log query with the
 ''' reader's default pattern (the shipped grok aliases), REGEXP in SQLite and, once the trial has ended, registering
 ''' from the program's start.
 ''' </summary>
