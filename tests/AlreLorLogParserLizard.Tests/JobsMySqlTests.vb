@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 
 ''' <summary>
-''' Issue 8: a MySQL query against a MariaDB server (Debian's mariadb-server) that the test starts on 127.0.0.1,
+''' A MySQL query against a MariaDB server (Debian's mariadb-server) that the test starts on 127.0.0.1,
 ''' with the connection string the options hold for new database queries; SQL Server and OLE DB queries reach
 ''' their connection (no such host here) and report its failure.
 ''' </summary>
