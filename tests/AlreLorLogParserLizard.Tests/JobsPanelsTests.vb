@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports AlreLor.LogParserLizard
 
-''' <summary>Issues 31 (gap 3) and 35 (gap 2): Home > Show Output Window and Show Queries show their panels on the main window, between its ribbon and status bar, beside the documents.</summary>
+''' <summary>Home > Show Output Window and Show Queries show their panels on the main window, between its ribbon and status bar, beside the documents.</summary>
 <Collection("Jobs")>
 Public Class JobsPanelsTests
 
