@@ -1,6 +1,6 @@
 Imports AlreLor.LogParserLizard
 
-''' <summary>Issue 31, gap 7: Query Databases opens the connection before its connection dialog closes.</summary>
+''' <summary>Query Databases opens the connection before its connection dialog closes.</summary>
 <Collection("Jobs")>
 Public Class JobsQueryDatabasesTests
 
