@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
-''' <summary>Issue 8: query sets (open, groups, clone, save as), .lplquery files and saved .dt.xml/.ds.xml data, through the main window.</summary>
+''' <summary>Query sets (open, groups, clone, save as), .lplquery files and saved .dt.xml/.ds.xml data, through the main window.</summary>
 <Collection("Jobs")>
 Public Class JobsQuerySetTests
 
