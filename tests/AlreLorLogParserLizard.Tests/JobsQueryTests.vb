@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
-''' <summary>Issue 8: a new query window runs a query (over a log file, the COM engine's formats, inline VB/C# script) and shows the rows; its run parameters save the results, which the trial gate refuses once the trial is over.</summary>
+''' <summary>A new query window runs a query (over a log file, the COM engine's formats, inline VB/C# script) and shows the rows; its run parameters save the results, which the trial gate refuses once the trial is over.</summary>
 <Collection("Jobs")>
 Public Class JobsQueryTests
 
