@@ -1,7 +1,7 @@
 Imports AlreLor.LogParserLizard
 Imports AlreLor.LogParserLizard.DataLayer
 
-''' <summary>Issue 24: a gallery behind a ribbon button is picked from the menu it shows as.</summary>
+''' <summary>A gallery behind a ribbon button is picked from the menu it shows as.</summary>
 <Collection("Jobs")>
 Public Class JobsRibbonTests
 
