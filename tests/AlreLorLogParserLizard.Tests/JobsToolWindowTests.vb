@@ -1,6 +1,6 @@
 Imports AlreLor.LogParserLizard
 
-''' <summary>Issue 8: the main ribbon's and the query window's tool windows open.</summary>
+''' <summary>The main ribbon's and the query window's tool windows open.</summary>
 <Collection("Jobs")>
 Public Class JobsToolWindowTests
 
