@@ -2,7 +2,7 @@ Imports System.Net
 Imports AlreLor.LogParserLizard.LocalWebServer
 Imports Newtonsoft.Json.Linq
 
-''' <summary>Issue 8: the local web server lists the saved queries and runs one, behind Basic authentication.</summary>
+''' <summary>The local web server lists the saved queries and runs one, behind Basic authentication.</summary>
 <Collection("Jobs")>
 Public Class JobsWebServerTests
 
