@@ -2,7 +2,7 @@ Imports System.Data.SQLite
 Imports AlreLor.LogParserLizard
 
 ''' <summary>
-''' Issue 28: the main window's Query Databases (connection, query, saved .lpldsqry), saving in Options, Constants
+''' The main window's Query Databases (connection, query, saved .lpldsqry), saving in Options, Constants
 ''' and Code Snippets, and the query editor's right-click Insert menu.
 ''' </summary>
 <Collection("Jobs")>
@@ -82,7 +82,7 @@ Public Class JobsWindowsTests
         Next
     End Sub
 
-    ''' <summary>Shows a tool window (the main window's ribbon opens each: issue 8), makes the edit, presses OK and answers Yes to saving.</summary>
+    ''' <summary>Shows a tool window (the main window's ribbon opens each), makes the edit, presses OK and answers Yes to saving.</summary>
     Private Shared Sub SaveIn(Of T As Form)(make As Func(Of T), edit As Action(Of T))
         Dim f = JobsSetup.ShowOnUi(make)
         f.Invoke(Sub()
