@@ -1,7 +1,7 @@
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' Issue 7: each single-word start opens its window. Main reads the word from the process's own command line, so the
+''' Each single-word start opens its window. Main reads the word from the process's own command line, so the
 ''' program runs as a process of its own on the tests' display, for a fresh user (JobsSetup.FreshUser);
 ''' the new top-level window's title is read from the X server (xwininfo) and the process is then ended.
 ''' </summary>
