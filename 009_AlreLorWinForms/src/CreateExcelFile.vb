@@ -208,17 +208,17 @@ Partial Public Class CreateExcelFile
                     End If
 
                     If dtVals(colInx) Then
-                        AppendDateTimeCell(colStringName(colInx) & rowIndex.ToString(), DirectCast(If(cellValue Is Nothing, Date.MinValue, CDate(cellValue)), DateTime), writer)
+                        AppendDateTimeCell(colStringName(colInx) & rowIndex.ToString(), If(cellValue Is Nothing, Date.MinValue, CDate(cellValue)), writer)
                         Continue For
                     End If
 
                     If numVals(colInx) Then
-                        AppendIntegerCell(colStringName(colInx) & rowIndex.ToString(), DirectCast(If(cellValue Is Nothing, 0L, CLng(cellValue)), Int64), writer)
+                        AppendIntegerCell(colStringName(colInx) & rowIndex.ToString(), If(cellValue Is Nothing, 0L, CLng(cellValue)), writer)
                         Continue For
                     End If
 
                     If decimalVals(colInx) Then
-                        AppendDecimalCell(colStringName(colInx) & rowIndex.ToString(), CType(If(cellValue Is Nothing, 0.0, CDbl(cellValue)), Double), writer)
+                        AppendDecimalCell(colStringName(colInx) & rowIndex.ToString(), If(cellValue Is Nothing, 0.0, CDbl(cellValue)), writer)
                         Continue For
                     End If
                     ' Unflagged values go out through ToString, so their text follows the current
