@@ -51,7 +51,7 @@ Partial Public Class ucOutputWindow
         Dim name1 = $"Hyperlink"
         ' A missing style is detected by the lookup yielding Nothing, and a new one is then
         ' created and registered under the same name.
-        Dim hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        Dim hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -64,7 +64,7 @@ Partial Public Class ucOutputWindow
 
         'NOTE: Setup field title style
         name1 = $"FieldTitle"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -76,7 +76,7 @@ Partial Public Class ucOutputWindow
 
         'Error Styles
         name1 = $"Error"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -87,7 +87,7 @@ Partial Public Class ucOutputWindow
 
         'Critical
         name1 = $"Critical"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -100,7 +100,7 @@ Partial Public Class ucOutputWindow
 
         'Setup special Warning style
         name1 = $"Warning"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -111,7 +111,7 @@ Partial Public Class ucOutputWindow
 
         'Question
         name1 = $"Question"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -122,7 +122,7 @@ Partial Public Class ucOutputWindow
 
         'BlueText
         name1 = $"BlueText"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -133,7 +133,7 @@ Partial Public Class ucOutputWindow
 
         'Information color
         name1 = $"Information"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -145,7 +145,7 @@ Partial Public Class ucOutputWindow
 
         'Highlight
         name1 = $"Highlight"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -161,7 +161,7 @@ Partial Public Class ucOutputWindow
 
         'Heading 1
         name1 = $"Heading 1"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -177,7 +177,7 @@ Partial Public Class ucOutputWindow
 
         'Heading 2
         name1 = $"Heading 2"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -188,7 +188,7 @@ Partial Public Class ucOutputWindow
 
         'Heading 3
         name1 = $"Heading 3"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -199,7 +199,7 @@ Partial Public Class ucOutputWindow
 
         'Disabled text
         name1 = $"Disabled"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -209,7 +209,7 @@ Partial Public Class ucOutputWindow
         hyperStyle.ForeColor = SkinHelpers.Instance.GetCleanRgbColor(HyperlinkTextColor)
 
         name1 = $"Disabled"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -220,7 +220,7 @@ Partial Public Class ucOutputWindow
 
         'Red
         name1 = $"Red"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -232,7 +232,7 @@ Partial Public Class ucOutputWindow
 
         'RedBold
         name1 = $"RedBold"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -244,7 +244,7 @@ Partial Public Class ucOutputWindow
 
 
         name1 = $"Blue"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -255,7 +255,7 @@ Partial Public Class ucOutputWindow
         hyperStyle.ForeColor = SkinHelpers.Instance.GetCleanRgbColor(HyperlinkTextColor)
 
         name1 = $"Green"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -265,7 +265,7 @@ Partial Public Class ucOutputWindow
         hyperStyle.ForeColor = SkinHelpers.Instance.GetCleanRgbColor(HyperlinkTextColor)
 
         name1 = $"Gray"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -275,7 +275,7 @@ Partial Public Class ucOutputWindow
         hyperStyle.ForeColor = SkinHelpers.Instance.GetCleanRgbColor(HyperlinkTextColor)
 
         name1 = $"Pink"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
@@ -285,7 +285,7 @@ Partial Public Class ucOutputWindow
         hyperStyle.ForeColor = SkinHelpers.Instance.GetCleanRgbColor(HyperlinkTextColor)
 
         name1 = $"Purple"
-        hyperStyle = CType(RichEditCtl?.Document?.CharacterStyles.Item(name1), CharacterStyle)
+        hyperStyle = RichEditCtl?.Document?.CharacterStyles.Item(name1)
         If hyperStyle Is Nothing Then
             hyperStyle = RichEditCtl?.Document?.CharacterStyles.CreateNew
             hyperStyle.Name = name1
