@@ -224,7 +224,7 @@ Partial Public Class ucOutputWindow
                 DefaultSaveAsFileName = GetDefaultSaveAsFileName()
             End If
 
-            Dim selectedFile As String = CType(ServiceProviders.Instance.GetProvider(Of ICommonDialogsService)().ShowSaveFile(DefaultSaveAsFileName, fileFilters, Nothing, 0), String)
+            Dim selectedFile As String = ServiceProviders.Instance.GetProvider(Of ICommonDialogsService)().ShowSaveFile(DefaultSaveAsFileName, fileFilters, Nothing, 0)
 
             If selectedFile Is Nothing Then Return
             ' A Nothing nullable tests as False in If, so a missing Extensions does not block
@@ -240,7 +240,7 @@ Partial Public Class ucOutputWindow
         If GlobalProperties.AppContext.Extensions?.IsTrialExpired Then Return
 
         Save(fname)
-        CType(ServiceProviders.Instance.GetProvider(Of IReportFileSaved), IReportFileSaved).ReportFileSaved(fname)
+        ServiceProviders.Instance.GetProvider(Of IReportFileSaved).ReportFileSaved(fname)
 
     End Sub
 
