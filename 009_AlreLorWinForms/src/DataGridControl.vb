@@ -1991,10 +1991,10 @@ Public Class DataGridControl
                     Case ToolbarCommands.GroupFooter
                         mnu.Checked = ActiveView.OptionsView.GroupFooterShowMode <> GroupFooterShowMode.Hidden
                     Case ToolbarCommands.TruncateLargeText
-                        Dim editor As Misc.RepositoryItemMultiLineButtonEdit = DirectCast(ActiveView, GridView).GridControl.RepositoryItems("textMultilineEdit")
+                        Dim editor As Misc.RepositoryItemMultiLineButtonEdit = ActiveView.GridControl.RepositoryItems("textMultilineEdit")
                         If editor IsNot Nothing Then mnu.Checked = editor.TruncateText
                     Case ToolbarCommands.HighlightCellText
-                        Dim editor As Misc.RepositoryItemMultiLineButtonEdit = DirectCast(ActiveView, GridView).GridControl.RepositoryItems("textMultilineEdit")
+                        Dim editor As Misc.RepositoryItemMultiLineButtonEdit = ActiveView.GridControl.RepositoryItems("textMultilineEdit")
                         If editor IsNot Nothing Then mnu.Checked = editor.HighlightCellText
                     Case ToolbarCommands.RowIndicator
                         mnu.Checked = ActiveView.OptionsView.ShowIndicator
