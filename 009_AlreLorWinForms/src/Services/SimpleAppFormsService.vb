@@ -59,12 +59,12 @@ Public Class SimpleAppFormsService
     Private Shared frmPreview As New Lazy(Of XtraForm)(
         Function()
             Dim result As New XtraForm With {.Text = "Preview Form"}
-            CType(result, XtraForm).Height = 400
-            CType(result, XtraForm).Width = 300
-            CType(result, XtraForm).TopMost = True
+            result.Height = 400
+            result.Width = 300
+            result.TopMost = True
             ' Reading ucPreviewView.Value here creates the control if needed; this form is the
             ' only parent it is given.
-            CType(result, XtraForm).Controls.Add(ucPreviewView.Value)
+            result.Controls.Add(ucPreviewView.Value)
             AddHandler result.FormClosing, Sub(s As Object, e As FormClosingEventArgs)
                                                DirectCast(s, Form).Hide()
                                                e.Cancel = True
