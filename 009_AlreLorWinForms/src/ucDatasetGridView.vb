@@ -362,7 +362,7 @@ Public Class ucDatasetGridView
 
             For Each tbl As SqlDataSource In ds
                 If TypeOf (tbl) Is SqlDataSource Then
-                    For Each v In DirectCast(tbl, SqlDataSource).Queries
+                    For Each v In tbl.Queries
                         Dim tp As DevExpress.XtraTab.XtraTabPage = XtraTabControl1.TabPages.Add
                         tp.Margin = New Padding(0)
 
