@@ -542,7 +542,7 @@ Partial Public Class frmLogReportCommand
 
                     Dim sCmd As New System.Text.StringBuilder("-- QUERY PROPERTIES: ")
 
-                    Dim oOptions As Object = DataFactory.GetInputFormatPropertiesObject(CType(oInType, DataFactory.InputTypes), "")
+                    Dim oOptions As Object = DataFactory.GetInputFormatPropertiesObject(oInType, "")
                     LplHelpers.SetObject(oOptions, LogFormatPropertiesForm.QueryInputProperties)
                     sCmd.Append(LplHelpers.GetLogparserCommandLineParameters(oOptions))
 
@@ -597,7 +597,7 @@ Partial Public Class frmLogReportCommand
             For Each oItem As DevExpress.XtraBars.Ribbon.GalleryItem In oGroup.Items
                 ' Gallery tags hold the numeric enum value as text, for example "5", so exactly
                 ' one item ends up checked.
-                If oItem.Tag = CType(logformatType, DataFactory.InputTypes).ToString("d") Then
+                If oItem.Tag = logformatType.ToString("d") Then
                     oItem.Checked = True
                 Else
                     oItem.Checked = False
