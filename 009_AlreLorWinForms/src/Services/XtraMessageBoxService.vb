@@ -26,8 +26,7 @@ Public Class XtraMessageBoxService
     Public Shared Function GetMessageBoxButtonsToDialogResults(buttons As MessageBoxButtons) As DialogResult()
         Dim x = GetType(XtraMessageBox)
         Dim m = x.GetMethod("MessageBoxButtonsToDialogResults", System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.NonPublic)
-        Dim o = m.Invoke(Nothing, New Object() {buttons})
-        Return o
+        Return m.Invoke(Nothing, New Object() {buttons})
     End Function
 
     Public Overrides Function Show(Message As String, Caption As String, Buttons As MessageBoxButtonsEx, Icon As MessageBoxIconEx) As DialogResultEx
