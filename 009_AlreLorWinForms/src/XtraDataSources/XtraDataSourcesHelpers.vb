@@ -33,7 +33,7 @@ Public Class XtraDataSourcesHelpers
         context.ConnectionStorageService = DefaultConnectionStorageService
         context.Owner = owner
         context.Options = context.Options Or SqlWizardOptions.EnableCustomSql Or CType(64, SqlWizardOptions)
-        context.DatabaseCredentialsSavingBehavior = CType(0, DevExpress.DataAccess.Wizard.SensitiveInfoSavingBehavior)
+        context.DatabaseCredentialsSavingBehavior = DevExpress.DataAccess.Wizard.SensitiveInfoSavingBehavior.Prompt
         ' A cancelled dialog gives Nothing rather than a data source without a connection.
         If (Not SqlDataSourceUIHelper.ConfigureConnection(ds, context)) Then Return Nothing
         Return ds
@@ -69,7 +69,7 @@ Public Class XtraDataSourcesHelpers
         context.ConnectionStorageService = DefaultConnectionStorageService
         context.Owner = owner
         context.Options = context.Options Or SqlWizardOptions.EnableCustomSql Or CType(64, SqlWizardOptions)
-        context.DatabaseCredentialsSavingBehavior = CType(0, DevExpress.DataAccess.Wizard.SensitiveInfoSavingBehavior)
+        context.DatabaseCredentialsSavingBehavior = DevExpress.DataAccess.Wizard.SensitiveInfoSavingBehavior.Prompt
 
         ' Cancelling leaves the file as it was.
         If (Not SqlDataSourceUIHelper.ConfigureConnection(ds, context)) Then Return
