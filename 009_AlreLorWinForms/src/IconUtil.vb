@@ -12,8 +12,8 @@ Public NotInheritable Class IconUtil
         bm = ConvertToGreyScale(bm)
         Return Drawing.Icon.FromHandle(bm.GetHicon)
     End Function
-    Private Shared Function ColorToGrey(color__1 As Color) As Color
-        Dim intLevel As Integer = CInt(Fix(color__1.R * 0.3 + color__1.G * 0.59 + color__1.B * 0.11))
+    Private Shared Function ColorToGrey(sourceColor As Color) As Color
+        Dim intLevel As Integer = CInt(Fix(sourceColor.R * 0.3 + sourceColor.G * 0.59 + sourceColor.B * 0.11))
         Return Color.FromArgb(intLevel, intLevel, intLevel)
     End Function
     ''' <summary>Convert Bitmap into greyed scale</summary>
