@@ -435,7 +435,7 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Sub Form1_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
+    Private Sub frmMain_DragDrop(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragDrop
         ' DragEnter only allows the Copy effect for file drops, so the data reaching this handler
         ' is a file list.
         Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop, True), String())
@@ -445,7 +445,7 @@ Partial Public Class frmMain
         Next
     End Sub
 
-    Private Sub Form1_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
+    Private Sub frmMain_DragEnter(sender As Object, e As System.Windows.Forms.DragEventArgs) Handles Me.DragEnter
         If e.Data.GetDataPresent(DataFormats.FileDrop) Then
             e.Effect = DragDropEffects.Copy
         End If
