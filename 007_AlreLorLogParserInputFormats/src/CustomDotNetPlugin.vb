@@ -118,8 +118,8 @@ Public Class CustomDotNetPlugin
         Dim prov As CodeDom.Compiler.CodeDomProvider = Nothing
         Dim VBScript = False
 
-        ' Any other extension leaves prov as Nothing, and the CompileAssemblyFromSource call then
-        ' throws. That exception surfaces through the Lazy factory as a compile error.
+        ' Any other extension throws here. That exception surfaces through the Lazy factory as a
+        ' compile error.
         If (SourceCodeFile.ToUpper.EndsWith(".CS")) Then
             VBScript = False
             prov = CodeDom.Compiler.CodeDomProvider.CreateProvider("CSharp", provOptions)
@@ -127,7 +127,7 @@ Public Class CustomDotNetPlugin
             VBScript = True
             prov = CodeDom.Compiler.CodeDomProvider.CreateProvider("VisualBasic", provOptions)
         Else
-            Console.WriteLine("Source file must have a .cs or .vb extension.")
+            Throw New Exception("Source file must have a .cs or .vb extension.")
         End If
 
         Dim cp = AlreLor.Utilities.VBEvalProvider.GetDefaultCompilerParameters()
@@ -266,7 +266,7 @@ Public Class CustomDotNetPlugin
             ' properties. Otherwise the instance is reused, and a Nothing instance (no path at the
             ' last compile) is retried. If a compile failed outside debug mode, reading Value
             ' rethrows the cached error until the path changes.
-            If m_InstanceProperties.Value Is Nothing OrElse DebugMode Then ResetInstance()
+            If DebugMode OrElse m_InstanceProperties.Value Is Nothing Then ResetInstance()
             Dim instanceOfPlugin = m_InstanceProperties.Value
             m_OpenInputMethodInfo?.Invoke(instanceOfPlugin, {from})
         Catch exx As Exception
