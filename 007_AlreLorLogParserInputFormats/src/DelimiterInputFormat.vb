@@ -140,7 +140,7 @@ Public Class DelimiterInputFormat
             End If
             ' A header without the configured delimiter is treated as comma-separated. With a
             ' tab delimiter, "A,B" becomes "A<tab>B".
-            If DelimiterOptions.LineHasDelimiter(headerLine) = False Then
+            If headerLine IsNot Nothing AndAlso DelimiterOptions.LineHasDelimiter(headerLine) = False Then
                 headerLine = headerLine.Replace(",", DelimiterOptions.GetDelimiterChar())
             End If
             If String.IsNullOrEmpty(headerLine) = False Then
