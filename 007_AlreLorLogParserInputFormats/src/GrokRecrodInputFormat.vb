@@ -72,8 +72,8 @@ Public Class GrokRecrodInputFormat
         End If
 
         ' One error allowance is shared by all streams and is never reset between them. Each
-        ' failed stream uses one, and at zero or below the exception is rethrown and
-        ' enumeration stops. With an allowance of 0 or 1, the first failure is rethrown.
+        ' failed stream uses one, and below zero the exception is rethrown and
+        ' enumeration stops. With an allowance of 0, the first failure is rethrown.
         Dim Errors = ErrorsToIgonre
 
         'Iterate over all streams
@@ -106,7 +106,7 @@ Public Class GrokRecrodInputFormat
                 ' A failure skips the rest of the current stream, but records already yielded
                 ' from it remain.
                 Errors -= 1
-                If Errors <= 0 Then Throw
+                If Errors < 0 Then Throw
             End Try
         Next
     End Function
