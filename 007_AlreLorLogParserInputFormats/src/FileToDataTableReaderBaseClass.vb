@@ -70,7 +70,7 @@ Implements ILogParserInputContext
 			Dim mfr = New MultiFileReader(from, 0, System.Text.Encoding.UTF8.CodePage, Recurse, False)
 			_files = mfr.Files
 			m_dt = CreateDataTable()
-			m_currentRecord = 0
+			m_currentRecord = -1
 		Catch ex As Exception
 			g.ExceptionHandler.HandleAppException($"Failed to open input: {ex.Message}", ex)
 			Throw
@@ -81,11 +81,12 @@ Implements ILogParserInputContext
 		Try
 			If m_dt Is Nothing Then
 				m_dt = CreateDataTable()
-				m_currentRecord = 0
+				m_currentRecord = -1
 			End If
 
 			' Loads the next file when the current row is the last one or the table is empty. At
-			' start, Count - 1 is -1, so the first call always loads.
+			' start the index is -1, so an empty table loads and a table that CreateDataTable
+			' filled is read from its first row.
 			If m_currentRecord >= m_dt.Rows.Count - 1 Then
 
 

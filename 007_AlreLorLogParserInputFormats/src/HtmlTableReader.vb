@@ -149,7 +149,7 @@ Public Class HtmlTableReader
       dt = New DataTable
 
       ' If there is a first row, check whether it is a <TH> row and add columns accordingly
-      If Table.Value.Contains("<th") Then
+      If Table.Value.IndexOf("<th", StringComparison.OrdinalIgnoreCase) >= 0 Then
         ' TH elements - use them as headers
         HeadersExist = True
 
@@ -216,13 +216,14 @@ Public Class HtmlTableReader
             ' Get all columns
             Dim Columns As MatchCollection = Regex.Matches(Row.Value, ColumnExpression, RegexOptions.IgnoreCase Or RegexOptions.Multiline Or RegexOptions.Singleline)
             For Each Column As Match In Columns
+              If iCurrentColumn >= dt.Columns.Count Then Exit For
               ' Adding columns
               dr(iCurrentColumn) = HTMLToText(Column.Groups(1).ToString())
               iCurrentColumn += 1
             Next
 
             ' Adding rows
-            dt.Rows.Add(dr)
+            If Columns.Count > 0 OrElse Not Regex.IsMatch(Row.Value, HeaderExpression, RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then dt.Rows.Add(dr)
           End If
 
           iCurrentRow += 1
@@ -244,13 +245,13 @@ Public Class HtmlTableReader
   ''' </summary>
   Private Function HTMLToText(HTMLCode As String) As String
     ' Remove new lines since they are not visible in HTML
-    HTMLCode = HTMLCode.Replace("\n", " ")
+    HTMLCode = HTMLCode.Replace(vbCr, " ").Replace(vbLf, " ")
 
     ' Remove tab spaces
-    HTMLCode = HTMLCode.Replace("\t", " ")
+    HTMLCode = HTMLCode.Replace(vbTab, " ")
 
     ' Remove multiple white spaces from HTML
-    HTMLCode = Regex.Replace(HTMLCode, "\\s+", "  ")
+    HTMLCode = Regex.Replace(HTMLCode, "\s+", " ")
 
     ' Remove HEAD tag
     HTMLCode = Regex.Replace(HTMLCode, "<head.*?</head>", "", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
@@ -261,7 +262,7 @@ Public Class HtmlTableReader
     ' Remove Comments
     HTMLCode = Regex.Replace(HTMLCode, "<!--(.*?)-->", String.Empty, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
-    Regex.Replace(HTMLCode, "<br>|<br\s|<p\s", vbCrLf, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+    HTMLCode = Regex.Replace(HTMLCode, "<br>|<br\s|<p\s", vbCrLf & "$0", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
 
     ' Remove All Tags
     Dim sb As New StringBuilder(Regex.Replace(HTMLCode, "<[^>]*>", ""))
