@@ -98,6 +98,7 @@ Public Class Log4Net
         Try
             _CurrentRecordNumber = 0
             m_numInvalidRecords = 0
+            _currLine = Nothing
 
             LoadConfig(_fileName)
 
@@ -154,15 +155,8 @@ Public Class Log4Net
     End Function
 
     Public Function GetValue(index As Integer) As Object Implements AlreLor.LogParser.InputFormats.ILogParserInputContext.GetValue
-        Select Case index
-            ' Field 0 only holds a placeholder. The file name comes from the reader at the time of
-            ' the call.
-            Case 0
-                Return _reader.CurrentFilename
-            Case Else
-
-                Return _fields.Item(index).Value
-        End Select
+        ' Field 0 holds the file name taken from the reader when ParseLine started the record.
+        Return _fields.Item(index).Value
     End Function
 
     Public Sub CloseInput(ByVal abort As Boolean) _
@@ -207,6 +201,7 @@ Public Class Log4Net
         ' The counter goes up before matching, so unmatched lines also use a record number.
         _CurrentRecordNumber += 1
         ' Taken before any continuation line is read.
+        _fields.Item(0).Value = _reader.CurrentFilename
         _fields.Item(1).Value = _reader.CurrentLineNum
         _fields.Item(2).Value = _CurrentRecordNumber
         ' Clears every pattern and optional field so no value from the previous record carries
@@ -269,7 +264,7 @@ Public Class Log4Net
                         Catch e As Exception
                             ' When replacing with Nothing, myvalue is still Nothing because the
                             ' failing Parse never assigned it.
-                            If Not _replaceInvalidFieldsWithNull Then
+                            If Not _replaceInvalidFieldsWithNull AndAlso Not IgnoreErrors Then
                                 Throw New InvalidDataException(String.Format("Error parsing field." & vbLf & "{0}" & vbLf & "Value: '{1}'", _fields.Item(fieldNum), str), e)
                             End If
                         End Try
@@ -362,10 +357,14 @@ Public Class Log4Net
 
         Dim ser As XmlSerializer = New XmlSerializer(GetType(RegexConfig))
         Dim reader As FileStream = New FileStream(configFile, FileMode.Open, FileAccess.Read)
-        Dim xmlReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(reader)
+        Dim config As RegexConfig = Nothing
+        Try
+            Dim xmlReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(reader)
 
-        Dim config As RegexConfig = ser.Deserialize(xmlReader)
-        reader.Close()
+            config = ser.Deserialize(xmlReader)
+        Finally
+            reader.Close()
+        End Try
 
         ' Compiled because the pattern runs against every input line.
         _lineRegex = New Regex(config.regex, RegexOptions.Compiled Or RegexOptions.Singleline)
@@ -375,16 +374,13 @@ Public Class Log4Net
         _fields = New List(Of Field)(config.fields.field.Count + 2)
         Dim fld As Field
 
-        ' These three fields must keep this order. GetValue uses index 0, ParseLine writes indexes
-        ' 1 and 2, and pattern fields start at 3.
+        ' These three fields must keep this order. ParseLine writes indexes 0 to 2, and pattern
+        ' fields start at 3.
         fld = New Field("Filename", FieldType.String, Nothing)
-        fld.Value = "This Field object is a placeholder and should not be accessed by the code [See GetValue()]."
         _fields.Add(fld)
         Dim rowNumberField As Field = New Field("RowNumber", FieldType.Integer, Nothing)
-        fld.Value = "This Field object is a placeholder and should not be accessed by the code [See GetValue()]."
         _fields.Add(rowNumberField)
         Dim recordNumberField As Field = New Field("RecordNumber", FieldType.Integer, Nothing)
-        fld.Value = "This Field object is a placeholder and should not be accessed by the code [See GetValue()]."
         _fields.Add(recordNumberField)
 
         For Each xmlField As configFieldsField In config.fields.field
