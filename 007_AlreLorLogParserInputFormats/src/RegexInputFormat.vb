@@ -188,9 +188,9 @@ Public Class RegexInputFormat
               End Select
             End If
           Catch ex As Exception
-            ' With ReplaceInvalidFieldsWithNull set, a failed conversion leaves this field
-            ' Nothing and the line is still returned as a record.
-            If (Not _replaceInvalidFieldsWithNull) Then
+            ' With ReplaceInvalidFieldsWithNull or IgnoreErrors set, a failed conversion leaves
+            ' this field Nothing and the line is still returned as a record.
+            If (Not _replaceInvalidFieldsWithNull AndAlso Not IgnoreErrors) Then
               Throw New IO.InvalidDataException(String.Format("Error parsing field." & vbLf & "{0}" & vbLf & "Value: '{1}'", _fields.Item(groupIndex), valueString), ex)
             End If
           End Try
@@ -219,10 +219,11 @@ Public Class RegexInputFormat
       configPath = folder + "\" + configPath
     End If
     Dim serializer As New XmlSerializer(GetType(RegexConfig))
-    Dim configStream As FileStream = New FileStream(configPath, FileMode.Open, FileAccess.Read)
-    Dim configReader As XmlReader = System.Xml.XmlReader.Create(configStream)
-    Dim config As RegexConfig = CType(serializer.Deserialize(configReader), RegexConfig)
-    configStream.Close()
+    Dim config As RegexConfig = Nothing
+    Using configStream As FileStream = New FileStream(configPath, FileMode.Open, FileAccess.Read)
+      Dim configReader As XmlReader = System.Xml.XmlReader.Create(configStream)
+      config = CType(serializer.Deserialize(configReader), RegexConfig)
+    End Using
     _lineRegex = New Regex(config.regex, RegexOptions.Singleline Or RegexOptions.Compiled)
     _fields = New List(Of Field)(config.fields.field.Count + 2)
 
@@ -358,7 +359,7 @@ Public Class TextFileFullInput
 
   Public Function ReadRecord() As Boolean Implements ILogParserInputContext.ReadRecord
     Try
-      ' Nothing here means first call or a previous non-matching file, so the next file is
+      ' Nothing here means first call or a previously parsed file, so the next file is
       ' fetched. Nothing from the reader ends the input.
       If (_currTextContent Is Nothing) Then
         _currTextContent = _reader.GetNextFileContent(_CodePage)
@@ -436,7 +437,7 @@ Public Class TextFileFullInput
               End Select
             End If
           Catch ex As Exception
-            If (Not _replaceInvalidFieldsWithNull) Then
+            If (Not _replaceInvalidFieldsWithNull AndAlso Not IgnoreErrors) Then
               Throw New IO.InvalidDataException(String.Format("Error parsing field." & vbLf & "{0}" & vbLf & "Value: '{1}'", _fields.Item(fieldIndex), valueString), ex)
             End If
           End Try
@@ -448,9 +449,9 @@ Public Class TextFileFullInput
         If (_IncludeFullRecord) Then
           _fields(_fields.Count - 1).Value = _currTextContent
         End If
-        ' The next file is pre-read only after FullRecord has taken this content, so the next
-        ' call skips the fetch.
-        _currTextContent = _reader.GetNextFileContent(_CodePage)
+        ' This content has been used, so the next call fetches the next file and the current
+        ' filename stays with this record.
+        _currTextContent = Nothing
       Else
         ' Record in line does not match regex expression.
         _currTextContent = Nothing
@@ -471,10 +472,11 @@ Public Class TextFileFullInput
       configPath = folder + "\" + configPath
     End If
     Dim serializer As New XmlSerializer(GetType(RegexConfig))
-    Dim configStream As FileStream = New FileStream(configPath, FileMode.Open, FileAccess.Read)
-    Dim configReader As XmlReader = System.Xml.XmlReader.Create(configStream)
-    Dim config As RegexConfig = CType(serializer.Deserialize(configReader), RegexConfig)
-    configStream.Close()
+    Dim config As RegexConfig = Nothing
+    Using configStream As FileStream = New FileStream(configPath, FileMode.Open, FileAccess.Read)
+      Dim configReader As XmlReader = System.Xml.XmlReader.Create(configStream)
+      config = CType(serializer.Deserialize(configReader), RegexConfig)
+    End Using
     ' Multiline lets ^ and $ match at each line inside the file content.
     _lineRegex = New Regex(config.regex, RegexOptions.Compiled Or RegexOptions.Multiline)
     _fields = New List(Of Field)(config.fields.field.Count + 2)
