@@ -315,7 +315,7 @@ Public Class RegularExpressionEnhanced
             _fields(2).Value = _CurrentRecordNumber
             If IncludeFullRecord = True Or _regExFullRecord IsNot Nothing Then fullRecordStringBuilder = New StringBuilder(_currLine)
 
-            GetFieldsValues(_regExFullRecord.Matches(_currLine))
+            If _regExFullRecord IsNot Nothing Then GetFieldsValues(_regExFullRecord.Matches(_currLine))
             ' Clearing the line forces the next ReadRecord to fetch the next block from the
             ' reader.
             _currLine = Nothing
@@ -393,6 +393,7 @@ Public Class RegularExpressionEnhanced
                 If IncludeMessage Then _fields(_messageFieldLocation).Value = If(_fields(_messageFieldLocation - 1).Value Is Nothing, "", _fields(_messageFieldLocation - 1).Value) & msgStringBuilder.ToString()
             End If
         End If
+        If IncludeMessage AndAlso _fields(_messageFieldLocation).Value Is Nothing Then _fields(_messageFieldLocation).Value = If(_fields(_messageFieldLocation - 1).Value Is Nothing, "", _fields(_messageFieldLocation - 1).Value)
         ' FullRecord holds the record's lines joined with CRLF.
         If IncludeFullRecord Then _fields(_fullRecordFieldLocation).Value = fullRecordStringBuilder.ToString()
         Return True
@@ -459,7 +460,7 @@ Public Class RegularExpressionEnhanced
                 ' On a conversion failure that is tolerated, v is still Nothing, so the field
                 ' is stored as NULL.
                 If Not IgnoreErrors AndAlso InvalidRecordsToAllow <> -1 AndAlso Interlocked.Increment(m_numInvalidRecords) > InvalidRecordsToAllow Then
-                    Throw New InvalidDataException($"Error: Invalid field value.{vbTab}The value was replaced with NULL.{vbTab}Filename: {_fields(0).Value}{vbTab}RowNumber: {_fields(1).Value}{vbTab}Name: {_fields(j).Name}{vbTab}Type: {_fields(j).TypeName}{vbTab}Value: '{_fields(j).Value}'")
+                    Throw New InvalidDataException($"Error: Invalid field value.{vbTab}Filename: {_reader.CurrentFilename}{vbTab}RowNumber: {If(_fields(1).Value, _reader.CurrentLineNum)}{vbTab}Name: {_fields(j).Name}{vbTab}Type: {_fields(j).TypeName}{vbTab}Value: '{s}'")
                 End If
             End Try
 
@@ -505,6 +506,8 @@ Public Class RegularExpressionEnhanced
             _fields.Add(New Field(dfc.name.ToString(), dfc.type, dfc.format))
         Next
 
+        _messageFieldLocation = -1
+        _fullRecordFieldLocation = -1
         ' MessageText must be added right after the data fields and before FullRecord;
         ' ParseLine reads the field just before it.
         If IncludeMessage Then
