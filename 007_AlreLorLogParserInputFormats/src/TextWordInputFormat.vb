@@ -68,44 +68,46 @@ Public Class TextWordInputFormat
         ' The regex is built once and reused for every file.
         Dim r = New Regex("[A-Za-z0-9_]{1,}", RegexOptions.Compiled)
         For Each entry As Tuple(Of String, IO.Stream) In StreamFactory.GetStreams(MyBase.From, MyBase.Recurse)
-            Try
-                ' Positions are reset per stream so numbering never carries over from the
-                ' previous file.
-                MyBase.StreamLineNumber = 0
-                MyBase.CurrentStreamName = entry.Item1
-                MyBase.StreamRecordIndex = 0
+            Using entry.Item2
+                Try
+                    ' Positions are reset per stream so numbering never carries over from the
+                    ' previous file.
+                    MyBase.StreamLineNumber = 0
+                    MyBase.CurrentStreamName = entry.Item1
+                    MyBase.StreamRecordIndex = 0
 
-                Using br As New AdvancedTextReader(entry.Item2, MyBase.TextReaderOptions)
-                    Using rtr = New RecordTextReader(br, options)
-                        Dim linein As String = Nothing
-                        Do
-                            linein = rtr.ReadLine()
-                            If linein Is Nothing Then Exit Do
-                            Dim results = r.Matches(linein)
-                            ' Positions are updated before the words are yielded, so each word
-                            ' reports the line and record it came from. A line with no matches
-                            ' yields no rows.
-                            MyBase.StreamLineNumber = rtr.CurrentLineNumber
-                            MyBase.StreamRecordIndex = rtr.CurrentRecordNumber
+                    Using br As New AdvancedTextReader(entry.Item2, MyBase.TextReaderOptions)
+                        Using rtr = New RecordTextReader(br, options)
+                            Dim linein As String = Nothing
+                            Do
+                                linein = rtr.ReadLine()
+                                If linein Is Nothing Then Exit Do
+                                Dim results = r.Matches(linein)
+                                ' Positions are updated before the words are yielded, so each word
+                                ' reports the line and record it came from. A line with no matches
+                                ' yields no rows.
+                                MyBase.StreamLineNumber = rtr.CurrentLineNumber
+                                MyBase.StreamRecordIndex = rtr.CurrentRecordNumber
 
-                            For Each match As Match In results
-                                ' Base fields read FullRecord, so it is set before every
-                                ' yield. All words of one line share the same FullRecord.
-                                FullRecord = linein
-                                Yield match.Value
-                            Next
-                        Loop
+                                For Each match As Match In results
+                                    ' Base fields read FullRecord, so it is set before every
+                                    ' yield. All words of one line share the same FullRecord.
+                                    FullRecord = linein
+                                    Yield match.Value
+                                Next
+                            Loop
+                        End Using
                     End Using
-                End Using
 
-            Catch ex As Exception
-                ' Each failing stream uses up one allowance; the stream that brings the count
-                ' to zero rethrows. With ErrorsToIgonre = 3, two files may fail and the third
-                ' ends the query. A value of 0 or 1 rethrows on the first failure. Words
-                ' already yielded from a failed file stay delivered.
-                ErrorsToIgnore -= 1
-                If ErrorsToIgnore <= 0 Then Throw
-            End Try
+                Catch ex As Exception
+                    ' Each failing stream uses up one allowance; the stream that brings the count
+                    ' to zero rethrows. With ErrorsToIgonre = 3, two files may fail and the third
+                    ' ends the query. A value of 0 or 1 rethrows on the first failure. Words
+                    ' already yielded from a failed file stay delivered.
+                    ErrorsToIgnore -= 1
+                    If ErrorsToIgnore <= 0 Then Throw
+                End Try
+            End Using
         Next
     End Function
 
@@ -225,8 +227,9 @@ Public Class TextLineInputFormat
         ' Bounded at 100000 lines: Add blocks while the queue is full, so the reader task
         ' cannot run far ahead of the consumer.
         Dim col As New System.Collections.Concurrent.BlockingCollection(Of String)(100000)
+        Dim cts As New System.Threading.CancellationTokenSource()
 
-        Call Task.Run(
+        Dim producer = Task.Run(
              Sub()
                  For Each entry As Tuple(Of String, IO.Stream) In StreamFactory.GetStreams(Me.From, Me.Recurse)
 
@@ -238,10 +241,12 @@ Public Class TextLineInputFormat
                                      Do
                                          newRecord = rd.ReadLine()
                                          If newRecord Is Nothing Then Exit Do
-                                         col.Add(newRecord)
+                                         col.Add(newRecord, cts.Token)
                                      Loop
                                  End Using
                              End Using
+                         Catch ex As OperationCanceledException When cts.IsCancellationRequested
+                             Return
                          Catch ex As Exception
                              ErrorsToIgnore -= 1
                              If ErrorsToIgnore <= 0 Then
@@ -259,10 +264,15 @@ Public Class TextLineInputFormat
 
         ' This loop runs on the caller's thread and ends once CompleteAdding is called and the
         ' queue is drained.
-        For Each obj In col.GetConsumingEnumerable
-            FullRecord = obj
-            Yield obj
-        Next
+        Try
+            For Each obj In col.GetConsumingEnumerable
+                FullRecord = obj
+                Yield obj
+            Next
+            producer.GetAwaiter().GetResult()
+        Finally
+            cts.Cancel()
+        End Try
     End Function
 
 End Class
