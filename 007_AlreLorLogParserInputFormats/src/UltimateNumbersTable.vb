@@ -213,6 +213,7 @@ Public Class UltimateNumbersTable
         ' This runs after parsing, so a negative step from either the properties or the input
         ' string counts only as a size. Direction comes from From and To alone.
         Me.[Step] = Math.Abs(Me.[Step])
+        If Me.[Step] = 0 Then Me.[Step] = 1
 
         If Me.Culture.ToUpper.Trim = "CURRENT" Then
             m_TheCulture = System.Globalization.CultureInfo.CurrentCulture
@@ -234,17 +235,17 @@ Public Class UltimateNumbersTable
     End Sub
 
     ''' <summary>
-    ''' Returns False once the current number has reached To, and otherwise advances one step
-    ''' and counts the row. For From=1, To=3: 0→1, 1→2, 2→3, then 3 is not below 3, giving three
+    ''' Returns False once the next step would pass To, and otherwise advances one step
+    ''' and counts the row. For From=1, To=3: 0→1, 1→2, 2→3, then 3+1 is beyond 3, giving three
     ''' rows.
     ''' </summary>
     Public Function ReadRecord() As Boolean Implements ILogParserInputContext.ReadRecord
         If Me.From <= Me.To Then
-            If Not m_currentNumber < Me.To Then Return False
+            If m_currentNumber + Me.Step > Me.To Then Return False
             m_currentRecord += 1
             m_currentNumber += Me.Step
         Else
-            If Not m_currentNumber > Me.To Then Return False
+            If m_currentNumber - Me.Step < Me.To Then Return False
             m_currentRecord += 1
             m_currentNumber -= Me.Step
         End If
