@@ -162,11 +162,11 @@ Partial Public Class W3CLogFormatEnhanced
                                                   ' giving Nothing.
                                                   Dim dateOnly = DirectCast(v.GetValue(DateFieldIndex), Date?)
                                                   Dim timeOnly = DirectCast(v.GetValue(TimeFieldIndex), TimeSpan?)
-                                                  ' When one part is missing, the other is returned on
-                                                  ' its own.
+                                                  ' When only the time is missing, the date is returned on
+                                                  ' its own; without a date there is no value.
                                                   If Not dateOnly.HasValue AndAlso Not timeOnly.HasValue Then Return Nothing
                                                   If Not timeOnly.HasValue Then Return dateOnly
-                                                  If Not dateOnly.HasValue Then Return timeOnly
+                                                  If Not dateOnly.HasValue Then Return Nothing
                                                   ' .Date drops any time part of the date value:
                                                   ' 2022-04-21 plus 08:20:04 gives 2022-04-21
                                                   ' 08:20:04.
@@ -189,7 +189,7 @@ Partial Public Class W3CLogFormatEnhanced
                                                   Dim addressOnly = CStr(v.GetValue(IPAddressFieldIndex))
                                                   If String.IsNullOrWhiteSpace(addressOnly) Then Return Nothing
                                                   Dim ix = addressOnly.LastIndexOf(":")
-                                                  If ix >= 0 Then
+                                                  If ix >= 0 AndAlso (addressOnly.IndexOf(":") = ix OrElse addressOnly(ix - 1) = "]"c) Then
                                                       Return addressOnly.Substring(0, ix)
                                                   Else
                                                       Return addressOnly
@@ -206,7 +206,7 @@ Partial Public Class W3CLogFormatEnhanced
                                                   Dim addressOnly = CStr(v.GetValue(IPAddressFieldIndex))
                                                   If String.IsNullOrWhiteSpace(addressOnly) Then Return Nothing
                                                   Dim ix = addressOnly.LastIndexOf(":")
-                                                  If ix >= 0 Then
+                                                  If ix >= 0 AndAlso (addressOnly.IndexOf(":") = ix OrElse addressOnly(ix - 1) = "]"c) Then
                                                       Return Integer.Parse(addressOnly.Substring(ix + 1))
                                                   Else
                                                       Return Nothing
