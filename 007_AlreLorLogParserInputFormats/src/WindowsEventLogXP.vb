@@ -51,6 +51,8 @@ Public Class WindowsEventLogXP
 
     Private _fromEntities As String() = Nothing
 
+    Private _ignoreErrorsForOpen As Boolean = False
+
     ''' <summary>
     ''' Splits on a comma or semicolon plus surrounding whitespace, but not where the separator
     ''' sits inside a double-quoted item. Doubled or backslash-escaped quotes inside the item do
@@ -65,10 +67,10 @@ Public Class WindowsEventLogXP
     Protected Overrides Sub OpenInputImplementation(ByVal fromText As String)
         Me.RecordIndex = 0
         _fromEntities = _fromSeparatorRegex.Split(fromText)
-        ' Writes the backing field, so IgnoreErrors stays True on this instance after the
-        ' "(all logs)" open, even for later opens.
+        ' The "(all logs)" open ignores errors for this open only; IgnoreErrors is left as set.
+        _ignoreErrorsForOpen = False
         If String.Compare(Me.[From]?.Trim(""""c, "'"c), "(all logs)", ignoreCase:=True) = 0 Then
-            _IgnoreErrors = True
+            _ignoreErrorsForOpen = True
         End If
         ' GetEntries is an iterator, so no log is opened until the caller enumerates. Open and
         ' read errors surface from MoveNext.
@@ -114,41 +116,45 @@ Public Class WindowsEventLogXP
                         Else
                             evt = New EventLog(evtLogFile, evtLogSource)
                         End If
-                        evt.EnableRaisingEvents = False
-                        ' The count is taken once, so entries written while reading are not
-                        ' returned.
-                        Dim len As Integer = evt.Entries.Count
-                        Dim i As Integer = 0
-                        Do While i < len
-                            Try
-                                ' Each entry gets its own record object, so records already
-                                ' handed out keep pointing at their own entry.
-                                Dim evtRec As New EventRecordXP(Me, evt)
-                                If Me.ReverseDirection Then
-                                    ' Maps i to the last index first. With len = 5, i = 0
-                                    ' reads item 4 and i = 4 reads item 0.
-                                    evtRec.SetEventRecord(evt.Entries.Item((len - i) - 1))
-                                Else
-                                    evtRec.SetEventRecord(evt.Entries.Item(i))
-                                End If
-                                Yield evtRec
-                            Catch ex As Exception
-                                If Not Me.IgnoreErrors Then
-                                    Throw
-                                End If
-                            End Try
-                            ' Kept outside the Try so a skipped entry still advances the index
-                            ' instead of being retried forever.
-                            i = i + 1
-                        Loop
+                        Try
+                            evt.EnableRaisingEvents = False
+                            ' The count is taken once, so entries written while reading are not
+                            ' returned.
+                            Dim len As Integer = evt.Entries.Count
+                            Dim i As Integer = 0
+                            Do While i < len
+                                Try
+                                    ' Each entry gets its own record object, so records already
+                                    ' handed out keep pointing at their own entry.
+                                    Dim evtRec As New EventRecordXP(Me, evt)
+                                    If Me.ReverseDirection Then
+                                        ' Maps i to the last index first. With len = 5, i = 0
+                                        ' reads item 4 and i = 4 reads item 0.
+                                        evtRec.SetEventRecord(evt.Entries.Item((len - i) - 1))
+                                    Else
+                                        evtRec.SetEventRecord(evt.Entries.Item(i))
+                                    End If
+                                    Yield evtRec
+                                Catch ex As Exception
+                                    If Not (Me.IgnoreErrors OrElse _ignoreErrorsForOpen) Then
+                                        Throw
+                                    End If
+                                End Try
+                                ' Kept outside the Try so a skipped entry still advances the index
+                                ' instead of being retried forever.
+                                i = i + 1
+                            Loop
+                        Finally
+                            evt.Dispose()
+                        End Try
                     Catch ex As Exception
-                        If Not Me.IgnoreErrors Then
+                        If Not (Me.IgnoreErrors OrElse _ignoreErrorsForOpen) Then
                             Throw
                         End If
                     End Try
                 Next
             Catch ex As Exception
-                If Not Me.IgnoreErrors Then
+                If Not (Me.IgnoreErrors OrElse _ignoreErrorsForOpen) Then
                     Throw
                 End If
             End Try
