@@ -259,13 +259,8 @@ Public Class RegularExpressionEnhanced
 
     Public Function GetValue(index As Integer) As Object Implements ILogParserInputContext.GetValue
         Try
-            Select Case index
-                Case 0
-                    'SOURCE_NAME) it is constructed from <PartFilename>.<ServiceName> (without .log extension) 
-                    Return _reader.CurrentFilename
-                Case Else
-                    Return Me._fields(index).Value
-            End Select
+            ' Field 0 holds the file name that ParseLine took before reading ahead.
+            Return Me._fields(index).Value
         Catch ex As Exception
             If IgnoreErrors Then
                 Return Nothing
@@ -311,6 +306,7 @@ Public Class RegularExpressionEnhanced
         ' is always 0 and the full-record regex supplies the fields.
         If EntireFileIsOneRecord Then
             _CurrentRecordNumber += 1
+            _fields(0).Value = _reader.CurrentFilename
             _fields(1).Value = 0
             _fields(2).Value = _CurrentRecordNumber
             If IncludeFullRecord = True Or _regExFullRecord IsNot Nothing Then fullRecordStringBuilder = New StringBuilder(_currLine)
@@ -349,7 +345,8 @@ Public Class RegularExpressionEnhanced
 
             _CurrentRecordNumber += 1
             ' CurrentLineNum is read before the reader advances, so RowNumber is the line
-            ' number of the record's first line.
+            ' number of the record's first line, and Filename is its file.
+            _fields(0).Value = _reader.CurrentFilename
             _fields(1).Value = _reader.CurrentLineNum
             _fields(2).Value = _CurrentRecordNumber
 
@@ -491,15 +488,12 @@ Public Class RegularExpressionEnhanced
         _fields = New List(Of Field)(DataFields.Count + 2)
 
         Dim fName As New Field("Filename", FieldType.String, Nothing)
-        fName.Value = "This Field object is a placeholder and should not be accessed directly. See GetValue()."
         _fields.Add(fName)
 
         Dim fRowNumber As New Field("RowNumber", FieldType.Integer, Nothing)
-        fName.Value = "This Field object is a placeholder and should not be accessed directly. See GetValue()."
         _fields.Add(fRowNumber)
 
         Dim fRecordNumber As New Field("RecordNumber", FieldType.Integer, Nothing)
-        fName.Value = "This Field object is a placeholder and should not be accessed directly. See GetValue()."
         _fields.Add(fRecordNumber)
 
         For Each dfc As DataFieldConfiguration In DataFields
