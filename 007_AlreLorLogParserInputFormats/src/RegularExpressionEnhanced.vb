@@ -188,6 +188,7 @@ Public Class RegularExpressionEnhanced
             InitRegex()
             m_numInvalidRecords = 0
             _CurrentRecordNumber = 0
+            _currLine = Nothing
             ' An invalid Culture name is ignored and the current culture stays in use.
             m_CultureInfo = CultureInfo.CurrentCulture
             If Not String.IsNullOrWhiteSpace(Culture) Then
