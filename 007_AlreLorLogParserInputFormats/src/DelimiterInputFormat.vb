@@ -61,9 +61,9 @@ Public Class DelimiterInputFormat
             recordOptions = New RecordTextReaderOptions
             recordOptions.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord
         End If
-        ' A failing stream is skipped only while the counter stays above zero after
-        ' decrementing. With ErrorsToIgonre = 3, the first two failures are skipped and the
-        ' third is rethrown. Records already yielded from a failing stream are not withdrawn.
+        ' A failing stream is skipped only while the counter stays at zero or above after
+        ' decrementing. With ErrorsToIgonre = 3, the first three failures are skipped and the
+        ' fourth is rethrown. Records already yielded from a failing stream are not withdrawn.
         Dim errodCounter As Integer = ErrorsToIgonre
 
         For Each item As Tuple(Of String, Stream) In InputOutput.StreamFactory.GetStreams(From, Recurse)
@@ -103,7 +103,7 @@ Public Class DelimiterInputFormat
                 End Using
             Catch ex As Exception
                 errodCounter -= 1
-                If errodCounter > 0 Then
+                If errodCounter >= 0 Then
                     Continue For
                 End If
                 Throw
