@@ -31,9 +31,9 @@ Partial Public Class W3CLogFormatEnhanced
             cfg = New RecordTextReaderOptions() With {.RecordType = RecordTextReaderOptions.RecordTextReaderTypeEnum.SingleLineRecord}
         End If
 
-        ' Budget of failing files for this pass. Each exception decrements it and rethrows at
-        ' zero. With 3, the first two failing files are skipped and the third error
-        ' propagates; 0 or 1 rethrows the first. A failure mid-file drops that file's
+        ' Budget of failing files for this pass. Each exception decrements it and rethrows
+        ' below zero. With 3, the first three failing files are skipped and the fourth error
+        ' propagates; 0 rethrows the first. A failure mid-file drops that file's
         ' remaining lines but keeps those already yielded.
         Dim errCount = Me.ErrorsToIgonre
         For Each fi In StreamFactory.GetStreams(Me.From, Me.Recurse)
@@ -77,7 +77,7 @@ Partial Public Class W3CLogFormatEnhanced
                     End Using
                 Catch ex As Exception
                     errCount -= 1
-                    If errCount <= 0 Then Throw
+                    If errCount < 0 Then Throw
                 End Try
             End Using
         Next
