@@ -55,7 +55,7 @@ Public Class Log4jXmlReader
                     End Using
                 Catch ex As Exception
                     errorsLeft -= 1
-                    If errorsLeft <= 0 Then Throw
+                    If errorsLeft < 0 Then Throw
                 End Try
                 For Each e In events
                     StreamRecordIndex += 1
