@@ -240,8 +240,8 @@ Public Class EvtxECmdEventLogParser
 
     Private Iterator Function GetEntries() As IEnumerable(Of EvtxECmdRecord)
         ' This is a copy, so each enumeration gets its own budget. With ErrorsToIgonre = 3, the
-        ' first two failing streams are skipped and the third failure is rethrown. With 1 or less,
-        ' the first failure is rethrown.
+        ' first three failing streams are skipped and the fourth failure is rethrown. With 0 or
+        ' less, the first failure is rethrown.
         Dim ErrosToIgnore As Integer = ErrorsToIgonre
         For Each p In InputOutput.StreamFactory.GetStreams([From], Recurse)
             Dim s As IO.Stream = p.Item2
@@ -260,7 +260,7 @@ Public Class EvtxECmdEventLogParser
             Catch ex As Exception
                 ' Records already yielded from a stream that later fails stay in the output.
                 ErrosToIgnore -= 1
-                If ErrosToIgnore <= 0 Then
+                If ErrosToIgnore < 0 Then
                     Throw
                 End If
             Finally
