@@ -101,11 +101,11 @@ Public Class TextWordInputFormat
 
                 Catch ex As Exception
                     ' Each failing stream uses up one allowance; the stream that brings the count
-                    ' to zero rethrows. With ErrorsToIgonre = 3, two files may fail and the third
-                    ' ends the query. A value of 0 or 1 rethrows on the first failure. Words
+                    ' below zero rethrows. With ErrorsToIgonre = 3, three files may fail and the
+                    ' fourth ends the query. A value of 0 rethrows on the first failure. Words
                     ' already yielded from a failed file stay delivered.
                     ErrorsToIgnore -= 1
-                    If ErrorsToIgnore <= 0 Then Throw
+                    If ErrorsToIgnore < 0 Then Throw
                 End Try
             End Using
         Next
@@ -202,9 +202,9 @@ Public Class TextLineInputFormat
                     End Using
                 Catch ex As Exception
                     ' Same error allowance as the word format: the stream that brings the
-                    ' count to zero rethrows.
+                    ' count below zero rethrows.
                     ErrorsToIgnore -= 1
-                    If ErrorsToIgnore <= 0 Then Throw
+                    If ErrorsToIgnore < 0 Then Throw
                 End Try
             End Using
         Next
@@ -249,7 +249,7 @@ Public Class TextLineInputFormat
                              Return
                          Catch ex As Exception
                              ErrorsToIgnore -= 1
-                             If ErrorsToIgnore <= 0 Then
+                             If ErrorsToIgnore < 0 Then
                                  ' The queue must be completed before rethrowing, or
                                  ' GetConsumingEnumerable below would wait forever for more
                                  ' lines.
