@@ -34,12 +34,13 @@ Public Class CommonDevExpressUiDialogs
         ' The owner's Site is passed to the editor as is and may be Nothing.
         Dim site = parrent.Site
 
-        Dim dlg = New XRFormatStringEditorForm(format, site, Nothing)
-        If dlg.ShowDialog(parrent) = DialogResult.OK Then
-            Return New Tuple(Of String, String)(dlg.EditValue, dlg.CategoryName)
-        Else
-            Return Nothing
-        End If
+        Using dlg = New XRFormatStringEditorForm(format, site, Nothing)
+            If dlg.ShowDialog(TryCast(parrent, IWin32Window)) = DialogResult.OK Then
+                Return New Tuple(Of String, String)(dlg.EditValue, dlg.CategoryName)
+            Else
+                Return Nothing
+            End If
+        End Using
     End Function
 
 End Class
