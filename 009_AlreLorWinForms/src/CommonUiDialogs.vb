@@ -82,7 +82,7 @@ Public Class CommonUiDialogs
         End Get
     End Property
     Public Shared Sub ShowEmailClient(subject As String, body As String)
-        ShowEmailClient("", subject, body, False)
+        ShowEmailClient(New String() {}, subject, body, False)
     End Sub
     Public Shared Sub ShowEmailClient(files As String(), subject As String, body As String, Optional bDeleteFilesAfterShareing As Boolean = False)
         ShowEmailClient(files, subject, body, Nothing, Nothing, Nothing, bDeleteFilesAfterShareing)
@@ -94,7 +94,7 @@ Public Class CommonUiDialogs
         ShowEmailClient(New String() {[file]}, "Sending: " & Path.GetFileName([file]), String.Format("Please view the attachment. I'm sending you a copy of {0}{1}{1}{2}", Path.GetFileName([file]), vbNewLine, EmailSignature), Nothing, Nothing, Nothing, bDeleteFilesAfterShareing)
     End Sub
     Public Shared Sub ShowEmailClient(files As String(), Optional bDeleteFilesAfterShareing As Boolean = False)
-        Dim allFiles As String = files.Select(Function(f) Path.GetFileName(f)).Aggregate(Function(curr, nxt) curr & ", " & nxt)
+        Dim allFiles As String = String.Join(", ", files.Select(Function(f) Path.GetFileName(f)))
         ShowEmailClient(files, "Sending files: " & allFiles, String.Format("Please view attachments. I'm sending you a copy of: {0}{1}{1}{2}", allFiles, vbNewLine, EmailSignature), Nothing, Nothing, Nothing, bDeleteFilesAfterShareing)
     End Sub
 
