@@ -344,22 +344,22 @@ Public Class ContextMenuHelpers
 		Dim dxItem As New DXMenuItem
 		dxItem.BeginGroup = True
 		dxItem.Caption = $"Search '{heading}' on Google"
-		' EscapeUriString percent-encodes spaces and non-ASCII characters but leaves reserved
-		' characters such as '&' and '#' as they are.
-		dxItem.Tag = "https://www.google.com/search?q=" + Uri.EscapeUriString(shortText)
+		' EscapeDataString percent-encodes spaces, non-ASCII characters and reserved characters
+		' such as '&' and '#'.
+		dxItem.Tag = "https://www.google.com/search?q=" + Uri.EscapeDataString(shortText)
 		AddHandler dxItem.Click, clickHandler
 		dxMenu.Items.Add(dxItem)
 
 		dxItem = New DXMenuItem With {
 			.Caption = $"Search '{heading}' on Bing",
-			.Tag = "https://www.bing.com/search?q=" + Uri.EscapeUriString(shortText)
+			.Tag = "https://www.bing.com/search?q=" + Uri.EscapeDataString(shortText)
 		}
 		AddHandler dxItem.Click, clickHandler
 		dxMenu.Items.Add(dxItem)
 
 		dxItem = New DXMenuItem With {
 			.Caption = $"Search '{heading}' on Stack Exchange",
-			.Tag = "https://stackexchange.com/search?q=" + Uri.EscapeUriString(shortText)
+			.Tag = "https://stackexchange.com/search?q=" + Uri.EscapeDataString(shortText)
 		}
 		AddHandler dxItem.Click, clickHandler
 		dxMenu.Items.Add(dxItem)
@@ -438,9 +438,9 @@ Public Class ContextMenuHelpers
 			dxItem.Caption = "Convert from Base64 string and save to binary file..."
 			AddHandler dxItem.Click, Sub(s, e)
 										 Try
-											 ' The match only supplies the MIME type for the
-											 ' suggested file name. With no match every group is
-											 ' empty.
+											 ' The match supplies the MIME type for the
+											 ' suggested file name and the data to decode. With no
+											 ' match every group is empty.
 											 Dim b64 As Text.RegularExpressions.Regex = New Text.RegularExpressions.Regex("data:(?<mime>[\w\/\-\.]+);\s*(?<encoding>\w+),\s*(?<data>.*?)[\'\""]", Text.RegularExpressions.RegexOptions.Singleline Or Text.RegularExpressions.RegexOptions.ExplicitCapture Or Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.CultureInvariant)
 											 Dim mtc As Text.RegularExpressions.Match = b64.Match(cellText)
 											 Dim strMime As String = mtc.Groups("mime").Value
@@ -456,10 +456,11 @@ Public Class ContextMenuHelpers
 											 End If
 											 Dim fileName As String = "file." & primaryExt
 
-											 ' The whole cell text is decoded, and this runs
+											 ' The matched data, or the whole cell text when
+											 ' nothing matched, is decoded, and this runs
 											 ' before the dialog, so a decode exception is
 											 ' reported without showing it.
-											 Dim bData As Byte() = Utilities.StringHelpers.Base64StringToByteArray(cellText)
+											 Dim bData As Byte() = Utilities.StringHelpers.Base64StringToByteArray(If(mtc.Success, strData, cellText))
 											 Dim filename2 As String = ServiceProviders.Instance.GetProvider(Of AlreLor.Services.UI.ICommonDialogsService)().ShowSaveFile(fileName, Services.WinCommonDialogsService.GetAllKnownDialogFilter(), Nothing, 0)
 											 If filename2 Is Nothing Then Exit Sub
 											 IO.File.WriteAllBytes(filename2, bData)
