@@ -404,7 +404,7 @@ Partial Public Class CreateExcelFile
             }
 
         Dim cellValue = New CellValue() With {
-            .Text = If(cellVal.HasValue, cellVal.ToString(), Nothing)
+            .Text = If(cellVal.HasValue, cellVal.Value.ToString(System.Globalization.CultureInfo.InvariantCulture), Nothing)
         }
 
         cell.CellValue = cellValue
