@@ -575,7 +575,8 @@ Public Class DataGridControl
         Dim view As GridView = TryCast(sender, GridView)
         If view Is Nothing Then Return
         e.Annotations = New List(Of DevExpress.XtraGrid.Views.Grid.GridScrollAnnotationInfo)()
-        For Each pair As KeyValuePair(Of Color, HashSet(Of Integer)) In BookmarkRowColors
+        If Not m_BookmarkRowColors.ContainsKey(view) Then Return
+        For Each pair As KeyValuePair(Of Color, HashSet(Of Integer)) In m_BookmarkRowColors(view)
             Dim markColor As Color = pair.Key
             ' Plain bookmarks have no color of their own, so the scroll bar shows them in the
             ' skin's black color to keep them visible.
@@ -744,7 +745,6 @@ Public Class DataGridControl
                 Case ToolbarCommands.RemoveColumnFormatting
                     Try
                         GridControl.SuspendLayout()
-                        m_columnCaptionsOriginal += 1
                         For Each c As GridColumn In ActiveView?.Columns
                             c.DisplayFormat.FormatString = ""
                             c.DisplayFormat.FormatType = FormatType.None
@@ -811,7 +811,7 @@ Public Class DataGridControl
                     End Try
 
                 Case ToolbarCommands.GroupPanel
-                    ActiveView.OptionsView.ShowGroupPanel = Not GridView.OptionsView.ShowGroupPanel
+                    ActiveView.OptionsView.ShowGroupPanel = Not ActiveView.OptionsView.ShowGroupPanel
                 Case ToolbarCommands.ExpandAllGroups
                     ActiveView.ExpandAllGroups()
                 Case ToolbarCommands.CollapseAllGroups
@@ -821,7 +821,7 @@ Public Class DataGridControl
                 Case ToolbarCommands.ShowFindPanel
                     ActiveView.ShowFindPanel()
                 Case ToolbarCommands.AutoFilterRow
-                    ActiveView.OptionsView.ShowAutoFilterRow = Not GridView.OptionsView.ShowAutoFilterRow
+                    ActiveView.OptionsView.ShowAutoFilterRow = Not ActiveView.OptionsView.ShowAutoFilterRow
 
                 Case ToolbarCommands.ClearFilter
                     ActiveView.ClearColumnsFilter()
@@ -868,7 +868,7 @@ Public Class DataGridControl
                     End If
 
                 Case ToolbarCommands.SingleRowSelection
-                    ActiveView.OptionsSelection.MultiSelect = Not GridView.OptionsSelection.MultiSelect
+                    ActiveView.OptionsSelection.MultiSelect = Not ActiveView.OptionsSelection.MultiSelect
                 Case ToolbarCommands.SelectAll
                     ' SelectAll has no effect on a single-select view, so multi-select is switched
                     ' on first.
@@ -900,11 +900,11 @@ Public Class DataGridControl
                     ActiveView.RefreshData()
                     ClearLayout()
                 Case ToolbarCommands.ColumnHeaders
-                    ActiveView.OptionsView.ShowColumnHeaders = Not GridView.OptionsView.ShowColumnHeaders
+                    ActiveView.OptionsView.ShowColumnHeaders = Not ActiveView.OptionsView.ShowColumnHeaders
                 Case ToolbarCommands.Footer
-                    ActiveView.OptionsView.ShowFooter = Not GridView.OptionsView.ShowFooter
+                    ActiveView.OptionsView.ShowFooter = Not ActiveView.OptionsView.ShowFooter
                 Case ToolbarCommands.GroupFooter
-                    ActiveView.OptionsView.GroupFooterShowMode = If(GridView.OptionsView.GroupFooterShowMode = GroupFooterShowMode.Hidden, GroupFooterShowMode.VisibleAlways, GroupFooterShowMode.Hidden)
+                    ActiveView.OptionsView.GroupFooterShowMode = If(ActiveView.OptionsView.GroupFooterShowMode = GroupFooterShowMode.Hidden, GroupFooterShowMode.VisibleAlways, GroupFooterShowMode.Hidden)
                 Case ToolbarCommands.TruncateLargeText
                     ' The multi-line editor is looked up by its repository name. If no editor has
                     ' that name, the command does nothing.
@@ -914,14 +914,14 @@ Public Class DataGridControl
                     Dim editor As Misc.RepositoryItemMultiLineButtonEdit = ActiveView.GridControl.RepositoryItems("textMultilineEdit")
                     If editor IsNot Nothing Then editor.HighlightCellText = Not editor.HighlightCellText
                 Case ToolbarCommands.RowIndicator
-                    ActiveView.OptionsView.ShowIndicator = Not GridView.OptionsView.ShowIndicator
+                    ActiveView.OptionsView.ShowIndicator = Not ActiveView.OptionsView.ShowIndicator
                 Case ToolbarCommands.GroupedColumns
-                    ActiveView.OptionsView.ShowGroupedColumns = Not GridView.OptionsView.ShowGroupedColumns
+                    ActiveView.OptionsView.ShowGroupedColumns = Not ActiveView.OptionsView.ShowGroupedColumns
                 Case ToolbarCommands.OddEvenRow
-                    GridView.OptionsView.EnableAppearanceOddRow = Not GridView.OptionsView.EnableAppearanceOddRow
-                    ActiveView.OptionsView.EnableAppearanceEvenRow = Not GridView.OptionsView.EnableAppearanceEvenRow
-                    ActiveView.OptionsPrint.EnableAppearanceOddRow = GridView.OptionsView.EnableAppearanceOddRow
-                    ActiveView.OptionsPrint.EnableAppearanceEvenRow = GridView.OptionsView.EnableAppearanceEvenRow
+                    ActiveView.OptionsView.EnableAppearanceOddRow = Not ActiveView.OptionsView.EnableAppearanceOddRow
+                    ActiveView.OptionsView.EnableAppearanceEvenRow = Not ActiveView.OptionsView.EnableAppearanceEvenRow
+                    ActiveView.OptionsPrint.EnableAppearanceOddRow = ActiveView.OptionsView.EnableAppearanceOddRow
+                    ActiveView.OptionsPrint.EnableAppearanceEvenRow = ActiveView.OptionsView.EnableAppearanceEvenRow
                 Case ToolbarCommands.HorizontalLines
                     ' Default counts as shown, so the first toggle always hides the lines.
                     If ActiveView.OptionsView.ShowHorizontalLines = DefaultBoolean.Default OrElse ActiveView.OptionsView.ShowHorizontalLines = DefaultBoolean.True Then
@@ -1002,9 +1002,10 @@ Public Class DataGridControl
         If m_PivotGrids.Count = 0 OrElse System.Windows.Forms.Control.ModifierKeys = Keys.Control Then
             frm = New frmPivotGrid()
             frm.MdiParent = FindForm()?.MdiParent
-            ' Closing only hides the window, so it stays in the list for reuse. Hidden windows are
-            ' disposed when this control is disposed.
+            ' Closing by the user only hides the window, so it stays in the list for reuse. Hidden
+            ' windows are disposed when this control is disposed.
             AddHandler frm.FormClosing, Sub(s As Object, e As FormClosingEventArgs)
+                                            If e.CloseReason <> CloseReason.UserClosing Then Return
                                             DirectCast(s, Form).Visible = False
                                             e.Cancel = True
                                         End Sub
@@ -1302,7 +1303,7 @@ Public Class DataGridControl
         Else
             ActiveView.ExportToText(file, tab)
         End If
-        HelpersUI.ReportFileSaved(fname)
+        HelpersUI.ReportFileSaved(file)
     End Sub
 
     Public Sub EditCalculatedColumn(column As GridColumn)
@@ -1367,7 +1368,7 @@ Public Class DataGridControl
 
     Private Sub AutoResizeAndFormatColumns(ByVal gview As GridView)
         XtraGridHelpers.HelperFunctions.FormatColumns(gview, False)
-        ActiveView.BestFitColumns(True)
+        gview.BestFitColumns(True)
     End Sub
     Public Sub RefreshDataSource()
         GridControl.RefreshDataSource()
@@ -1913,7 +1914,7 @@ Public Class DataGridControl
                 m.ShowPopupMenu(CreateRowIndicatorContextMenu(info.RowHandle), view.GridControl, e.Location)
             ElseIf info.HitTest = GridHitTest.RowCell Then
                 Dim cellValue As Object = info.View.GetRowCellValue(info.RowHandle, info.Column)
-                Dim cellText As String = info.View.GetRowCellValue(info.RowHandle, info.Column)?.ToString
+                Dim cellText As String = info.View.GetRowCellDisplayText(info.RowHandle, info.Column)
                 Dim m As New DevExpress.Utils.Menu.SkinMenuManager(DevExpress.LookAndFeel.UserLookAndFeel.Default)
                 m.ShowPopupMenu(Await CreateCellContextMenu(info.Column, cellValue, cellText), view.GridControl, e.Location)
             End If
@@ -1983,7 +1984,7 @@ Public Class DataGridControl
                     Case ToolbarCommands.CurrentViewOnly
 
                     Case ToolbarCommands.SaveSelectionOnly
-
+                        mnu.Checked = SaveSelectionOnly
                     Case ToolbarCommands.ColumnHeaders
                         mnu.Checked = ActiveView.OptionsView.ShowColumnHeaders
                     Case ToolbarCommands.Footer
@@ -2083,7 +2084,7 @@ Public Class DataGridControl
                 bkm.Value.Remove(ActiveView.GetDataSourceRowIndex(rhandle))
             Next
         Else
-            ToggleRowColor(ActiveView.GetDataSourceRowIndex(rhandle), Color.Transparent)
+            ToggleRowColor(rhandle, Color.Transparent)
         End If
         RefreshView()
     End Sub
