@@ -55,6 +55,11 @@ Public Class DataSetTableManagerDialog
                      On l(commonColumnName) Equals r(commonColumnName)
                      Select l.ItemArray.Concat(r.ItemArray).ToArray()
 
+        If _dataSet.Tables.Contains($"Joined_{leftTable.TableName}_{rightTable.TableName}") Then
+            MessageBox.Show("A joined table for these tables already exists.")
+            Exit Sub
+        End If
+
         ' Create joined table
         Dim joinedTable As New DataTable($"Joined_{leftTable.TableName}_{rightTable.TableName}")
 
@@ -188,13 +193,18 @@ Public Class DataSetTableManagerDialog
         End If
 
 
-        ' Create a relation between the two tables
-        Dim relation As New DataRelation($"Rel_{parentTable.TableName}_{childTable.TableName}",
-                                         parentTable.Columns(columnName),
-                                         childTable.Columns(columnName))
+        Try
+            ' Create a relation between the two tables
+            Dim relation As New DataRelation($"Rel_{parentTable.TableName}_{childTable.TableName}",
+                                             parentTable.Columns(columnName),
+                                             childTable.Columns(columnName))
 
-        ' Add the relation to the DataSet
-        _dataSet.Relations.Add(relation)
+            ' Add the relation to the DataSet
+            _dataSet.Relations.Add(relation)
+        Catch ex As Exception When TypeOf ex Is ArgumentException OrElse TypeOf ex Is DataException
+            MessageBox.Show($"Relation could not be added: {ex.Message}")
+            Exit Sub
+        End Try
 
         ' The table list is not refreshed because no table was added or removed.
         MessageBox.Show("Relation added.")
@@ -221,7 +231,11 @@ Public Class DataSetTableManagerDialog
 
         ' With no selection this removes nothing and only refreshes the list.
         For Each tableName In listBoxTables.SelectedItems.Cast(Of String)().ToList()
-            _dataSet.Tables.Remove(tableName)
+            If _dataSet.Tables.CanRemove(_dataSet.Tables(tableName)) Then
+                _dataSet.Tables.Remove(tableName)
+            Else
+                MessageBox.Show($"Table '{tableName}' takes part in a relation or constraint and was not removed.")
+            End If
         Next
 
         PopulateTableList()
