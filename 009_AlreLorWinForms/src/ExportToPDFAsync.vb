@@ -8,9 +8,9 @@ Public Class ExportToPDFAsync
         ' CreatePageForEachLink.
         AddHandler link.CreatePageForEachLink, Sub(sender, e)
                                                    Dim link1 As PrintableComponentLink = CType(sender, PrintableComponentLink)
-                                                   op = New PdfExportOptions
-                                                   ' Only page 1 is exported.
-                                                   op.PageRange = "1"
+                                                   op = If(localOptions, New PdfExportOptions)
+                                                   ' Without caller options, only page 1 is exported.
+                                                   If localOptions Is Nothing Then op.PageRange = "1"
                                                    ' The path is the startup folder with a .pdf
                                                    ' extension, e.g. C:\App gives C:\App.pdf.
                                                    link1.PrintingSystemBase.Document.AsyncExportToPdf(System.IO.Path.ChangeExtension(Application.StartupPath, ".pdf"), op)
