@@ -74,10 +74,12 @@ Public Class HelpersUI
     End Sub
 
     Public Shared Sub OpenTextDocument(rtfEmbededResource As String)
-        Dim fileResourceStream = Helpers.GetEntryOrCallingAssemblyResourceStream(rtfEmbededResource, True)
-        Dim frm As New frmDocumentViewer
-        frm.LoadDocument(fileResourceStream)
-        frm.ShowDialog()
+        Using fileResourceStream = Helpers.GetEntryOrCallingAssemblyResourceStream(rtfEmbededResource, True)
+            Using frm As New frmDocumentViewer
+                frm.LoadDocument(fileResourceStream)
+                frm.ShowDialog()
+            End Using
+        End Using
     End Sub
 
     Public Shared Sub CheckForUpdates()
@@ -199,7 +201,8 @@ Public Class HelpersUI
             If Not cnstrBuilder.IntegratedSecurity Then
                 If String.IsNullOrWhiteSpace(cnstrBuilder.Password) Then
                     Dim secStr = m_SavedSqlServerConnectionStrings.GetOrAdd(constr)
-                    cnstrBuilder.Password = secStr.ToPlainString()
+                    Dim savedBuilder As New System.Data.SqlClient.SqlConnectionStringBuilder(secStr.ToPlainString())
+                    cnstrBuilder.Password = savedBuilder.Password
                 End If
             End If
             Return cnstrBuilder.ToString
