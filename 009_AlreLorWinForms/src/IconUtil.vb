@@ -8,13 +8,20 @@ Public NotInheritable Class IconUtil
     End Sub
 
     Public Shared Function ConvertToGreyScale(Icon As Drawing.Icon) As Drawing.Icon
-        Dim bm = Icon.ToBitmap()
-        bm = ConvertToGreyScale(bm)
-        Return Drawing.Icon.FromHandle(bm.GetHicon)
+        Using bm = Icon.ToBitmap()
+            Using grey = ConvertToGreyScale(bm)
+                Dim hIcon = grey.GetHicon
+                Try
+                    Return CType(Drawing.Icon.FromHandle(hIcon).Clone(), Drawing.Icon)
+                Finally
+                    DestroyIcon(hIcon)
+                End Try
+            End Using
+        End Using
     End Function
     Private Shared Function ColorToGrey(sourceColor As Color) As Color
         Dim intLevel As Integer = CInt(Fix(sourceColor.R * 0.3 + sourceColor.G * 0.59 + sourceColor.B * 0.11))
-        Return Color.FromArgb(intLevel, intLevel, intLevel)
+        Return Color.FromArgb(sourceColor.A, intLevel, intLevel, intLevel)
     End Function
     ''' <summary>Convert Bitmap into greyed scale</summary>
     ''' <returns></returns>
@@ -72,15 +79,18 @@ Public NotInheritable Class IconUtil
 
 #Region " Dll Structures "
 
+    <StructLayout(LayoutKind.Sequential)> _
     Private Structure SHFILEINFO
         Public hIcon As IntPtr
         ' : icon 
-        Public iIcon As IntPtr
+        Public iIcon As Integer
         ' : icoIndex 
         Public dwAttributes As UInt32
         ' : SFGAO_ flags 
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=260)> _
         Public szDisplayName As String
         ' : Display name (or path) 
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=80)> _
         Public szTypeName As String
         ' : File Type
     End Structure
