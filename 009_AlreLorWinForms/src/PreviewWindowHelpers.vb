@@ -58,9 +58,9 @@ Public Class PreviewWindowHelpers
         ' The path check runs first, so a value that passes both checks becomes a pathmenu: link
         ' rather than a browser link.
         If allowHyperlinkHandling AndAlso StringValidators.IsValidPath(fieldValue, True) Then
-            sb.Append($"<a href='pathmenu:{ fieldValue }' title='Click to open Windows Explorer context menu for more commands on the file'>{fieldValueEncoded}</a>")
+            sb.Append($"<a href='pathmenu:{ System.Net.WebUtility.HtmlEncode(fieldValue) }' title='Click to open Windows Explorer context menu for more commands on the file'>{fieldValueEncoded}</a>")
         ElseIf allowHyperlinkHandling AndAlso StringValidators.IsValidUrl(fieldValue) Then
-            sb.Append($"<a href='{fieldValue}' title='Click to open in the default browser'>{fieldValueEncoded}</a>")
+            sb.Append($"<a href='{System.Net.WebUtility.HtmlEncode(fieldValue)}' title='Click to open in the default browser'>{fieldValueEncoded}</a>")
         Else
             sb.Append(fieldValueEncoded)
         End If
