@@ -106,12 +106,14 @@ Public Class PropertyHelper_CommonDialogBoxes
                         If (HelpersUI.ShowDialog(frmProperties, Form.ActiveForm) = System.Windows.Forms.DialogResult.OK) Then
                             value = frmProperties.SelectedObject
                         End If
+                        frmProperties.Dispose()
                     Case PropertyExtensionDialogTypeEnum.MultilineTextBox
                         Dim frmtext As New frmMultilineTextBox
                         frmtext.Text = CStr(value)
                         If (HelpersUI.ShowDialog(frmtext, Form.ActiveForm) = System.Windows.Forms.DialogResult.OK) Then
                             value = frmtext.Text
                         End If
+                        frmtext.Dispose()
                     Case Else
                         Throw New NotImplementedException("Property Common Dialog Helper: Not implemented ")
                 End Select
