@@ -80,6 +80,7 @@ Public Class RibbonMenuHelpers
         ' Several pages show headers in the ribbon and start minimized. A single page puts its
         ' header in the form caption and cannot be minimized.
         If r.Pages.Count > 1 Then
+            r.ShowPageHeadersMode = ShowPageHeadersMode.Show
             r.ShowPageHeadersInFormCaption = DevExpress.Utils.DefaultBoolean.False
             r.AllowMinimizeRibbon = True
 
@@ -262,6 +263,7 @@ Public Class RibbonMenuHelpers
         If commands IsNot Nothing Then
             RibbonMenuHelpers.CreateRibbonButtons(r, commands)
             If r.Pages.Count > 1 Then
+                r.ShowPageHeadersMode = ShowPageHeadersMode.Show
                 r.ShowPageHeadersInFormCaption = DevExpress.Utils.DefaultBoolean.False
                 r.AllowMinimizeRibbon = True
 
