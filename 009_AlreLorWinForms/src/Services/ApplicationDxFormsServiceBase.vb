@@ -39,6 +39,7 @@ Namespace Services
                 If m_ListOfForms Is Nothing Then
                     m_ListOfForms = New List(Of System.Windows.Forms.Form)
                 End If
+                m_ListOfForms.RemoveAll(Function(f) f.IsDisposed)
                 iEnumerate = m_ListOfForms
             End If
 
