@@ -145,17 +145,19 @@ Namespace Services
             name = GetSafeImageName(name)
 
             Dim result As Image = Nothing
+            Dim acquired As Boolean = False
             Try
                 ' Waits at most 100 ms. On timeout the result stays Nothing, so a busy lookup
                 ' returns no image instead of blocking.
-                If m_Mutex16x16.WaitOne(100) Then
+                acquired = m_Mutex16x16.WaitOne(100)
+                If acquired Then
                     ' AlreLor images take precedence only when UseAlreLorImages is set;
                     ' DevExpress is the fallback.
                     If Me.UseAlreLorImages Then result = Me.GetAlreLorImage(name, ImageSize.Size16x16)
                     If result Is Nothing Then result = Me.GetDevExpressImage(name, ImageSize.Size16x16)
                 End If
             Finally
-                m_Mutex16x16.ReleaseMutex()
+                If acquired Then m_Mutex16x16.ReleaseMutex()
             End Try
             Return result
         End Function
@@ -166,13 +168,15 @@ Namespace Services
             name = GetSafeImageName(name)
 
             Dim result As Image = Nothing
+            Dim acquired As Boolean = False
             Try
-                If m_Mutex32x32.WaitOne(100) Then
+                acquired = m_Mutex32x32.WaitOne(100)
+                If acquired Then
                     If Me.UseAlreLorImages Then result = Me.GetAlreLorImage(name, ImageSize.Size32x32)
                     If result Is Nothing Then result = Me.GetDevExpressImage(name, ImageSize.Size32x32)
                 End If
             Finally
-                m_Mutex32x32.ReleaseMutex()
+                If acquired Then m_Mutex32x32.ReleaseMutex()
             End Try
 
             Return result
@@ -184,15 +188,17 @@ Namespace Services
             name = GetSafeImageName(name)
 
             Dim result As Image = Nothing
+            Dim acquired As Boolean = False
             Try
-                If m_MutexSvg.WaitOne(100) Then
+                acquired = m_MutexSvg.WaitOne(100)
+                If acquired Then
                     If Me.UseAlreLorImages Then
                         ' SVG images are coloured with the current skin palette.
                         result = AlreLor.Images.ImageResourceCache.Default.GetSvgImageById(name, Me.GetPalette(), width, height)
                     End If
                 End If
             Finally
-                m_MutexSvg.ReleaseMutex()
+                If acquired Then m_MutexSvg.ReleaseMutex()
             End Try
             ' The DevExpress fallback runs outside the mutex, so it is also tried after a lock
             ' timeout.
