@@ -20,7 +20,7 @@ Public Class ReportFileSavedToOutputWiondowService
     ''' The href carries the path as given, and the visible text is the HTML-encoded path.
     ''' </summary>
     Public Shared Function FormatFileUrlHandler(fileOrFolderPath As String) As String
-        Return $"<a href='wincontextmenu:{fileOrFolderPath}' title='Click to open Windows Explorer context menu'>{HtmlEncode(fileOrFolderPath)}</a>"
+        Return $"<a href=""wincontextmenu:{fileOrFolderPath}"" title='Click to open Windows Explorer context menu'>{HtmlEncode(fileOrFolderPath)}</a>"
     End Function
 
     Public Sub ReportFileSaved(fname As String) Implements AlreLor.Services.Logging.IReportFileSaved.ReportFileSaved
@@ -28,7 +28,7 @@ Public Class ReportFileSavedToOutputWiondowService
         Try
             ' The leading and trailing breaks keep the notice on its own lines. Each action link
             ' passes the full path after its own scheme prefix.
-            Dim msg As String = $"<br />The file {ReportFileSavedToOutputWiondowService.FormatFileUrlHandler(fname)} was saved successfully [<a href='start:{fname}' title='Open: click to open file with default application'>open</a> | <a href='sendattachment:{fname}' title='E-mail: click to attach the file to email message in your default mail client'>e-mail</a> | <a href='share:{fname}' title='Share: click to open the Sharing Wizard'>share</a> | <a href='showinfolder:{fname}' title='Open file location: click to open file location in Windows Explorer'>open file location</a>]<br />"
+            Dim msg As String = $"<br />The file {ReportFileSavedToOutputWiondowService.FormatFileUrlHandler(fname)} was saved successfully [<a href=""start:{fname}"" title='Open: click to open file with default application'>open</a> | <a href=""sendattachment:{fname}"" title='E-mail: click to attach the file to email message in your default mail client'>e-mail</a> | <a href=""share:{fname}"" title='Share: click to open the Sharing Wizard'>share</a> | <a href=""showinfolder:{fname}"" title='Open file location: click to open file location in Windows Explorer'>open file location</a>]<br />"
             ' Without an output window, only the pop-up alert is shown.
             outputWindow?.AppendHtmlLine(msg)
             msg = $"The file {Path.GetFileName(fname)} was saved successfully. Click here for more options"
