@@ -34,14 +34,15 @@ Public Class UserAndPasswordProvider
             End If
         End If
 
-        Dim dlg As LoginForm = New LoginForm()
-        dlg.UserName = m_LastUserName
-        If (dlg.ShowDialog(Form.ActiveForm) = DialogResult.OK) Then
-            m_LastUserName = dlg.UserName
-            creds = New AlreLor.Services.UI.IUserAndPasswordProvider.UserAndPasswordModel(dlg.UserName, dlg.Password.ToSecureString())
-        Else
-            Return Nothing
-        End If
+        Using dlg As LoginForm = New LoginForm()
+            dlg.UserName = m_LastUserName
+            If (dlg.ShowDialog(Form.ActiveForm) = DialogResult.OK) Then
+                m_LastUserName = dlg.UserName
+                creds = New AlreLor.Services.UI.IUserAndPasswordProvider.UserAndPasswordModel(dlg.UserName, dlg.Password.ToSecureString())
+            Else
+                Return Nothing
+            End If
+        End Using
 
 
         Return creds
