@@ -228,17 +228,18 @@ Public Class WinCommonDialogsService
     End Function
 
     Public Overridable Sub OpenFileEditor(fname As String, lineNo As Integer) Implements ICommonDialogsService.OpenFileEditor
-        Dim f As New frmMultilineTextBox
-        ' The whole file is read into memory, and I/O exceptions reach the caller.
-        f.Text = System.IO.File.ReadAllText(fname)
-        f.ReadOnly = False
-        f.WindowState = FormWindowState.Maximized
-        ' The file is written only after OK and a second confirmation.
-        If f.ShowDialog = DialogResult.OK Then
-            If GlobalProperties.MessageBoxes.ShowConfirm($"Do you wan't to save this content to file {IO.Path.GetFileName(fname)}", "") Then
-                System.IO.File.WriteAllText(fname, f.Text)
+        Using f As New frmMultilineTextBox
+            ' The whole file is read into memory, and I/O exceptions reach the caller.
+            f.Text = System.IO.File.ReadAllText(fname)
+            f.ReadOnly = False
+            f.WindowState = FormWindowState.Maximized
+            ' The file is written only after OK and a second confirmation.
+            If f.ShowDialog = DialogResult.OK Then
+                If GlobalProperties.MessageBoxes.ShowConfirm($"Do you wan't to save this content to file {IO.Path.GetFileName(fname)}", "") Then
+                    System.IO.File.WriteAllText(fname, f.Text)
+                End If
             End If
-        End If
+        End Using
 
 
     End Sub
