@@ -138,6 +138,8 @@ namespace DevExpress.XtraBars.Alerter
     public partial class AlertInfo { public string Caption { get; set; } public string Text { get; set; } public object Tag { get; set; } }
     public partial class AlertClickEventArgs : EventArgs { public AlertInfo Info { get; set; } = new AlertInfo(); }
     public delegate void AlertClickEventHandler(object sender, AlertClickEventArgs e);
+    public partial class AlertFormClosingEventArgs : CancelEventArgs { }
+    public delegate void AlertFormClosingEventHandler(object sender, AlertFormClosingEventArgs e);
     public partial class AlertFormCore : Form { }
     /// <summary>Desktop alerts: shown as a small topmost form that closes after AutoFormDelay.</summary>
     public partial class AlertControl : Component
@@ -151,6 +153,7 @@ namespace DevExpress.XtraBars.Alerter
         public bool AllowHotTrack { get; set; } = true;
         public System.Collections.Generic.List<AlertFormCore> AlertFormList { get; } = new System.Collections.Generic.List<AlertFormCore>();
         public event AlertClickEventHandler AlertClick;
+        public event AlertFormClosingEventHandler FormClosing;
         public void Show(Form owner, string caption, string text) { Show(owner, caption, text, null); }
         public void Show(Form owner, string caption, string text, Image image)
         {
@@ -162,6 +165,7 @@ namespace DevExpress.XtraBars.Alerter
             f.Location = new Point(wa.Right - f.Width, wa.Bottom - f.Height);
             var t = new Timer { Interval = Math.Max(1, AutoFormDelay) };
             t.Tick += (s, e) => { t.Dispose(); f.Close(); };
+            f.FormClosing += (s, e) => { var args = new AlertFormClosingEventArgs(); FormClosing?.Invoke(this, args); e.Cancel = args.Cancel; };
             f.FormClosed += (s, e) => AlertFormList.Remove(f);
             AlertFormList.Add(f);
             f.Show();

@@ -45,7 +45,7 @@ Namespace Services
             For Each alert In m_AlertsQue.GetConsumingEnumerable()
                 If _MainForm Is Nothing Then Return
                 ' Alerts queued before suppression was switched on are discarded here, not shown.
-                If GlobalProperties.MessageBoxes.SuppressMessageBoxes Then Continue For
+                If GlobalProperties.MessageBoxes.SuppressMessageBoxes Then alert.image.Dispose() : Continue For
                 Dim a As Alerts = Nothing
                 Try
                     a = alert
@@ -55,6 +55,11 @@ Namespace Services
                 If a Is Nothing Then Continue For
                 Try
                     Dim myalert As New AlertControl()
+                    ' The control and its image copy are released once the alert form has closed.
+                    AddHandler myalert.FormClosing, Sub() _MainForm.BeginInvoke(New MethodInvoker(Sub()
+                                                                                                          myalert.Dispose()
+                                                                                                          a.image.Dispose()
+                                                                                                      End Sub))
 
                     'set alert appearance
                     myalert.AutoHeight = a.autoHigh
