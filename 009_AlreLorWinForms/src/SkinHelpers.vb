@@ -169,25 +169,25 @@ Public Class SkinHelpers
 
     Public ReadOnly Property GraySkinColor As Color
         Get
-            Return Pallette.GetColor(Color.Gray)
+            Return GetSkinColor(Color.Gray)
         End Get
     End Property
 
     Public ReadOnly Property OrangeSkinColor As Color
         Get
-            Return Pallette.GetColor(Color.Orange)
+            Return GetSkinColor(Color.Orange)
         End Get
     End Property
 
     Public ReadOnly Property PinkSkinColor As Color
         Get
-            Return Pallette.GetColor(Color.Pink)
+            Return GetSkinColor(Color.Pink)
         End Get
     End Property
 
     Public ReadOnly Property CyanSkinColor As Color
         Get
-            Return Pallette.GetColor(Color.Cyan)
+            Return GetSkinColor(Color.Cyan)
         End Get
     End Property
 
