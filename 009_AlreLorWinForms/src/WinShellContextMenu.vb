@@ -67,8 +67,13 @@ Public Class WinShellContextMenu
                         If NewFileName <> "" AndAlso Current <> NewFileName Then
                             ' RenameFile expects a bare name, not a path. It throws if the new
                             ' name holds path information or if the target already exists.
-                            My.Computer.FileSystem.RenameFile(file, NewFileName)
+                            Try
+                                My.Computer.FileSystem.RenameFile(file, NewFileName)
+                            Catch ex As Exception
+                                DevExpress.XtraEditors.XtraMessageBox.Show(ex.Message, "Rename Shell Item")
+                            End Try
                         End If
+                        Return True
                     End If
 
                     Return False
