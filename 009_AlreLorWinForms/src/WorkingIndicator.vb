@@ -64,7 +64,7 @@ Public Class WorkingIndicator
             Catch
                 ' Stops the indicator before rethrowing so a failed action does not leave it
                 ' spinning.
-                StopAnimation()
+                If bShowAnimation Then owner.CallOnUIThread(Sub() StopAnimation())
                 ' A bare Throw keeps the original stack trace.
                 Throw
             End Try
