@@ -89,8 +89,8 @@ Namespace XtraDataSources
       End Function
 
       Private Function GetConnection(connectionName As String) As SqlDataConnection
-         Dim filepath As String = System.IO.Path.Combine(GlobalDbConnectionStorageLocation, connectionName)
-         filepath = System.IO.Path.ChangeExtension(filepath, c_fileextensionEncrypted)
+         Dim filepath As String = System.IO.Path.Combine(GlobalDbConnectionStorageLocation, StringExtensions.ReplaceAll(connectionName, Path.GetInvalidFileNameChars, " "))
+         filepath = filepath & c_fileextensionEncrypted
          Return GetConnectionFromFile(filepath)
       End Function
 
@@ -149,7 +149,7 @@ Namespace XtraDataSources
             ' Characters not allowed in file names become spaces, e.g. "Sales/2" is written as
             ' "Sales 2" plus the extension.
             Dim filename = StringExtensions.ReplaceAll(connectionName, Path.GetInvalidFileNameChars, " ")
-            filename = Path.ChangeExtension(filename, c_fileextensionEncrypted)
+            filename = filename & c_fileextensionEncrypted
             File.WriteAllText(Path.Combine(GlobalDbConnectionStorageLocation, filename), connectionString)
          Catch ex As Exception
             If Debugger.IsAttached Then GlobalProperties.Logger.Debug(ex)
