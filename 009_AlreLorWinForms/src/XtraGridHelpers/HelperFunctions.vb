@@ -70,7 +70,7 @@ Public NotInheritable Class HelperFunctions
                                                        ' AllowGroup is read when the menu opens, not at
                                                        ' setup, so the check follows later changes to that
                                                        ' option.
-                                                       If gview.OptionsCustomization.AllowGroup Then
+                                                       If Not gview.OptionsCustomization.AllowGroup Then
                                                            ' Column menu items carry their GridStringId in Tag,
                                                            ' which is how the grouping items are identified.
                                                            If Object.Equals(dxItem.Tag, GridStringId.MenuColumnGroupBy) OrElse Object.Equals(dxItem.Tag, GridStringId.MenuColumnColumnGrouping) Then
@@ -477,7 +477,7 @@ Public NotInheritable Class HelperFunctions
             For i As Integer = 0 To Math.Min(numrows2scan, col.View.RowCount)
                 If col.View.RowCount - 1 < i Then Exit For
                 Dim curval = col.View.GetRowCellValue(i, col)
-                If IsDBNull(curval) Then Continue For
+                If curval Is Nothing OrElse IsDBNull(curval) Then Continue For
                 Dim Newdate As DateTime
                 If col.ColumnType Is GetType(TimeSpan) OrElse col.ColumnType Is GetType(Nullable(Of TimeSpan)) Then
                     ' A TimeSpan becomes a DateTime counted in ticks from year 1, then moves up
@@ -552,7 +552,7 @@ Public NotInheritable Class HelperFunctions
         ' editor is chosen only when that count reaches exactly zero and at least one value was
         ' seen. For example, three rows that all hold URLs give 3, then 0.
         Dim numrows As Integer = Math.Min(numrows2scan, col.View.RowCount)
-        For i As Integer = 0 To Math.Min(numrows2scan, col.View.RowCount)
+        For i As Integer = 0 To Math.Min(numrows2scan, col.View.RowCount) - 1
             Dim curvaltext = col.View.GetRowCellDisplayText(i, col)
             If Not String.IsNullOrEmpty(curvaltext) Then
                 allEmpty = False
