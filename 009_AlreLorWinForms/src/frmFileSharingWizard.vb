@@ -100,6 +100,11 @@ Public Class frmFileSharingWizard
                 End Try
             End If
 
+            If m_SelectedService.Files.Count = 0 Then
+                WorkingIndicator.Current.StopAnimation()
+                Prev()
+                Return
+            End If
             Dim sharingLog = Await m_SelectedService.SendFilesAsync()
             pageFinish.txtFinisfh.Text = sharingLog
             GlobalProperties.Logger.Info("Share Wizard Finished successfully:" & vbCrLf & sharingLog, Nothing)
@@ -122,7 +127,7 @@ Public Class frmFileSharingWizard
 
     Sub LoadPersistentState()
         Try
-            SharingWizardState = PersistentStateSvc.GetValue(Of SharingWizardStateClass)("ShareingWizStateClass")
+            SharingWizardState = If(PersistentStateSvc.GetValue(Of SharingWizardStateClass)("ShareingWizStateClass"), New SharingWizardStateClass())
             pageList.lstListBox.SelectedIndex = SharingWizardState.SelectedIndex
             If SharingWizardState.SelectedServiceProperties IsNot Nothing AndAlso
                 sharingServices(SharingWizardState.SelectedIndex).GetType Is SharingWizardState.SelectedServiceProperties.GetType Then
@@ -137,6 +142,9 @@ Public Class frmFileSharingWizard
         Catch ex As Exception
             ' A missing or unreadable saved state leaves the defaults; the error is shown only
             ' under the debugger.
+            If SharingWizardState Is Nothing Then
+                SharingWizardState = New SharingWizardStateClass()
+            End If
             If Debugger.IsAttached Then
                 ExceptionHandler.HandleAppException(ex)
             End If
