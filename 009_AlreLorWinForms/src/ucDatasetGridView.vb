@@ -62,6 +62,8 @@ Public Class ucDatasetGridView
             End If
 
             If value Is Nothing Then
+                DeleteAllGrids()
+                m_DataSet = Nothing
                 Return
             End If
 
@@ -264,6 +266,7 @@ Public Class ucDatasetGridView
 
                 If String.IsNullOrWhiteSpace(tbl.TableName) Then
                     tp.Text = "Table " & nTableIndex.ToString
+                    nTableIndex += 1
                 Else
                     tp.Text = tbl.TableName
                 End If
@@ -368,10 +371,11 @@ Public Class ucDatasetGridView
 
                         If String.IsNullOrWhiteSpace(tbl.Name) Then
                             tp.Text = "Table " & nTableIndex.ToString
+                            nTableIndex += 1
                         Else
                             ' Every query of one SqlDataSource gets the source name as its tab
                             ' text and caption. All of its pages therefore share a layout key, and
-                            ' their sheet names are made unique only by the xlsx suffix rule.
+                            ' their sheet names are made unique only by the exports' suffix rule.
                             tp.Text = tbl.Name
                         End If
 
@@ -483,92 +487,95 @@ Public Class ucDatasetGridView
             CreateExcelFile.CreateExcelDocument(DirectCast(DataSource, DataSet), fpath)
         Else
             Dim nIndex As Integer = 1
-            Dim allDocument As New Workbook()
-            For Each rg As DataGridControl In AllGrids
-                ' Each grid is exported to its own temporary xlsx, and only its first sheet is
-                ' copied into the combined workbook. The file is removed in Finally whether or not
-                ' the copy succeeds.
-                Dim tmpPath As String = Path.Combine(Path.GetTempPath(), "lpl" & Guid.NewGuid().ToString("N") & ".tmp")
-                Try
-
-                    rg.GridControl.ExportToXlsx(tmpPath, xlsxeo)
-                    Dim wb = New DevExpress.Spreadsheet.Workbook() 'Just to get the firs sheet
-                    wb.LoadDocument(tmpPath, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
-
-                    ' Excel forbids \ / ? : * [ ] in sheet names, so they become spaces before the
-                    ' sheet is added.
-                    Dim name = rg.Caption.ReplaceAll("\/?:*[]".ToCharArray, " ").Trim()
-
-                    ' Names longer than 31 characters are cut to 30, and a name of exactly 31 is
-                    ' kept. For example, a 40-character caption becomes its first 30 characters.
-                    If name.Length > 31 Then
-                        name = name.Substring(0, 30)
-                    End If
-                    'Check for name duplicates
-                    For Each v In allDocument.Worksheets
-                        If v.Name = name Then
-                            name = name & "_" & nIndex.ToString
-                            nIndex += 1
-                            Exit For
-                        End If
-                    Next
-                    Dim src = allDocument.Worksheets.Add(name)
-                    Dim tmpSheet = wb.Worksheets(0)
-                    src.CopyFrom(tmpSheet)
-
-                    Dim dataRange = src.GetDataRange()
-                    Dim worksheetTable = src.Tables.Add(dataRange, True)
-                    worksheetTable.ShowTotals = False
-                    worksheetTable.Style = wb.TableStyles(CType(16, BuiltInTableStyleId))
-
-                    Dim columnLeftIndex = dataRange.LeftColumnIndex
-                    Dim columnRightIndex = dataRange.RightColumnIndex
-                    For i = columnLeftIndex To columnRightIndex
-                        Dim wsNamesCol = src.Columns(i)
-                        wsNamesCol.Alignment.WrapText = True
-                        wsNamesCol.Alignment.Vertical = SpreadsheetVerticalAlignment.Top
-                        If wsNamesCol.Font IsNot Nothing Then
-                            src.Columns(i).Font.Size = 8
-                        End If
-                    Next
-
-                    src.Columns.AutoFit(dataRange.LeftColumnIndex, dataRange.RightColumnIndex)
-                    src.Rows.AutoFit(dataRange.TopRowIndex, dataRange.BottomRowIndex)
-
-                    src.HeaderFooterOptions.DifferentFirst = True
-
-                    wb.Dispose()
-
-                Finally
-                    ' A failed delete of the temporary file is ignored, so it cannot hide the
-                    ' export result or an export error.
+            Using allDocument As New Workbook()
+                For Each rg As DataGridControl In AllGrids
+                    ' Each grid is exported to its own temporary xlsx, and only its first sheet is
+                    ' copied into the combined workbook. The file is removed in Finally whether or not
+                    ' the copy succeeds.
+                    Dim tmpPath As String = Path.Combine(Path.GetTempPath(), "lpl" & Guid.NewGuid().ToString("N") & ".tmp")
                     Try
-                        File.Delete(tmpPath)
-                    Catch
-                    End Try
-                End Try
-            Next
-            ' A new Workbook starts with one default sheet. It is dropped only after the grid
-            ' sheets exist, so the workbook never becomes empty in the middle of the loop.
-            If allDocument.Worksheets.Count > 0 Then
-                allDocument.Worksheets.RemoveAt(0)
-            End If
-            allDocument.Worksheets.ActiveWorksheet = allDocument.Worksheets(0)
-            allDocument.DocumentProperties.Author = xlsxeo.DocumentOptions.Author
-            allDocument.DocumentProperties.Application = xlsxeo.DocumentOptions.Application
-            allDocument.DocumentProperties.Company = xlsxeo.DocumentOptions.Company
-            allDocument.DocumentProperties.Subject = xlsxeo.DocumentOptions.Subject
-            allDocument.DocumentProperties.Category = xlsxeo.DocumentOptions.Category
-            allDocument.DocumentProperties.Description = xlsxeo.DocumentOptions.Comments
-            allDocument.DocumentProperties.Keywords = xlsxeo.DocumentOptions.Tags
-            allDocument.DocumentProperties.Title = xlsxeo.DocumentOptions.Title
 
-            allDocument.SaveDocument(fpath, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+                        rg.GridControl.ExportToXlsx(tmpPath, xlsxeo)
+                        Using wb = New DevExpress.Spreadsheet.Workbook() 'Just to get the firs sheet
+                            wb.LoadDocument(tmpPath, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+
+                            ' Excel forbids \ / ? : * [ ] in sheet names, so they become spaces before the
+                            ' sheet is added.
+                            Dim name = rg.Caption.ReplaceAll("\/?:*[]".ToCharArray, " ").Trim()
+
+                            ' Names longer than 31 characters are cut to 30, and a name of exactly 31 is
+                            ' kept. For example, a 40-character caption becomes its first 30 characters.
+                            If name.Length > 31 Then
+                                name = name.Substring(0, 30)
+                            End If
+                            'Check for name duplicates
+                            For Each v In allDocument.Worksheets
+                                If v.Name = name Then
+                                    Dim suffix As String = "_" & nIndex.ToString
+                                    name = name.Substring(0, Math.Min(name.Length, 31 - suffix.Length)) & suffix
+                                    nIndex += 1
+                                    Exit For
+                                End If
+                            Next
+                            Dim src = allDocument.Worksheets.Add(name)
+                            Dim tmpSheet = wb.Worksheets(0)
+                            src.CopyFrom(tmpSheet)
+
+                            Dim dataRange = src.GetDataRange()
+                            Dim worksheetTable = src.Tables.Add(dataRange, True)
+                            worksheetTable.ShowTotals = False
+                            worksheetTable.Style = wb.TableStyles(CType(16, BuiltInTableStyleId))
+
+                            Dim columnLeftIndex = dataRange.LeftColumnIndex
+                            Dim columnRightIndex = dataRange.RightColumnIndex
+                            For i = columnLeftIndex To columnRightIndex
+                                Dim wsNamesCol = src.Columns(i)
+                                wsNamesCol.Alignment.WrapText = True
+                                wsNamesCol.Alignment.Vertical = SpreadsheetVerticalAlignment.Top
+                                If wsNamesCol.Font IsNot Nothing Then
+                                    src.Columns(i).Font.Size = 8
+                                End If
+                            Next
+
+                            src.Columns.AutoFit(dataRange.LeftColumnIndex, dataRange.RightColumnIndex)
+                            src.Rows.AutoFit(dataRange.TopRowIndex, dataRange.BottomRowIndex)
+
+                            src.HeaderFooterOptions.DifferentFirst = True
+
+                        End Using
+
+                    Finally
+                        ' A failed delete of the temporary file is ignored, so it cannot hide the
+                        ' export result or an export error.
+                        Try
+                            File.Delete(tmpPath)
+                        Catch
+                        End Try
+                    End Try
+                Next
+                ' A new Workbook starts with one default sheet. It is dropped only after the grid
+                ' sheets exist, so the workbook never becomes empty in the middle of the loop.
+                If allDocument.Worksheets.Count > 0 Then
+                    allDocument.Worksheets.RemoveAt(0)
+                End If
+                allDocument.Worksheets.ActiveWorksheet = allDocument.Worksheets(0)
+                allDocument.DocumentProperties.Author = xlsxeo.DocumentOptions.Author
+                allDocument.DocumentProperties.Application = xlsxeo.DocumentOptions.Application
+                allDocument.DocumentProperties.Company = xlsxeo.DocumentOptions.Company
+                allDocument.DocumentProperties.Subject = xlsxeo.DocumentOptions.Subject
+                allDocument.DocumentProperties.Category = xlsxeo.DocumentOptions.Category
+                allDocument.DocumentProperties.Description = xlsxeo.DocumentOptions.Comments
+                allDocument.DocumentProperties.Keywords = xlsxeo.DocumentOptions.Tags
+                allDocument.DocumentProperties.Title = xlsxeo.DocumentOptions.Title
+
+                allDocument.SaveDocument(fpath, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+            End Using
         End If
     End Sub
 
     Private Sub ExportToExcelXls(fpath As String, xlseo As XlsExportOptionsEx)
         Dim allDocument As New Workbook()
+        Dim nIndex As Integer = 1
         For Each rg As DataGridControl In AllGrids
             Using st As New MemoryStream()
                 rg.GridControl.ExportToXls(st, xlseo)
@@ -584,6 +591,15 @@ Public Class ucDatasetGridView
                 If name.Length > 31 Then
                     name = name.Substring(0, 31)
                 End If
+                'Check for name duplicates
+                For Each v In allDocument.Worksheets
+                    If v.Name = name Then
+                        Dim suffix As String = "_" & nIndex.ToString
+                        name = name.Substring(0, Math.Min(name.Length, 31 - suffix.Length)) & suffix
+                        nIndex += 1
+                        Exit For
+                    End If
+                Next
                 Dim src = allDocument.Worksheets.Add(name)
                 src.CopyFrom(wb.Worksheets(0))
                 wb.Dispose()
@@ -603,7 +619,7 @@ Public Class ucDatasetGridView
         allDocument.DocumentProperties.Keywords = xlseo.DocumentOptions.Tags
         allDocument.DocumentProperties.Title = xlseo.DocumentOptions.Title
 
-        allDocument.SaveDocument(fpath, DevExpress.Spreadsheet.DocumentFormat.Xlsx)
+        allDocument.SaveDocument(fpath, DevExpress.Spreadsheet.DocumentFormat.Xls)
     End Sub
 
     Public Sub SaveAs(Optional DefaultFileName As String = Nothing)
@@ -708,6 +724,7 @@ Public Class ucDatasetGridView
         Try
             Using printSystem As New PrintingSystem()
                 Dim compositeLink As DevExpress.XtraPrintingLinks.CompositeLink = CreateCompositePrintingLink(printSystem)
+                compositeLink.CreateDocument()
                 printSystem.PrintDlg()
             End Using
         Finally
@@ -722,8 +739,11 @@ Public Class ucDatasetGridView
                 GlobalProperties.AppForms.StatusBarText = "Saving results file " & fname
             End If
             WorkingIndicator.Current.StartAnimation(Me)
-            ' Either flag delegates to the active grid, which must exist at this point.
-            ' Multi-table export only runs when both flags are off.
+            ' Without a grid page there is nothing to save. Either flag delegates to the active
+            ' grid. Multi-table export only runs when both flags are off.
+            If ActiveGridControl Is Nothing Then
+                Return
+            End If
             If Me.ExportCurrentViewOnly OrElse ActiveGridControl.SaveSelectionOnly Then
                 ActiveGridControl.Save(fname, bReportFileSaved)
                 ' Return inside Try still runs Finally, so the working animation is always
@@ -737,13 +757,21 @@ Public Class ucDatasetGridView
             ElseIf fname.ToLower().EndsWith(".rtf") Then
                 ' The rtf, pdf, docx and txt exports use only the grids on visible pages. The
                 ' spreadsheet exports use every grid in AllGrids, including hidden child tables.
-                CreateCompositePrintingLink(New PrintingSystem()).ExportToRtf(fname, PrintingHelpers.GetPrintingOptions(fname))
+                Using ps As New PrintingSystem(), lnk As DevExpress.XtraPrintingLinks.CompositeLink = CreateCompositePrintingLink(ps)
+                    lnk.ExportToRtf(fname, PrintingHelpers.GetPrintingOptions(fname))
+                End Using
             ElseIf fname.ToLower().EndsWith(".pdf") Then
-                CreateCompositePrintingLink(New PrintingSystem()).ExportToPdf(fname, PrintingHelpers.GetPrintingOptions(fname))
+                Using ps As New PrintingSystem(), lnk As DevExpress.XtraPrintingLinks.CompositeLink = CreateCompositePrintingLink(ps)
+                    lnk.ExportToPdf(fname, PrintingHelpers.GetPrintingOptions(fname))
+                End Using
             ElseIf fname.ToLower().EndsWith(".docx") Then
-                CreateCompositePrintingLink(New PrintingSystem()).ExportToDocx(fname, PrintingHelpers.GetPrintingOptions(fname))
+                Using ps As New PrintingSystem(), lnk As DevExpress.XtraPrintingLinks.CompositeLink = CreateCompositePrintingLink(ps)
+                    lnk.ExportToDocx(fname, PrintingHelpers.GetPrintingOptions(fname))
+                End Using
             ElseIf fname.ToLower().EndsWith(".txt") Then
-                CreateCompositePrintingLink(New PrintingSystem()).ExportToText(fname, PrintingHelpers.GetPrintingOptions(fname))
+                Using ps As New PrintingSystem(), lnk As DevExpress.XtraPrintingLinks.CompositeLink = CreateCompositePrintingLink(ps)
+                    lnk.ExportToText(fname, PrintingHelpers.GetPrintingOptions(fname))
+                End Using
             Else
                 'Old technique
                 ActiveGridControl.Save(fname, True)
@@ -952,7 +980,7 @@ Public Class ucDatasetGridView
                 sts = False
         End Select
         If Not sts Then
-            ActiveGridControl.ExecuteCommand(ocmd)
+            ActiveGridControl?.ExecuteCommand(ocmd)
         End If
         UpdateRibbonStates()
     End Sub
