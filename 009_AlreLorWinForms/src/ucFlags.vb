@@ -28,8 +28,11 @@ Public Class ucFlags
     ''' </summary>
     Public Property Value() As Long
         Get
-            ' Rebuilt from the checked rows on every read, overwriting the stored value. For
-            ' example, checking 1 and 4 gives 5.
+            ' Once loaded, rebuilt from the checked rows on every read, overwriting the stored
+            ' value. For example, checking 1 and 4 gives 5.
+            If Not m_bLoaded Then
+                Return m_Value
+            End If
             Dim l As Long
             m_Value = 0
             For Each dv As DataRowView In CheckedListBox1.CheckedItems
