@@ -422,23 +422,21 @@ Partial Public Class ucOutputWindow
                 While enumerator.MoveNext()
                     Try
                         ' The task can start before the flag is set at the end of Load. While the
-                        ' flag is false, each pass sleeps 500 ms instead of appending the item
-                        ' just taken.
-                        If (Not m_bFormCompleatelyLoaded) Then
+                        ' flag is false, the item just taken is held and the task sleeps 500 ms
+                        ' at a time until the flag is set.
+                        Do While Not System.Threading.Volatile.Read(m_bFormCompleatelyLoaded)
                             System.Threading.Thread.Sleep(500)
+                        Loop
+
+                        If Me Is Nothing OrElse Me.RichEditCtl Is Nothing Then
+                            ' CompleteAdding ends the consuming enumeration, and any later Add
+                            ' to the queue throws InvalidOperationException.
+                            log.CompleteAdding()
+                            Return
 
                         Else
-
-                            If Me Is Nothing OrElse Me.RichEditCtl Is Nothing Then
-                                ' CompleteAdding ends the consuming enumeration, and any later Add
-                                ' to the queue throws InvalidOperationException.
-                                log.CompleteAdding()
-                                Return
-
-                            Else
-                                Dim s = enumerator.Current
-                                AppentTextWorker(s)
-                            End If
+                            Dim s = enumerator.Current
+                            AppentTextWorker(s)
                         End If
 
                     Catch ex As Exception
@@ -528,10 +526,13 @@ Partial Public Class ucOutputWindow
                 End If
                 Dim MsessionDialogResult As DialogResultEx = GlobalProperties.MessageBoxes.ShowConfirmYesNoCancel(MsessageDialog, "")
                 If MsessionDialogResult = DialogResultEx.Yes Then
-                    Me.RichEditCtl.SaveDocument()
+                    If Not Me.RichEditCtl.SaveDocument() Then
+                        e.Cancel = True
+                        Return
+                    End If
                 End If
-                ' Only Cancel stops the close. After a Yes, closing goes ahead once SaveDocument
-                ' returns.
+                ' Cancel stops the close. After a Yes, closing goes ahead only when SaveDocument
+                ' reports that the document was saved.
                 e.Cancel = MsessionDialogResult = DialogResultEx.Cancel
             End If
         End If

@@ -29,7 +29,12 @@ namespace DevExpress.XtraRichEdit
         public event CancelEventHandler DocumentClosing;
         public void BeginUpdate() { }
         public void EndUpdate() { }
-        public void SaveDocument() { if (!string.IsNullOrEmpty(Options.DocumentSaveOptions.CurrentFileName)) SaveDocument(Options.DocumentSaveOptions.CurrentFileName); }
+        public bool SaveDocument()
+        {
+            if (string.IsNullOrEmpty(Options.DocumentSaveOptions.CurrentFileName)) return false;
+            SaveDocument(Options.DocumentSaveOptions.CurrentFileName);
+            return true;
+        }
         public void ExportToPdf(string fileName) { Document.SaveDocument(fileName, DocumentFormat.PlainText); }
         public void ShowSearchForm() { }
         public void ShowPrintPreview() { }
