@@ -23,6 +23,7 @@ Public Class ucPreviewView
 
         Else
             ClearText()
+            m_cachedSelection = Nothing
             AppendHtmlLine(content.ToString())
 
 
@@ -64,7 +65,9 @@ Public Class ucPreviewView
 
 
             If m_cachedSelection Is Nothing Then
-                newSelection2 = newSelection
+                ClearText()
+                m_cachedSelection = {}
+                newSelection2 = newSelection.Take(15)
 
 
             Else
@@ -88,17 +91,18 @@ Public Class ucPreviewView
                 Else
 
                     ClearText()
+                    m_cachedSelection = {}
                     newSelection2 = newSelection.Take(15)
                 End If
 
             End If
-            m_cachedSelection = newSelection
 
             Dim counter = 0
 
 
             For Each selectedRow As Integer In newSelection2
                 AppendHtmlLine(PreviewWindowHelpers.DumpGridViewRowToHTML(gridview, selectedRow))
+                m_cachedSelection = m_cachedSelection.Concat(New Integer() {selectedRow}).ToArray()
                 counter += 1
             Next
 
@@ -107,9 +111,12 @@ Public Class ucPreviewView
                 AppendDebugLine("Max. 15 records can be previewed in one selection (you can add more later)")
             End If
         Catch ex As Exception
-            ' Outside the debugger errors are swallowed, and whatever was already appended stays.
+            ' Outside the debugger the error message is shown in the preview, and whatever was
+            ' already appended stays.
             If Debugger.IsAttached Then
                 GlobalProperties.ExceptionHandler.HandleDebugException(ex)
+            Else
+                AppendDebugLine(ex.Message)
             End If
 
         Finally
