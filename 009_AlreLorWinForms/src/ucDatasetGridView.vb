@@ -574,52 +574,51 @@ Public Class ucDatasetGridView
     End Sub
 
     Private Sub ExportToExcelXls(fpath As String, xlseo As XlsExportOptionsEx)
-        Dim allDocument As New Workbook()
-        Dim nIndex As Integer = 1
-        For Each rg As DataGridControl In AllGrids
-            Using st As New MemoryStream()
-                rg.GridControl.ExportToXls(st, xlseo)
-                st.Seek(0, SeekOrigin.Begin)
+        Using allDocument As New Workbook()
+            Dim nIndex As Integer = 1
+            For Each rg As DataGridControl In AllGrids
+                Using st As New MemoryStream(), wb As New DevExpress.Spreadsheet.Workbook() 'Just to get the firs sheet
+                    rg.GridControl.ExportToXls(st, xlseo)
+                    st.Seek(0, SeekOrigin.Begin)
 
-                Dim wb = New DevExpress.Spreadsheet.Workbook() 'Just to get the firs sheet
-                wb.LoadDocument(st, DevExpress.Spreadsheet.DocumentFormat.Xls)
+                    wb.LoadDocument(st, DevExpress.Spreadsheet.DocumentFormat.Xls)
 
-                ' The same sheet-name rules as the xlsx export apply, but here the name is cut to
-                ' the full 31 characters.
-                Dim name = rg.Caption.ReplaceAll("\/?:*[]".ToCharArray, " ").Trim()
+                    ' The same sheet-name rules as the xlsx export apply, but here the name is cut to
+                    ' the full 31 characters.
+                    Dim name = rg.Caption.ReplaceAll("\/?:*[]".ToCharArray, " ").Trim()
 
-                If name.Length > 31 Then
-                    name = name.Substring(0, 31)
-                End If
-                'Check for name duplicates
-                For Each v In allDocument.Worksheets
-                    If v.Name = name Then
-                        Dim suffix As String = "_" & nIndex.ToString
-                        name = name.Substring(0, Math.Min(name.Length, 31 - suffix.Length)) & suffix
-                        nIndex += 1
-                        Exit For
+                    If name.Length > 31 Then
+                        name = name.Substring(0, 31)
                     End If
-                Next
-                Dim src = allDocument.Worksheets.Add(name)
-                src.CopyFrom(wb.Worksheets(0))
-                wb.Dispose()
-            End Using
-        Next
-        ' The default sheet of the new Workbook is removed once the grid sheets have been added.
-        If allDocument.Worksheets.Count > 0 Then
-            allDocument.Worksheets.RemoveAt(0)
-        End If
-        allDocument.Worksheets.ActiveWorksheet = allDocument.Worksheets(0)
-        allDocument.DocumentProperties.Author = xlseo.DocumentOptions.Author
-        allDocument.DocumentProperties.Application = xlseo.DocumentOptions.Application
-        allDocument.DocumentProperties.Company = xlseo.DocumentOptions.Company
-        allDocument.DocumentProperties.Subject = xlseo.DocumentOptions.Subject
-        allDocument.DocumentProperties.Category = xlseo.DocumentOptions.Category
-        allDocument.DocumentProperties.Description = xlseo.DocumentOptions.Comments
-        allDocument.DocumentProperties.Keywords = xlseo.DocumentOptions.Tags
-        allDocument.DocumentProperties.Title = xlseo.DocumentOptions.Title
+                    'Check for name duplicates
+                    For Each v In allDocument.Worksheets
+                        If v.Name = name Then
+                            Dim suffix As String = "_" & nIndex.ToString
+                            name = name.Substring(0, Math.Min(name.Length, 31 - suffix.Length)) & suffix
+                            nIndex += 1
+                            Exit For
+                        End If
+                    Next
+                    Dim src = allDocument.Worksheets.Add(name)
+                    src.CopyFrom(wb.Worksheets(0))
+                End Using
+            Next
+            ' The default sheet of the new Workbook is removed once the grid sheets have been added.
+            If allDocument.Worksheets.Count > 0 Then
+                allDocument.Worksheets.RemoveAt(0)
+            End If
+            allDocument.Worksheets.ActiveWorksheet = allDocument.Worksheets(0)
+            allDocument.DocumentProperties.Author = xlseo.DocumentOptions.Author
+            allDocument.DocumentProperties.Application = xlseo.DocumentOptions.Application
+            allDocument.DocumentProperties.Company = xlseo.DocumentOptions.Company
+            allDocument.DocumentProperties.Subject = xlseo.DocumentOptions.Subject
+            allDocument.DocumentProperties.Category = xlseo.DocumentOptions.Category
+            allDocument.DocumentProperties.Description = xlseo.DocumentOptions.Comments
+            allDocument.DocumentProperties.Keywords = xlseo.DocumentOptions.Tags
+            allDocument.DocumentProperties.Title = xlseo.DocumentOptions.Title
 
-        allDocument.SaveDocument(fpath, DevExpress.Spreadsheet.DocumentFormat.Xls)
+            allDocument.SaveDocument(fpath, DevExpress.Spreadsheet.DocumentFormat.Xls)
+        End Using
     End Sub
 
     Public Sub SaveAs(Optional DefaultFileName As String = Nothing)
