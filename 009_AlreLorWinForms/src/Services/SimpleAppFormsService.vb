@@ -34,9 +34,10 @@ Public Class SimpleAppFormsService
     Private Shared frmOutput As New Lazy(Of frmMultilineTextBox)(
                        Function()
                            Dim result As New frmMultilineTextBox With {.Caption = "Output Form"}
-                           ' Closing is cancelled and the form hidden, so the Lazy keeps a usable
-                           ' form that can be shown again after the user closes it.
+                           ' Closing by the user is cancelled and the form hidden, so the Lazy keeps
+                           ' a usable form that can be shown again after the user closes it.
                            AddHandler result.FormClosing, Sub(s As Object, e As FormClosingEventArgs)
+                                                              If e.CloseReason <> CloseReason.UserClosing Then Return
                                                               DirectCast(s, Form).Hide()
                                                               e.Cancel = True
                                                           End Sub
@@ -66,6 +67,7 @@ Public Class SimpleAppFormsService
             ' only parent it is given.
             result.Controls.Add(ucPreviewView.Value)
             AddHandler result.FormClosing, Sub(s As Object, e As FormClosingEventArgs)
+                                               If e.CloseReason <> CloseReason.UserClosing Then Return
                                                DirectCast(s, Form).Hide()
                                                e.Cancel = True
                                            End Sub
@@ -77,6 +79,7 @@ Public Class SimpleAppFormsService
         Function()
             Dim result As New frmNotesWindow
             AddHandler result.FormClosing, Sub(s As Object, e As FormClosingEventArgs)
+                                               If e.CloseReason <> CloseReason.UserClosing Then Return
                                                DirectCast(s, Form).Hide()
                                                e.Cancel = True
                                            End Sub
@@ -88,6 +91,7 @@ Public Class SimpleAppFormsService
             Dim result As New frmProperties With {.Caption = "Properties Form"}
             CType(result, Form).TopMost = True
             AddHandler result.FormClosing, Sub(s As Object, e As FormClosingEventArgs)
+                                               If e.CloseReason <> CloseReason.UserClosing Then Return
                                                DirectCast(s, Form).Hide()
                                                e.Cancel = True
                                            End Sub
