@@ -47,6 +47,13 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub FlagsSetBeforeTheirEnumStayCheckedOnceShown()
+        Dim flags As New ucFlags() With {.Value = AnchorStyles.Top Or AnchorStyles.Left, .FlagsEnum = GetType(AnchorStyles)}
+        Assert.Equal(CLng(AnchorStyles.Top Or AnchorStyles.Left), flags.Value)
+        OnShownForm(flags, Sub() Assert.Equal(CLng(AnchorStyles.Top Or AnchorStyles.Left), flags.Value))
+    End Sub
+
+    <Fact>
     Public Sub ControlsTheProgramEmbedsShow()
         For Each c As Control In {New ucPreviewView(), New ucPropertyGrid() With {.SelectedObject = New Drawing.Size(1, 2)}}
             OnShownForm(c, Sub() Assert.True(c.Visible))
