@@ -36,4 +36,26 @@ Public Class GridExportTests
                               Assert.Equal({"Host,Count", "alpha,3", "beta,5"}, File.ReadAllLines(csv))
                           End Sub)
     End Sub
+
+    <Fact>
+    Public Sub XlsxExportWritesDecimalsWithAPointUnderACommaCulture()
+        Dim ds As New DataSet()
+        ds.Tables.Add("Load").Columns.Add("Ratio", GetType(Double))
+        ds.Tables(0).Rows.Add(0.25)
+        Dim grid As New ucDatasetGridView()
+        OnShownForm(grid, Sub()
+                              grid.DataSource = ds
+                              Dim xlsx = TempFile(".xlsx")
+                              Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+                              Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                              Try
+                                  grid.Save(xlsx, False)
+                              Finally
+                                  Threading.Thread.CurrentThread.CurrentCulture = culture
+                              End Try
+                              Using doc = SpreadsheetDocument.Open(xlsx, False)
+                                  Assert.Contains("0.25", doc.WorkbookPart.WorksheetParts.First().Worksheet.Descendants(Of Cell)().Select(Function(c) c.CellValue?.Text))
+                              End Using
+                          End Sub)
+    End Sub
 End Class
