@@ -18,4 +18,16 @@ Public Class ServiceWiringTests
         Assert.NotNull(ServiceProviders.Instance.GetProvider(Of ILicenseHelpersService)())
         Assert.NotNull(ServiceProviders.Instance.GetProvider(Of IUserAndPasswordProvider)())
     End Sub
+
+    <Fact>
+    Public Sub FormClosedWithoutAMainFormIsMadeAgainWhenAskedFor()
+        Dim forms As New Services.ApplicationDxFormsServiceBase(Nothing)
+        Dim first = forms.GetMdiChild(GetType(frmProperties), True)
+        first.Show()
+        first.Close()
+        Using second = forms.GetMdiChild(GetType(frmProperties), True)
+            Assert.False(second.IsDisposed)
+            second.Show()
+        End Using
+    End Sub
 End Class
