@@ -51,7 +51,7 @@ Public Class DataGridControl
     ''' <summary>
     ''' This holds the position in the caption style cycle, from 0 (field names) to 11.
     ''' </summary>
-    Private m_columnCaptionsOriginal As Integer = 0
+    Private m_columnCaptionStyle As Integer = 0
 
     Public Event UpdateToolbarCommands(ByVal sender As Object)
     Private _bShowPreviewWindowOnDobuleClick As Boolean = True
@@ -703,9 +703,9 @@ Public Class DataGridControl
                     ' The counter is shared by all views of this control and steps through eleven
                     ' caption styles. The next press after the eleventh restores field names and
                     ' resets it to 0.
-                    m_columnCaptionsOriginal += 1
+                    m_columnCaptionStyle += 1
                     For Each c As GridColumn In ActiveView?.Columns
-                        Select Case m_columnCaptionsOriginal
+                        Select Case m_columnCaptionStyle
                             Case 1
                                 ' Example for the field "OrderDate": 1 "Order date", 2 "Order
                                 ' Date", 3 "OrderDate", 4 "ORDER DATE", 5 "order date", 6
@@ -734,7 +734,7 @@ Public Class DataGridControl
                                 c.Caption = c.FieldName.Humanize(Humanizer.LetterCasing.LowerCase).Replace(" ", "-")
                             Case Else
                                 c.Caption = c.FieldName
-                                m_columnCaptionsOriginal = 0
+                                m_columnCaptionStyle = 0
                         End Select
                     Next
 
