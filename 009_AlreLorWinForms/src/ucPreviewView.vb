@@ -61,13 +61,13 @@ Public Class ucPreviewView
 
 
             Dim newSelection = gridview.GetSelectedRows()
-            Dim newSelection2 As IEnumerable(Of Integer)
+            Dim rowsToShow As IEnumerable(Of Integer)
 
 
             If m_cachedSelection Is Nothing Then
                 ClearText()
                 m_cachedSelection = {}
-                newSelection2 = newSelection.Take(15)
+                rowsToShow = newSelection.Take(15)
 
 
             Else
@@ -75,24 +75,24 @@ Public Class ucPreviewView
 
                 ' If the lengths match and every new handle is already cached, the selection is
                 ' unchanged, e.g. {2,5} then {5,2}, and nothing is redrawn.
-                Dim doIntersect As Boolean? = newSelection.Length = m_cachedSelection?.Length
-                doIntersect = If(doIntersect IsNot Nothing AndAlso doIntersect.Value, newSelection.Intersect(m_cachedSelection).Count() = newSelection.Length, False)
-                If doIntersect.Value Then
+                Dim unchanged As Boolean? = newSelection.Length = m_cachedSelection?.Length
+                unchanged = If(unchanged IsNot Nothing AndAlso unchanged.Value, newSelection.Intersect(m_cachedSelection).Count() = newSelection.Length, False)
+                If unchanged.Value Then
                     Return
                 End If
 
                 ' If every cached row is still selected, the selection only grew: cached {2,5} and
                 ' new {2,5,9} appends row 9 alone. Otherwise the pane is cleared and redrawn.
-                Dim isComparison As Boolean = Not m_cachedSelection.Except(newSelection).Any()
-                If isComparison Then
+                Dim onlyGrew As Boolean = Not m_cachedSelection.Except(newSelection).Any()
+                If onlyGrew Then
 
-                    newSelection2 = newSelection.Except(m_cachedSelection).Take(15)
+                    rowsToShow = newSelection.Except(m_cachedSelection).Take(15)
 
                 Else
 
                     ClearText()
                     m_cachedSelection = {}
-                    newSelection2 = newSelection.Take(15)
+                    rowsToShow = newSelection.Take(15)
                 End If
 
             End If
@@ -100,7 +100,7 @@ Public Class ucPreviewView
             Dim counter = 0
 
 
-            For Each selectedRow As Integer In newSelection2
+            For Each selectedRow As Integer In rowsToShow
                 AppendHtmlLine(PreviewWindowHelpers.DumpGridViewRowToHTML(gridview, selectedRow))
                 m_cachedSelection = m_cachedSelection.Concat(New Integer() {selectedRow}).ToArray()
                 counter += 1
