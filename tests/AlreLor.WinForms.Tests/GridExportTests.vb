@@ -58,4 +58,14 @@ Public Class GridExportTests
                               End Using
                           End Sub)
     End Sub
+
+    <Fact>
+    Public Sub SavingBeforeAnyDataIsLoadedWritesNothing()
+        Dim grid As New ucDatasetGridView()
+        OnShownForm(grid, Sub()
+                              Dim xlsx = TempFile(".xlsx")
+                              grid.Save(xlsx, False)
+                              Assert.False(File.Exists(xlsx))
+                          End Sub)
+    End Sub
 End Class
