@@ -166,9 +166,11 @@ Public Class SmtpClientOptions
             Dim A As New System.Net.Mail.SmtpClient(Me.Host, Me.Port)
             A.EnableSsl = Me.EnableSsl
             A.UseDefaultCredentials = Me.UseDefaultCredentials
-            ' A NetworkCredential is built from UserName, Password and Domain on every call, even
-            ' when all three are empty.
-            A.Credentials = New System.Net.NetworkCredential(Me.UserName, Me.Password, Me.Domain)
+            ' A NetworkCredential is built from UserName, Password and Domain unless the default
+            ' credentials are used and no user name is given.
+            If Not Me.UseDefaultCredentials OrElse Me.UserName <> "" Then
+                A.Credentials = New System.Net.NetworkCredential(Me.UserName, Me.Password, Me.Domain)
+            End If
             ' Each call returns a new client. SmtpClient implements IDisposable, so the caller
             ' owns and disposes it.
             Return A
