@@ -8,6 +8,8 @@ Partial Class DashboardViewerEx
 
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(DashboardViewerEx))
+        Me.Root = New DevExpress.DashboardWin.Native.DashboardLayoutControlGroup()
+        Me.DashboardLayoutControlGroup1 = New DevExpress.DashboardWin.Native.DashboardLayoutControlGroup()
         CType(Me.Root, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.DashboardLayoutControlGroup1, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me, System.ComponentModel.ISupportInitialize).BeginInit()
