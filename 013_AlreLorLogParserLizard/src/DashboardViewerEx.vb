@@ -15,9 +15,9 @@ Partial Public Class DashboardViewerEx
 
     Public Sub New()
         m_DataSet = Nothing
-        ' This constructor loads object data sources as is, while the container overload loads
-        ' them safely and also turns on the wait form.
-        DataSourceOptions.ObjectDataSourceLoadingBehavior = DevExpress.DataAccess.DocumentLoadingBehavior.LoadAsIs
+        ' This constructor loads object data sources safely, like the container overload, which
+        ' also turns on the wait form.
+        DataSourceOptions.ObjectDataSourceLoadingBehavior = DevExpress.DataAccess.DocumentLoadingBehavior.LoadSafely
     End Sub
 
     Public Sub New(container As System.ComponentModel.IContainer)
@@ -277,8 +277,9 @@ Partial Public Class DashboardViewerEx
             MyBase.ExportToImage(ms, ieo)
             ' Rewind so the Bitmap reads the PNG from the start.
             ms.Seek(0, SeekOrigin.Begin)
-            Dim bmp As Bitmap = New Bitmap(ms)
-            Clipboard.SetImage(bmp)
+            Using bmp As Bitmap = New Bitmap(ms)
+                Clipboard.SetImage(bmp)
+            End Using
         End Using
 
     End Sub
@@ -337,7 +338,8 @@ Partial Public Class DashboardViewerEx
         GlobalProperties.AppForms.StatusBarText = "Saving results file " & fname
 
         If fname.ToLower.EndsWith(".jpg") Then
-            MyBase.ExportToImage(fname)
+            Dim jpgOptions As DevExpress.XtraPrinting.ImageExportOptions = New ImageExportOptions(System.Drawing.Imaging.ImageFormat.Jpeg)
+            MyBase.ExportToImage(fname, jpgOptions)
         Else
             Dim options As PdfExportOptions = New PdfExportOptions()
             options.DocumentOptions.Title = System.IO.Path.GetFileName(fname)
