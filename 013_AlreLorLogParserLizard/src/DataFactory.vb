@@ -400,6 +400,7 @@ Public Class DataFactory : Implements IDisposable
         ' below turns them back on.
         dt.BeginLoadData()
         Dim intTotalRecordCount As Long = 0
+        Dim intErrorsReported As Integer = 0
         ' for IEnumerator, must loop until AtEnd is true, but do not call moveNext if at end
         While Not m_RecordSet.atEnd()
             drow = dt.NewRow()
@@ -442,6 +443,7 @@ Public Class DataFactory : Implements IDisposable
                 Catch ex As Exception
                     ' Row and field numbers in the message are 1-based. Any failure while reading
                     ' a cell aborts the whole load.
+                    m_RecordSet.close()
                     Throw New DataException(String.Format("Unknown data exception occurred while reading Input Source (check for duplicate field names, wrong data types, etc...). OutputRecordNo: {0}, FieldNo: {1}, Message: {2}", dt.Rows.Count + 1, i + 1, ex.Message))
                 End Try
             Next
@@ -483,9 +485,12 @@ Public Class DataFactory : Implements IDisposable
             ' Engine errors do not stop the load. Their messages are appended to Output and
             ' reading continues.
             If m_RecordSet.lastError <> 0 Then
+                Dim intErrorIndex As Integer = 0
                 For Each strError As Object In m_RecordSet.errorMessages
-                    m_sbOutput.AppendLine(strError.ToString())
+                    If intErrorIndex >= intErrorsReported Then m_sbOutput.AppendLine(strError.ToString())
+                    intErrorIndex += 1
                 Next
+                intErrorsReported = intErrorIndex
             End If
             ' move on to the next record
             m_RecordSet.moveNext()
@@ -526,14 +531,14 @@ Public Class DataFactory : Implements IDisposable
             ' used instead of a partly set object.
             If queryProperties.Trim() <> "" Then LplHelpers.SetObject(inputProps, queryProperties)
         Catch ex As Exception
-            CommonServiceProviders.ExceptionHandler.HandleWarningException(ex.InnerException)
+            CommonServiceProviders.ExceptionHandler.HandleWarningException(If(ex.InnerException, ex))
             inputProps = GetInputFormatPropertiesObject(InputFomratType, m_UniqueID)
         End Try
 
         Try
             If outputFormatProperties.Trim() <> "" Then LplHelpers.SetObject(outputProps, outputFormatProperties)
         Catch ex As Exception
-            CommonServiceProviders.ExceptionHandler.HandleWarningException(ex.InnerException)
+            CommonServiceProviders.ExceptionHandler.HandleWarningException(If(ex.InnerException, ex))
             outputProps = GetOutputFormatPropertiesObject(OutputFomratType)
         End Try
 
@@ -1115,10 +1120,11 @@ Public Class DataFactory : Implements IDisposable
         LplHelpers.SetObjectFromCmdLineString(props, args)
         InputFormatProperties = LplHelpers.DumpObject(props)
 
-        ' Output settings are always reset, so an output format exists only when "-o" is given on
+        ' The output format is always reset, so an output format exists only when "-o" is given on
         ' this call.
+        Dim previousOutputType As OutputTypes = Me.OutputFomratType
         Me.OutputFomratType = OutputTypes.None
-        Me.OutputFormatProperties = ""
+        If args("o") Is Nothing Then Me.OutputFormatProperties = ""
 
         'parse output format
         If args("o") IsNot Nothing Then
@@ -1133,6 +1139,7 @@ Public Class DataFactory : Implements IDisposable
             End If
 
             OutputFomratType = intout
+            If intout <> previousOutputType Then OutputFormatProperties = ""
             Dim outputProps As Object = GetOutputFormatPropertiesObject(intout)
             If Not String.IsNullOrWhiteSpace(OutputFormatProperties) Then LplHelpers.SetObject(outputProps, OutputFormatProperties)
             LplHelpers.SetObjectFromCmdLineString(outputProps, args)
