@@ -81,6 +81,7 @@ Namespace DataLayer
                     ' The field is cleared, so the unreadable data is discarded on the next save.
                     sfld_MetaData = ""
                     m_MetaData = New MetaDataClass
+                    m_MetaDataId = fld_QueryGroupGUID
                     GlobalAppProperties.Logger.Debug(ex)
                     GlobalAppProperties.AppForms?.AppMainForm?.Output.AppendError("Can't load advanced query properties, chart properties, conditional formatting and/or formula fields, due to a program update. You have to set them again. We are sorry for any inconveniences.")
                     GlobalAppProperties.AppForms?.AppMainForm?.Output.AppendError(ex.Message)
