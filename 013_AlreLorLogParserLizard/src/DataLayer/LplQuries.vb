@@ -126,8 +126,8 @@ Namespace DataLayer
                             Catch ex As Exception
                                 GlobalAppProperties.ExceptionHandler.HandleDebugException(ex)
                                 Try
-                                    ' If this also fails before the next line, m_MetaData stays as
-                                    ' the partly filled instance created above.
+                                    ' If this also fails, defaults replace the partly filled
+                                    ' instance created above.
                                     Dim oldvers = CType(Base64Deserializer(sfld_MetaData), MetaDataClass)
                                     m_MetaData = New MetaDataClassV35
                                     m_MetaData.GridLayout = oldvers.GridLayout
@@ -137,7 +137,8 @@ Namespace DataLayer
                                     sfld_MetaData = LplHelpers.DumpObject(m_MetaData)
 
                                 Catch ex2 As Exception
-                                    GlobalAppProperties.ExceptionHandler.HandleDebugException(ex)
+                                    GlobalAppProperties.ExceptionHandler.HandleDebugException(ex2)
+                                    m_MetaData = New MetaDataClassV35
                                 End Try
                             End Try
                         Else
@@ -230,9 +231,8 @@ Namespace DataLayer
 
         Public Sub SaveMetaData()
 
-            ' If MetaData was never read, m_MetaData is Nothing and the field is overwritten with
-            ' the dump of Nothing.
-            sfld_MetaData = LplHelpers.DumpObject(m_MetaData)
+            ' Reading MetaData makes the cache belong to the current row before it is dumped.
+            sfld_MetaData = LplHelpers.DumpObject(MetaData)
 
         End Sub
 
