@@ -174,9 +174,9 @@ Public Class QueriesSet
             ' in.
             If IO.File.Exists(m_FileName) Then QueriesDataSet.ReadXml(m_FileName)
             Dim GroupsIdToGuidDictionary As New Dictionary(Of Integer, Guid)
-            ' A missing file or one with fewer than two tables gives one placeholder group holding
+            ' A missing file or one with no tables gives one placeholder group holding
             ' one placeholder query.
-            If QueriesDataSet.Tables.Count < 2 Then
+            If QueriesDataSet.Tables.Count < 1 Then
                 m_QueryGropus.AddNew()
                 m_QueryGropus.fld_QueryGroupName = "New Query Group"
                 m_QueryGropus.AcceptChanges()
@@ -201,17 +201,19 @@ Public Class QueriesSet
                     End If
 
                 Next
-                For Each dr As DataRow In QueriesDataSet.Tables(1).Rows
-                    m_Queries.AddNew()
-                    m_Queries.CopyRowValues(dr)
-                    If dr.Table.Columns.IndexOf("QueryId") >= 0 Then
-                        m_Queries.fld_QueryGUID = Guid.NewGuid
-                        ' Each query's QueryGroupId must exist among the groups, or the dictionary
-                        ' lookup throws and loading stops.
-                        m_Queries.fld_QueryGroupGUID = GroupsIdToGuidDictionary(dr("QueryGroupId"))
-                    End If
+                If QueriesDataSet.Tables.Count > 1 Then
+                    For Each dr As DataRow In QueriesDataSet.Tables(1).Rows
+                        m_Queries.AddNew()
+                        m_Queries.CopyRowValues(dr)
+                        If dr.Table.Columns.IndexOf("QueryId") >= 0 Then
+                            m_Queries.fld_QueryGUID = Guid.NewGuid
+                            ' Each query's QueryGroupId must exist among the groups, or the dictionary
+                            ' lookup throws and loading stops.
+                            m_Queries.fld_QueryGroupGUID = GroupsIdToGuidDictionary(dr("QueryGroupId"))
+                        End If
 
-                Next
+                    Next
+                End If
             End If
         End If
         ' Only file-based sets reach this sort.
@@ -298,7 +300,7 @@ Public Class QueriesSet
         Dim dir As String = IO.Path.GetDirectoryName(m_FileName)
         ' A missing folder is created. The file is overwritten and written without a schema, so
         ' types are inferred again on load.
-        If Not IO.Directory.Exists(dir) Then IO.Directory.CreateDirectory(dir)
+        If Not String.IsNullOrEmpty(dir) AndAlso Not IO.Directory.Exists(dir) Then IO.Directory.CreateDirectory(dir)
 
         QueriesDataSet.WriteXml(m_FileName)
 
