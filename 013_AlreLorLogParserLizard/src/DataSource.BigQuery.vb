@@ -81,6 +81,8 @@ Public Class BigQueryDataSource
                     nrow(k) = Integer.Parse(Result.F(k).V.ToString, NumberFormatInfo)
                 ElseIf Data.Columns(k).DataType Is GetType(Boolean) Then
                     nrow(k) = Boolean.Parse(Result.F(k).V.ToString)
+                ElseIf Data.Columns(k).DataType Is GetType(DateTime) Then
+                    nrow(k) = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc).AddSeconds(Double.Parse(Result.F(k).V.ToString, NumberFormatInfo))
                 Else
                     nrow(k) = Result.F(k).V.ToString
                 End If
