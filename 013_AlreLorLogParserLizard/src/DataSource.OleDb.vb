@@ -112,7 +112,7 @@ Public Class OleDBDataSource
                         Dim lon As String = dataTable.Columns(j).ColumnName + ".Longitude"
 
                         For Each row As DataRow In dataTable.Rows
-                            Dim geo As Types.SqlGeography = row(j)
+                            Dim geo As Types.SqlGeography = TryCast(row(j), Types.SqlGeography)
                             ' A null geography leaves both new cells as DBNull.
                             If geo?.IsNull = False Then
                                 row(lat) = geo.Lat.Value
