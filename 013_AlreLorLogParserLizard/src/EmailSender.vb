@@ -59,9 +59,24 @@ Public Class EmailSender
         ' Under a debugger the send is synchronous and failures throw here; otherwise SendAsync
         ' returns at once and errors reach only SendCompleted.
         If System.Diagnostics.Debugger.IsAttached() Then
-            smtp.Send(mail)
+            Try
+                smtp.Send(mail)
+            Finally
+                mail.Dispose()
+                smtp.Dispose()
+            End Try
         Else
-            smtp.SendAsync(mail, Nothing)
+            AddHandler smtp.SendCompleted, Sub(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
+                                               mail.Dispose()
+                                               smtp.Dispose()
+                                           End Sub
+            Try
+                smtp.SendAsync(mail, Nothing)
+            Catch
+                mail.Dispose()
+                smtp.Dispose()
+                Throw
+            End Try
         End If
     End Sub
 End Class
