@@ -524,6 +524,7 @@ Namespace LocalWebServer
 
             '1. Import included queries
             queryString = AlreLor.TextUtils.TextHelpers.ProcessImportText(queryString, "--")
+            query.sfld_Query = queryString
 
             '2. Replace the variables
             '--------------------------
