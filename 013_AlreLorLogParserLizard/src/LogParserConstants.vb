@@ -54,8 +54,9 @@ Public NotInheritable Class LogParserConstants
     End Sub
 
     Public Sub LoadConstants()
+        Dim fname As String = Nothing
         Try
-            Dim fname As String = IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Constants.xml")
+            fname = IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Constants.xml")
             m_dtConstants = LoadConstantsFromfile(fname)
             ' The primary key lets Rows.Find work below. Duplicate keys in the file make this
             ' assignment throw, and the outer handler then replaces the table with an empty one.
@@ -112,7 +113,16 @@ Public NotInheritable Class LogParserConstants
 
         Catch ex As Exception
             ' A missing or unreadable file gives an empty Key/Value table with no primary key and
-            ' none of the built-in keys.
+            ' none of the built-in keys. An existing file that cannot be loaded is reported and a
+            ' copy of it is kept as .invalid, so a later save does not lose its contents.
+            If fname IsNot Nothing AndAlso IO.File.Exists(fname) Then
+                WinForms.GlobalProperties.ExceptionHandler.HandleDebugException(ex)
+                Try
+                    IO.File.Copy(fname, fname + ".invalid", True)
+                Catch copyEx As Exception
+                    WinForms.GlobalProperties.ExceptionHandler.HandleDebugException(copyEx)
+                End Try
+            End If
             m_dtConstants = New DataTable
             m_dtConstants.Columns.Add("Key")
             m_dtConstants.Columns.Add("Value")
