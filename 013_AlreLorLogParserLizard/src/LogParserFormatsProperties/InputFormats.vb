@@ -571,8 +571,8 @@ Namespace LogParserFormatsProperties
         End Property
     End Class
     ''' <summary>
-    ''' Wraps the COM TSV input context. Only the nFields setter guards its COM call; every other
-    ''' setter here lets an exception from the COM object reach the grid.
+    ''' Wraps the COM TSV input context. Every setter here lets an exception from the COM object
+    ''' reach the grid.
     ''' </summary>
     Public Class TSVInputProperties : Inherits LogParserFormatPropertiesBase
         Private o As MSUtil.COMTSVInputContextClass = New MSUtil.COMTSVInputContextClass
@@ -667,16 +667,7 @@ Namespace LogParserFormatsProperties
                 Return o.nFields
             End Get
             Set(ByVal Value As Integer)
-                ' Any exception from the COM setter is caught and dropped. A value the wrapped
-                ' object refuses raises no error in the grid and the user is not told. Read
-                ' nFields back to see what the object actually holds.
-                Try
-                    o.nFields = Value
-                Catch ex As Exception
-                    If Diagnostics.Debugger.IsAttached Then
-
-                    End If
-                End Try
+                o.nFields = Value
             End Set
         End Property
         <Category("Format Properties")>
