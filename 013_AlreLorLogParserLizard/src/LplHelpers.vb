@@ -132,7 +132,8 @@ Public Class LplHelpers
                 ' argument "Options.Depth".
                 If Not prp.PropertyType.IsPrimitive AndAlso Not prp.PropertyType.IsEnum _
                     AndAlso prp.PropertyType IsNot GetType(String) AndAlso prp.PropertyType IsNot GetType(DateTime) _
-                    AndAlso prp.PropertyType IsNot GetType(Date) Then
+                    AndAlso prp.PropertyType IsNot GetType(Date) AndAlso prp.PropertyType IsNot GetType(Decimal) _
+                    AndAlso prp.PropertyType IsNot GetType(Guid) Then
                     ' Collections cannot be filled from a single argument and are skipped.
                     If prp.PropertyType.GetInterface(GetType(IEnumerable(Of )).FullName) IsNot Nothing Then
                         Continue For
@@ -401,7 +402,7 @@ Public Class LplHelpers
                             ' \"hi\" and is sent as say ""hi"".
                             s = s.Replace("\""", """""")
                             ' To make sure we send the correct parameter value, always put in "" if value contains a space
-                            If s.IndexOf(" ") > 0 Then
+                            If s.IndexOf(" ") >= 0 Then
                                 sb.Append("""")
                                 sb.Append(s)
                                 sb.Append("""")
