@@ -528,6 +528,8 @@ Module Main
             If Not res Then Return False
 
             Try
+                Dim appFormService As WinForms.Services.IApplicationFormsService = New MyAppFormsService(New frmMain())
+                ServiceProviders.Instance.SetProvider(appFormService)
                 GlobalAppProperties.AppForms?.AppMainForm?.BackupImportantData(False)
             Catch ex As Exception
                 GlobalAppProperties.Logger.Debug("Error creating backup during uninstall. The installer will continue removing the application from the system.", ex)
