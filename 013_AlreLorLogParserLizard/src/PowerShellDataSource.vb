@@ -59,7 +59,7 @@ Public Class PowerShellDataSource
             ' returned, even when the script also produced output.
             If PsPipeline.Error.Count > 0 Then
                 GlobalAppProperties.AppForms?.AppMainForm?.Output.AppendErrorLine(
-                    PsPipeline.Error.ToString()
+                    String.Join(Environment.NewLine, PsPipeline.Error.ReadToEnd())
                 )
             Else
                 Dim PsResultText As New StringBuilder()

@@ -36,7 +36,7 @@ namespace System.Management.Automation.Runspaces
 
     public class PipelineReader : List<object>
     {
-        public override string ToString() => string.Join(Environment.NewLine, this);
+        public Collection<object> ReadToEnd() { var all = new Collection<object>(ToArray()); Clear(); return all; }
     }
 
     public class Pipeline
