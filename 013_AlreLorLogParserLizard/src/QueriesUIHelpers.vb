@@ -301,6 +301,7 @@ Public Class QueriesUIHelpers
                     Dim dif As Integer = DateTime.Now.Millisecond Mod 9 + 1
                     For Each i As Guid In sel
                         Dim nq As LplQuries = GlobalAppProperties.AppForms?.AppMainForm?.QueriesSet.GetQueryClone(i)
+                        nq.IsNewQuery = True
                         nq.fld_QueryGUID = Guid.NewGuid
                         nq.fld_QueryName = nq.fld_QueryName & " - Copy " & CStr(dif)
                         Dim frm As frmLogReportCommand = GlobalAppProperties.AppForms?.AppMainForm?.OpenQueryForm(nq)
