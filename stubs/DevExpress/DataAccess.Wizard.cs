@@ -6,11 +6,7 @@ using System.Collections.Generic;
 
 namespace DevExpress.DataAccess.Wizard
 {
-    /// <summary>One shared instance per kind, compared by reference.</summary>
-    public sealed partial class DataSourceType
-    {
-        public static readonly DataSourceType Xpo = new DataSourceType(), Entity = new DataSourceType(), Sql = new DataSourceType(), Object = new DataSourceType(), Excel = new DataSourceType();
-    }
+    public enum DataSourceType { Xpo, Entity, Sql, Object, Excel }
 
     public interface IWizardRunnerContext { }
 }

@@ -39,7 +39,7 @@ Namespace SnapWizardCustomization
 
         Public Overrides Function GetNextPageType() As Type
             ' XPO goes directly to the connection page; every other type keeps the default flow.
-            If Me.View.DataSourceType Is DataSourceType.Xpo Then
+            If Me.View.DataSourceType = DataSourceType.Xpo Then
                 Return GetType(ConnectionPropertiesPage(Of DataSourceModel))
             End If
 
