@@ -99,12 +99,13 @@ Public Class SqlServerDataSource
                                                                                      "Class: " & e.Errors(i).Class.ToString() & vbLf & _
                                                                                      "Server: " & e.Errors(i).Server
 
-                                                                                                ' Messages numbered below 17 or listed as ignored
-                                                                                                ' are logged in short form at debug level. Of the
+                                                                                                ' Informational messages (severity 10 or lower) or
+                                                                                                ' messages listed as ignored are logged in short
+                                                                                                ' form at debug level. Of the
                                                                                                 ' rest, messages containing "warning:" in any case
                                                                                                 ' are logged as warnings, and all others open an
                                                                                                 ' error dialog.
-                                                                                                If e.Errors(i).Number < 17 OrElse e.Errors(i).Number.IsIn(m_IgnoredSqlErrorNumbers) Then
+                                                                                                If e.Errors(i).Class <= 10 OrElse e.Errors(i).Number.IsIn(m_IgnoredSqlErrorNumbers) Then
                                                                                                     CommonServiceProviders.Logger.Debug(String.Format("SQL Server message from '{0}': ", e.Errors(i).Server) + e.Errors(i).Message)
                                                                                                 Else
                                                                                                     If e.Errors(i).Message.ToLower().Contains("warning:") Then
@@ -198,8 +199,8 @@ Public Class SqlServerDataSource
 
                             Dim gv As Microsoft.SqlServer.Types.SqlGeography = CType(dr(columnIndex), Microsoft.SqlServer.Types.SqlGeography)
 
-                            ' A Nothing or SQL NULL geography leaves both new cells as DBNull.
-                            If gv?.IsNull = False Then
+                            ' A Nothing or SQL NULL geography, or one that is not a point, leaves both new cells as DBNull.
+                            If gv?.IsNull = False AndAlso Not gv.Lat.IsNull Then
 
                                 ' For a column named Loc holding the point 47.6, -122.3, this
                                 ' sets Loc.Latitude to 47.6 and Loc.Longitude to -122.3.
