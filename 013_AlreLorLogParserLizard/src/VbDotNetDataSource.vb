@@ -140,7 +140,7 @@ Public Class VbDotNetDataSource : Inherits OtherDataSourceBase
 		Dim objCompilerResults As CompilerResults
 		objCompilerResults = objCodeCompiler.CompileAssemblyFromSource(objCompilerParameters, fullScriptCode.ToString())
 
-		If objCompilerResults.Errors.Count <> 0 Then
+		If objCompilerResults.Errors.HasErrors OrElse (TreatWarningsAsErrors AndAlso objCompilerResults.Errors.HasWarnings) Then
 			Dim strErrorMsg As New StringBuilder("Compile Errors: " & vbCrLf)
 			For Each err As CompilerError In objCompilerResults.Errors
 				If TreatWarningsAsErrors OrElse Not err.IsWarning Then
