@@ -67,7 +67,7 @@ Partial Class frmAllQueries
         'btnOpenSelectedQueries
         '
         Me.btnOpenSelectedQueries.Caption = "Open Selected Queries"
-        Me.btnOpenSelectedQueries.Id = 1
+        Me.btnOpenSelectedQueries.Id = 52
         Me.btnOpenSelectedQueries.ImageOptions.Image = CType(resources.GetObject("btnOpenSelectedQueries.ImageOptions.Image"), System.Drawing.Image)
         Me.btnOpenSelectedQueries.ImageOptions.LargeImage = CType(resources.GetObject("btnOpenSelectedQueries.ImageOptions.LargeImage"), System.Drawing.Image)
         Me.btnOpenSelectedQueries.Name = "btnOpenSelectedQueries"
@@ -154,7 +154,7 @@ Partial Class frmAllQueries
         Me.RibbonControl1.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.RibbonControl1.ExpandCollapseItem, Me.RibbonControl1.SearchEditItem, Me.btnRunSelectedQueries, BarButtonItem2, Me.btnRunWithParameters, Me.BarButtonItem4, Me.BarButtonItem5, BarButtonItem3, Me.btnOpenSelectedQueries})
         Me.RibbonControl1.Location = New System.Drawing.Point(0, 0)
         Me.RibbonControl1.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.RibbonControl1.MaxItemId = 2
+        Me.RibbonControl1.MaxItemId = 53
         Me.RibbonControl1.Name = "RibbonControl1"
         Me.RibbonControl1.Pages.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPage() {Me.pageAllQueries})
         Me.RibbonControl1.RibbonStyle = DevExpress.XtraBars.Ribbon.RibbonControlStyle.Office2010
