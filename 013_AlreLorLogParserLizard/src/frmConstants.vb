@@ -129,7 +129,14 @@ Public Class frmConstants
                         Dim sToSaveTo As String = ServiceProviders.Instance.GetProvider(Of AlreLor.Services.UI.ICommonDialogsService).ShowSaveFile("LPL Constants - Copy", "XML Document (*.xml)|*.xml", Nothing, 0)
                         If sToSaveTo Is Nothing Then Exit Sub 'cancelled by user
 
-                        LogParserConstants.Current.SaveConstantsToFile(sToSaveTo)
+                        ' Export the table shown in the grid, then put the stored set back.
+                        Dim dtStored As DataTable = LogParserConstants.Current.Constants
+                        LogParserConstants.Current.Constants = m_dtConstants.Copy()
+                        Try
+                            LogParserConstants.Current.SaveConstantsToFile(sToSaveTo)
+                        Finally
+                            LogParserConstants.Current.Constants = dtStored
+                        End Try
 
                     Case Else
                         Throw New ArgumentOutOfRangeException(String.Format("Event handler for {0} is not implemented.", e.Button.Tag))
