@@ -63,6 +63,7 @@ Partial Public Class frmLogReportCommand
 					End If
 				End If
 			End If
+			If e.Cancel Then Exit Sub
 			' Errors during cleanup are swallowed so that they never block the close.
 			Try
 				If grdReport?.DataSource IsNot Nothing AndAlso TypeOf grdReport.DataSource Is DataSet Then
@@ -343,7 +344,7 @@ Partial Public Class frmLogReportCommand
 			' The counter is Shared across all query windows, and DoWork runs on a pool thread, so
 			' it is changed atomically.
 			Interlocked.Increment(m_RunningQueries)
-			btnStop.Enabled = True
+			Me.BeginInvoke(New MethodInvoker(Sub() btnStop.Enabled = True))
 			e.Result = Nothing
 			Dim params() As Object = DirectCast(e.Argument, Object())
 			Dim queryText As String = CStr(params(0))
@@ -432,6 +433,7 @@ Partial Public Class frmLogReportCommand
 												Dim tmpDt As DataTable = ProcessTableOperation(destDt, srcDt, qs.OperationType)
 												DataSetHelpers.MoveTablesToDataSet(ds, tmpDt, qs.TableName)
 												ds.Tables.Remove(destDt)
+												destDt = ds.Tables(ds.Tables.Count - 1)
 											Else
 												' For Except and Minus the result is added next to
 												' destDt, and destDt stays in ds.
