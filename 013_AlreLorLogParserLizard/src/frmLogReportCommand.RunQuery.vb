@@ -244,7 +244,7 @@ Partial Public Class frmLogReportCommand
         ' colons, equals signs and underscores removed. For example "-- Query Properties
         ' -ScriptMode Separated" becomes "queryproperties-scriptmodeseparated", which overrides
         ' the application setting for this query.
-        Dim s As String = AlreLor.Utilities.StringHelpers.RemoveChars(qry.Substring(0, qry.IndexOf(vbCrLf))?.ToLower.TrimStart("-"c, "'"c, "/"c), " "c, ":"c, "="c, "_"c)
+        Dim s As String = AlreLor.Utilities.StringHelpers.RemoveChars(qry.Split({vbCr, vbLf}, StringSplitOptions.None)(0)?.ToLower.TrimStart("-"c, "'"c, "/"c), " "c, ":"c, "="c, "_"c)
         If s.StartsWith("lplprops-scriptmodeseparated") OrElse s.StartsWith("properties-scriptmodeseparated") OrElse
                                         s.StartsWith("queryproperties-scriptmodeseparated") Then
             bExecuteInlineVBScriptSeparately = True
@@ -268,7 +268,6 @@ Partial Public Class frmLogReportCommand
                 sb.AppendLine(m.Groups("VbCode").Value)
                 sb.Append(vbCrLf)
 
-                bCompileError = False
                 If vbEval.CompilerErrors.Count = 0 Then
                     results.Add(NewText)
                 Else
