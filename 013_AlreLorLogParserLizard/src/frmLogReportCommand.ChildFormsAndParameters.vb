@@ -386,7 +386,7 @@ Partial Class frmLogReportCommand
         ' The date is added to the folder's text, so it extends the last folder name, not the
         ' path.
         If rp.CheckRunFlags(RunQueryParameters.RunQueryParametersFlags.AppendDateTimeToFolderName) Then
-            strOutputfolder += DateTime.Today.ToString(" yyyy-MM-dd")
+            strOutputfolder += DateTime.Now.ToString(" yyyy-MM-dd HH-mm-ss")
         ElseIf rp.CheckRunFlags(RunQueryParameters.RunQueryParametersFlags.AppendDateToFolderName) Then
             strOutputfolder += DateTime.Today.ToString(" yyyy-MM-dd")
         End If
