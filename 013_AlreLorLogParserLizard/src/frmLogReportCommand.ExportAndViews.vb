@@ -35,141 +35,146 @@ Partial Public Class frmLogReportCommand
         ' that the chart link's event handler reads while the document is built.
         SyncLock Me
             Dim ps As DevExpress.XtraPrinting.PrintingSystem = New DevExpress.XtraPrinting.PrintingSystem()
-            ps.Document.Name = If(Query Is Nothing, Me.Text, Query.sfld_QueryName).ReplaceAll(System.IO.Path.GetInvalidFileNameChars, " ")
-            ps.ShowPrintStatusDialog = True
+            Try
+                ps.Document.Name = If(Query Is Nothing, Me.Text, Query.sfld_QueryName).ReplaceAll(System.IO.Path.GetInvalidFileNameChars, " ")
+                ps.ShowPrintStatusDialog = True
 
-            ' Exporting from the preview window leaves the saved file unopened.
-            ps.ExportOptions.PrintPreview.ActionAfterExport = DevExpress.XtraPrinting.ActionAfterExport.None
+                ' Exporting from the preview window leaves the saved file unopened.
+                ps.ExportOptions.PrintPreview.ActionAfterExport = DevExpress.XtraPrinting.ActionAfterExport.None
 
-            ps.ExportOptions.Pdf.DocumentOptions.Title = ps.Document.Name
-            ps.ExportOptions.Pdf.DocumentOptions.Author = "Log Parser Lizard - AlreLor (www.alrelor.example)"
-            ps.ExportOptions.Pdf.DocumentOptions.Application = "Log Parser Lizard"
-            ' Images keep their own format in the PDF instead of being re-encoded as JPEG.
-            ps.ExportOptions.Pdf.ConvertImagesToJpeg = False
+                ps.ExportOptions.Pdf.DocumentOptions.Title = ps.Document.Name
+                ps.ExportOptions.Pdf.DocumentOptions.Author = "Log Parser Lizard - AlreLor (www.alrelor.example)"
+                ps.ExportOptions.Pdf.DocumentOptions.Application = "Log Parser Lizard"
+                ' Images keep their own format in the PDF instead of being re-encoded as JPEG.
+                ps.ExportOptions.Pdf.ConvertImagesToJpeg = False
 
-            ps.ExportOptions.Csv.Encoding = System.Text.Encoding.UTF8
+                ps.ExportOptions.Csv.Encoding = System.Text.Encoding.UTF8
 
-            ' The image export writes JPEG, matching the only image entry (*.jpg) in the save
-            ' filter.
-            ps.ExportOptions.Image.Format = System.Drawing.Imaging.ImageFormat.Jpeg
+                ' The image export writes JPEG, matching the only image entry (*.jpg) in the save
+                ' filter.
+                ps.ExportOptions.Image.Format = System.Drawing.Imaging.ImageFormat.Jpeg
 
-            ' Unregistered copies get a semi-transparent text watermark drawn in front of the
-            ' content.
-            If Not GlobalAppProperties.LicenseHelpers.IsRegisteredProduct Then
-                ps.Watermark.Text = "LOG PARSER LIZARD - TRIAL"
-                ps.Watermark.TextTransparency = 160
-                ps.Watermark.ShowBehind = False
-            End If
-
-            'Hide toolbar buttons that will have no effect
-            If ps.GetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.FindText) <> DevExpress.XtraPrinting.CommandVisibility.None Then
-                ps.SetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.FindText, DevExpress.XtraPrinting.CommandVisibility.None)
-            End If
-            If ps.GetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.SearchText) <> DevExpress.XtraPrinting.CommandVisibility.None Then
-                ps.SetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.SearchText, DevExpress.XtraPrinting.CommandVisibility.None)
-            End If
-            ps.SetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.PageSetup, DevExpress.XtraPrinting.CommandVisibility.All)
-
-            Dim compositeLink As DevExpress.XtraPrintingLinks.CompositeLink = New DevExpress.XtraPrintingLinks.CompositeLink()
-            ps.Links.Add(compositeLink)
-
-            Dim pageFooter As String = "Page [Page # of Pages #]"
-            Dim reportFooter As String = "Log Parser Lizard (www.alrelor.example)"
-            Dim datePrinted As String = "[Date Printed] [Time Printed]"
-            Dim reportHeader As String = ps.ExportOptions.Pdf.DocumentOptions.Title
-            ' The header and footer are filled only when the link exposes a PageHeaderFooter. Each
-            ' array is left, center and right text: title / blank / print date on top, product
-            ' text / blank / page number at the bottom.
-            Dim ph = TryCast(compositeLink.PageHeaderFooter, DevExpress.XtraPrinting.PageHeaderFooter)
-            If ph IsNot Nothing Then
-                ph.Header.Content.Clear()
-                ph.Header.Content.AddRange(New String() {reportHeader, "", datePrinted})
-                ph.Footer.Content.AddRange(New String() {reportFooter, "", pageFooter})
-            End If
-
-            ' Goes first, so the document name heads the output above every view.
-            Dim textLink As PrintingTextLink = New PrintingTextLink(ps)
-            textLink.Text = ps.Document.Name
-            compositeLink.Links.Add(textLink)
-
-            ' An empty dashboard adds no page. The image is drawn by link_PrintDashboardArea when
-            ' the document is built.
-            If Me.IsDashboardVisible AndAlso ucDashboardViewerEx.Dashboard.Items.Count > 0 Then
-                Dim linkDashboard As DevExpress.XtraPrinting.Link = New DevExpress.XtraPrinting.Link(ps)
-                AddHandler linkDashboard.CreateDetailArea, AddressOf Me.link_PrintDashboardArea
-                compositeLink.Links.Add(linkDashboard)
-            End If
-
-            ' A chart with no series is skipped. The chart prints landscape, zoomed to fit, as a
-            ' metafile so it stays sharp at any scale.
-            If IsChartVisible AndAlso chrtResultsChart.Series.Count > 0 Then
-                Dim linkChart As DevExpress.XtraPrinting.Link = New DevExpress.XtraPrinting.Link(ps)
-                linkChart.Landscape = True
-                chrtprnt = New DevExpress.XtraCharts.Printing.ChartPrinter(chrtResultsChart)
-                chrtprnt.Initialize(linkChart.PrintingSystem, linkChart)
-                chrtprnt.SizeMode = DevExpress.XtraCharts.Printing.PrintSizeMode.Zoom
-                chrtprnt.ImageFormat = DevExpress.XtraCharts.Printing.PrintImageFormat.Metafile
-                AddHandler linkChart.CreateDetailArea, AddressOf Me.link_CreateDetailArea
-                compositeLink.Links.Add(linkChart)
-            End If
-
-            If Me.IsGridVisible Then
-                ' The grid supplies its own link. DirectCast throws InvalidCastException if that
-                ' object is not a LinkBase.
-                Dim grdLink As Object = grdReport.CreateCompositePrintingLink(ps)
-                compositeLink.Links.Add(DirectCast(grdLink, DevExpress.XtraPrinting.LinkBase))
-            End If
-
-            ' In preview mode fname is ignored, and the preview window is shown non-modally.
-            If bPrintPreview Then
-                Dim frmPrintPreview As frmPrintPreview = New frmPrintPreview
-                frmPrintPreview.Text = "Print Preview - " & Me.Text
-                frmPrintPreview.DocumentViewer1.DocumentSource = compositeLink
-                frmPrintPreview.WindowState = FormWindowState.Maximized
-                frmPrintPreview.Show()
-            Else
-                WinForms.GlobalProperties.AppForms.StatusBarText = "Saving results file " & fname
-                ' The match is case-insensitive because of ToLower. ".xlsx" never ends with
-                ' ".xls", so the order of these tests does not matter. Anything unmatched,
-                ' including .txt and "All files", is exported as plain text.
-                If fname.ToLower.EndsWith(".xlsx") Then
-                    ' Cancelling the options dialog returns before anything is written or reported
-                    ' as saved.
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Xlsx, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToXlsx(fname)
-                ElseIf fname.ToLower.EndsWith(".xls") Then
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Xls, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToXls(fname)
-                ElseIf fname.ToLower.EndsWith(".rtf") Then
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Rtf, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToRtf(fname)
-                ElseIf fname.ToLower.EndsWith(".html") Then
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Html, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToHtml(fname)
-                ElseIf fname.ToLower.EndsWith(".mht") Then
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Mht, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToMht(fname)
-                ElseIf fname.ToLower.EndsWith(".pdf") Then
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Pdf, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToPdf(fname)
-                ElseIf fname.ToLower.EndsWith(".csv") Then
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Csv, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToCsv(fname)
-                ElseIf fname.ToLower.EndsWith(".jpg") Then
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Image, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToImage(fname)
-                Else
-                    If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Text, ps) <> Windows.Forms.DialogResult.OK Then Return
-                    compositeLink.ExportToText(fname)
+                ' Unregistered copies get a semi-transparent text watermark drawn in front of the
+                ' content.
+                If Not GlobalAppProperties.LicenseHelpers.IsRegisteredProduct Then
+                    ps.Watermark.Text = "LOG PARSER LIZARD - TRIAL"
+                    ps.Watermark.TextTransparency = 160
+                    ps.Watermark.ShowBehind = False
                 End If
 
-                ' Reached only after the export call returns, so a failed export is not reported
-                ' as saved.
-                WinForms.HelpersUI.ReportFileSaved(fname)
+                'Hide toolbar buttons that will have no effect
+                If ps.GetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.FindText) <> DevExpress.XtraPrinting.CommandVisibility.None Then
+                    ps.SetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.FindText, DevExpress.XtraPrinting.CommandVisibility.None)
+                End If
+                If ps.GetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.SearchText) <> DevExpress.XtraPrinting.CommandVisibility.None Then
+                    ps.SetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.SearchText, DevExpress.XtraPrinting.CommandVisibility.None)
+                End If
+                ps.SetCommandVisibility(DevExpress.XtraPrinting.PrintingSystemCommand.PageSetup, DevExpress.XtraPrinting.CommandVisibility.All)
 
-            End If
+                Dim compositeLink As DevExpress.XtraPrintingLinks.CompositeLink = New DevExpress.XtraPrintingLinks.CompositeLink()
+                ps.Links.Add(compositeLink)
 
-            If chrtprnt IsNot Nothing Then chrtprnt.Release()
+                Dim pageFooter As String = "Page [Page # of Pages #]"
+                Dim reportFooter As String = "Log Parser Lizard (www.alrelor.example)"
+                Dim datePrinted As String = "[Date Printed] [Time Printed]"
+                Dim reportHeader As String = ps.ExportOptions.Pdf.DocumentOptions.Title
+                ' The header and footer are filled only when the link exposes a PageHeaderFooter. Each
+                ' array is left, center and right text: title / blank / print date on top, product
+                ' text / blank / page number at the bottom.
+                Dim ph = TryCast(compositeLink.PageHeaderFooter, DevExpress.XtraPrinting.PageHeaderFooter)
+                If ph IsNot Nothing Then
+                    ph.Header.Content.Clear()
+                    ph.Header.Content.AddRange(New String() {reportHeader, "", datePrinted})
+                    ph.Footer.Content.AddRange(New String() {reportFooter, "", pageFooter})
+                End If
+
+                ' Goes first, so the document name heads the output above every view.
+                Dim textLink As PrintingTextLink = New PrintingTextLink(ps)
+                textLink.Text = ps.Document.Name
+                compositeLink.Links.Add(textLink)
+
+                ' An empty dashboard adds no page. The image is drawn by link_PrintDashboardArea when
+                ' the document is built.
+                If Me.IsDashboardVisible AndAlso ucDashboardViewerEx.Dashboard.Items.Count > 0 Then
+                    Dim linkDashboard As DevExpress.XtraPrinting.Link = New DevExpress.XtraPrinting.Link(ps)
+                    AddHandler linkDashboard.CreateDetailArea, AddressOf Me.link_PrintDashboardArea
+                    compositeLink.Links.Add(linkDashboard)
+                End If
+
+                ' A chart with no series is skipped. The chart prints landscape, zoomed to fit, as a
+                ' metafile so it stays sharp at any scale.
+                If IsChartVisible AndAlso chrtResultsChart.Series.Count > 0 Then
+                    Dim linkChart As DevExpress.XtraPrinting.Link = New DevExpress.XtraPrinting.Link(ps)
+                    linkChart.Landscape = True
+                    chrtprnt = New DevExpress.XtraCharts.Printing.ChartPrinter(chrtResultsChart)
+                    chrtprnt.Initialize(linkChart.PrintingSystem, linkChart)
+                    chrtprnt.SizeMode = DevExpress.XtraCharts.Printing.PrintSizeMode.Zoom
+                    chrtprnt.ImageFormat = DevExpress.XtraCharts.Printing.PrintImageFormat.Metafile
+                    AddHandler linkChart.CreateDetailArea, AddressOf Me.link_CreateDetailArea
+                    compositeLink.Links.Add(linkChart)
+                End If
+
+                If Me.IsGridVisible Then
+                    ' The grid supplies its own link. DirectCast throws InvalidCastException if that
+                    ' object is not a LinkBase.
+                    Dim grdLink As Object = grdReport.CreateCompositePrintingLink(ps)
+                    compositeLink.Links.Add(DirectCast(grdLink, DevExpress.XtraPrinting.LinkBase))
+                End If
+
+                ' In preview mode fname is ignored, and the preview window is shown non-modally.
+                If bPrintPreview Then
+                    Dim frmPrintPreview As frmPrintPreview = New frmPrintPreview
+                    frmPrintPreview.Text = "Print Preview - " & Me.Text
+                    frmPrintPreview.DocumentViewer1.DocumentSource = compositeLink
+                    frmPrintPreview.WindowState = FormWindowState.Maximized
+                    frmPrintPreview.Show()
+                Else
+                    WinForms.GlobalProperties.AppForms.StatusBarText = "Saving results file " & fname
+                    ' The match is case-insensitive because of ToLower. ".xlsx" never ends with
+                    ' ".xls", so the order of these tests does not matter. Anything unmatched,
+                    ' including .txt and "All files", is exported as plain text.
+                    If fname.ToLower.EndsWith(".xlsx") Then
+                        ' Cancelling the options dialog returns before anything is written or reported
+                        ' as saved.
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Xlsx, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToXlsx(fname)
+                    ElseIf fname.ToLower.EndsWith(".xls") Then
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Xls, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToXls(fname)
+                    ElseIf fname.ToLower.EndsWith(".rtf") Then
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Rtf, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToRtf(fname)
+                    ElseIf fname.ToLower.EndsWith(".html") Then
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Html, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToHtml(fname)
+                    ElseIf fname.ToLower.EndsWith(".mht") Then
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Mht, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToMht(fname)
+                    ElseIf fname.ToLower.EndsWith(".pdf") Then
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Pdf, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToPdf(fname)
+                    ElseIf fname.ToLower.EndsWith(".csv") Then
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Csv, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToCsv(fname)
+                    ElseIf fname.ToLower.EndsWith(".jpg") Then
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Image, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToImage(fname)
+                    Else
+                        If bAskOptions = True AndAlso DevExpress.XtraPrinting.ExportOptionsTool.EditExportOptions(ps.ExportOptions.Text, ps) <> Windows.Forms.DialogResult.OK Then Return
+                        compositeLink.ExportToText(fname)
+                    End If
+
+                    ' Reached only after the export call returns, so a failed export is not reported
+                    ' as saved.
+                    WinForms.HelpersUI.ReportFileSaved(fname)
+
+                End If
+
+            Finally
+                If chrtprnt IsNot Nothing Then chrtprnt.Release()
+                ' The preview window keeps using ps after this method returns.
+                If Not bPrintPreview Then ps.Dispose()
+            End Try
 
         End SyncLock
     End Sub
@@ -201,8 +206,9 @@ Partial Public Class frmLogReportCommand
         Using stream As System.IO.MemoryStream = New System.IO.MemoryStream
             chrtResultsChart.ExportToImage(stream, System.Drawing.Imaging.ImageFormat.Png)
             stream.Seek(0, IO.SeekOrigin.Begin)
-            Dim target As Bitmap = New Bitmap(stream)
-            Clipboard.SetImage(target)
+            Using target As Bitmap = New Bitmap(stream)
+                Clipboard.SetImage(target)
+            End Using
         End Using
     End Sub
 
@@ -369,47 +375,49 @@ Partial Public Class frmLogReportCommand
             snapDocumentServer.LoadDocument(Query.MetaData.ReportFile)
             snapDocumentServer.Document.DataSource = Results.Data
 
-            Dim ps As DevExpress.XtraPrinting.PrintingSystem = New DevExpress.XtraPrinting.PrintingSystem()
-            Dim link As DevExpress.XtraPrinting.PrintableComponentLink = New DevExpress.XtraPrinting.PrintableComponentLink(ps)
-            link.Component = snapDocumentServer
-            link.CreateDocument()
+            Using ps As DevExpress.XtraPrinting.PrintingSystem = New DevExpress.XtraPrinting.PrintingSystem()
+                Using link As DevExpress.XtraPrinting.PrintableComponentLink = New DevExpress.XtraPrinting.PrintableComponentLink(ps)
+                    link.Component = snapDocumentServer
+                    link.CreateDocument()
 
-            'Export options
-            WinForms.GlobalProperties.AppForms.StatusBarText = "Saving results file " & fname
+                    'Export options
+                    WinForms.GlobalProperties.AppForms.StatusBarText = "Saving results file " & fname
 
-            ' The save filter offers only PDF, RTF and All files, but a typed extension still
-            ' picks its format here. Anything unmatched is exported as text.
-            If fname.ToLower.EndsWith(".xlsx") Then
-                link.ExportToXlsx(fname)
+                    ' The save filter offers only PDF, RTF and All files, but a typed extension still
+                    ' picks its format here. Anything unmatched is exported as text.
+                    If fname.ToLower.EndsWith(".xlsx") Then
+                        link.ExportToXlsx(fname)
 
-            ElseIf fname.ToLower.EndsWith(".xls") Then
-                link.ExportToXls(fname)
+                    ElseIf fname.ToLower.EndsWith(".xls") Then
+                        link.ExportToXls(fname)
 
-            ElseIf fname.ToLower.EndsWith(".rtf") Then
-                link.ExportToRtf(fname)
+                    ElseIf fname.ToLower.EndsWith(".rtf") Then
+                        link.ExportToRtf(fname)
 
-            ElseIf fname.ToLower.EndsWith(".pdf") Then
-                ' This link has no preconfigured PrintingSystem options, so the PDF metadata is
-                ' set per call.
-                Dim pdfOptions As DevExpress.XtraPrinting.PdfExportOptions = New DevExpress.XtraPrinting.PdfExportOptions()
-                pdfOptions.DocumentOptions.Title = If(Query Is Nothing, Me.Text, Query.sfld_QueryName).ReplaceAll(System.IO.Path.GetInvalidFileNameChars, " ")
-                pdfOptions.DocumentOptions.Author = "Log Parser Lizard - AlreLor (www.alrelor.example)"
-                pdfOptions.DocumentOptions.Application = "Log Parser Lizard"
-                pdfOptions.ConvertImagesToJpeg = False
-                link.ExportToPdf(fname, pdfOptions)
+                    ElseIf fname.ToLower.EndsWith(".pdf") Then
+                        ' This link has no preconfigured PrintingSystem options, so the PDF metadata is
+                        ' set per call.
+                        Dim pdfOptions As DevExpress.XtraPrinting.PdfExportOptions = New DevExpress.XtraPrinting.PdfExportOptions()
+                        pdfOptions.DocumentOptions.Title = If(Query Is Nothing, Me.Text, Query.sfld_QueryName).ReplaceAll(System.IO.Path.GetInvalidFileNameChars, " ")
+                        pdfOptions.DocumentOptions.Author = "Log Parser Lizard - AlreLor (www.alrelor.example)"
+                        pdfOptions.DocumentOptions.Application = "Log Parser Lizard"
+                        pdfOptions.ConvertImagesToJpeg = False
+                        link.ExportToPdf(fname, pdfOptions)
 
-            ElseIf fname.ToLower.EndsWith(".csv") Then
-                link.ExportToCsv(fname)
+                    ElseIf fname.ToLower.EndsWith(".csv") Then
+                        link.ExportToCsv(fname)
 
-            ElseIf fname.ToLower.EndsWith(".jpg") Then
-                link.ExportToImage(fname)
+                    ElseIf fname.ToLower.EndsWith(".jpg") Then
+                        link.ExportToImage(fname)
 
-            Else
-                link.ExportToText(fname)
+                    Else
+                        link.ExportToText(fname)
 
-            End If
+                    End If
 
-            WinForms.HelpersUI.ReportFileSaved(fname)
+                    WinForms.HelpersUI.ReportFileSaved(fname)
+                End Using
+            End Using
         End Using
 
     End Sub
