@@ -178,6 +178,7 @@ Partial Public Class frmMain
             Dim defaultGalleryItem As GalleryItem = galDataSourceType.Gallery.GetItemByValue(lastQueryTypeUsed.ToString())
             If defaultGalleryItem Is Nothing Then
                 defaultGalleryItem = galDataSourceType.Gallery.GetVisibleItems.Item(0)
+                lastQueryTypeUsed = CInt(defaultGalleryItem.Value)
             End If
             galDataSourceType.Gallery.SetItemCheck(defaultGalleryItem, True, True)
             btnNew.Glyph = defaultGalleryItem.Image
