@@ -180,7 +180,7 @@ Partial Public Class frmMain
             If oKvp.Key = "qid" Then
                 queryIds.Add(new Guid(oKvp.Value))
                 Dim form As frmLogReportCommand = OpenQueryForm(new Guid(oKvp.Value))
-                If p.Run Then form.RunQuery(p)
+                If p.Run AndAlso form IsNot Nothing Then form.RunQuery(p)
             End If
         Next
         
@@ -424,10 +424,11 @@ Partial Public Class frmMain
     
     Private Sub SaveQuerySetAs()
         
-        ' Keeps the part after the last backslash. The next line then cuts at the last ".", so the
-        ' name must contain a dot, e.g. "C:\q\my.set.xml" suggests "my.set".
+        ' Keeps the part after the last backslash, then cuts at the last "." when there is one,
+        ' e.g. "C:\q\my.set.xml" suggests "my.set".
         Dim strFileName As String = m_QueriesSet.FileName.Substring(m_QueriesSet.FileName.LastIndexOf("\") + 1)
-        Dim newFileName As String = ServiceProviders.Instance.GetProvider(Of ICommonDialogsService).ShowSaveFile(strFileName.Substring(0, strFileName.LastIndexOf(".")), "Log Parser Lizard Query Set XML (*.xml)|*.xml|Log Parser Lizard Query Set (*.lplset)|*.lplset|All files (*.*)|*.*", Nothing, 0)
+        If strFileName.LastIndexOf(".") >= 0 Then strFileName = strFileName.Substring(0, strFileName.LastIndexOf("."))
+        Dim newFileName As String = ServiceProviders.Instance.GetProvider(Of ICommonDialogsService).ShowSaveFile(strFileName, "Log Parser Lizard Query Set XML (*.xml)|*.xml|Log Parser Lizard Query Set (*.lplset)|*.lplset|All files (*.*)|*.*", Nothing, 0)
         If newFileName Is Nothing Then Return
         
         GlobalProperties.AppForms.StatusBarText = "Saving file..."
