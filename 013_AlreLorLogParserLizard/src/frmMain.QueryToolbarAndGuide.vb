@@ -194,56 +194,57 @@ Partial Public Class frmMain
             ' The backup runs on a thread-pool task. The outer Try only covers creating and
             ' starting the task. Failures inside the task are swallowed or lost, never reported.
             Dim tsk As New Task(Sub()
-                                    Dim zipArchive As New ZipArchive()
-                                    Dim lstFilesToBackup = New List(Of String) From {MyAppSettings.DefaultQuerySet, IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "CodeSnippets.xml"), IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Constants.xml")}
-                                    Try
-                                        ' A missing or unreadable RegExData, Favorites or Plugins
-                                        ' folder is ignored, and the backup goes on with the other
-                                        ' files.
-                                        lstFilesToBackup.AddRange(IO.Directory.GetFiles(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "RegExData\"), "*.*"))
-                                    Catch ex As Exception
-
-                                    End Try
-                                    Try
-                                        lstFilesToBackup.AddRange(IO.Directory.GetFiles(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Favorites\"), "*.*"))
-                                    Catch ex As Exception
-
-                                    End Try
-                                    Try
-                                        lstFilesToBackup.AddRange(IO.Directory.GetFiles(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Plugins\"), "*.*"))
-                                    Catch ex As Exception
-
-                                    End Try
-
-                                    Dim bSomethingIsChanged As Boolean = False
-                                    For Each strFile As String In lstFilesToBackup
+                                    Using zipArchive As New ZipArchive()
+                                        Dim lstFilesToBackup = New List(Of String) From {MyAppSettings.DefaultQuerySet, IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "CodeSnippets.xml"), IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Constants.xml")}
                                         Try
-                                            ' With bCheckFileChanges set, files not written since
-                                            ' the last backup are skipped, so the archive holds
-                                            ' only the changed files rather than a full set. A
-                                            ' missing file reports a very old write time and is
-                                            ' skipped too.
-                                            If bCheckFileChanges AndAlso IO.File.GetLastWriteTime(strFile) < MyAppSettings.LastTimeFileBackupWasMade Then
-                                                Continue For
-                                            End If
-                                            bSomethingIsChanged = True
-                                            zipArchive.AddFile(strFile)
+                                            ' A missing or unreadable RegExData, Favorites or Plugins
+                                            ' folder is ignored, and the backup goes on with the other
+                                            ' files.
+                                            lstFilesToBackup.AddRange(IO.Directory.GetFiles(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "RegExData\"), "*.*"))
                                         Catch ex As Exception
 
                                         End Try
-                                    Next
+                                        Try
+                                            lstFilesToBackup.AddRange(IO.Directory.GetFiles(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Favorites\"), "*.*"))
+                                        Catch ex As Exception
 
-                                    If bSomethingIsChanged Then
-                                        ' The Backup folder is created only when there is
-                                        ' something to write.
-                                        If Not Directory.Exists(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Backup")) Then
-                                            Helpers.CreateFolderRecursive(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Backup"))
+                                        End Try
+                                        Try
+                                            lstFilesToBackup.AddRange(IO.Directory.GetFiles(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Plugins\"), "*.*"))
+                                        Catch ex As Exception
+
+                                        End Try
+
+                                        Dim bSomethingIsChanged As Boolean = False
+                                        For Each strFile As String In lstFilesToBackup
+                                            Try
+                                                ' With bCheckFileChanges set, files not written since
+                                                ' the last backup are skipped, so the archive holds
+                                                ' only the changed files rather than a full set. A
+                                                ' missing file reports a very old write time and is
+                                                ' skipped too.
+                                                If bCheckFileChanges AndAlso IO.File.GetLastWriteTime(strFile) < MyAppSettings.LastTimeFileBackupWasMade Then
+                                                    Continue For
+                                                End If
+                                                bSomethingIsChanged = True
+                                                zipArchive.AddFile(strFile)
+                                            Catch ex As Exception
+
+                                            End Try
+                                        Next
+
+                                        If bSomethingIsChanged Then
+                                            ' The Backup folder is created only when there is
+                                            ' something to write.
+                                            If Not Directory.Exists(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Backup")) Then
+                                                Helpers.CreateFolderRecursive(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Backup"))
+                                            End If
+                                            ' The name carries only the day in yyyy-MM-dd form, so
+                                            ' every backup made on the same day targets the same file.
+                                            ' LastTimeFileBackupWasMade is not updated here.
+                                            zipArchive.Save(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Backup\" & "LplBackup." & Date.Today.ToString("yyyy-MM-dd") & ".zip"))
                                         End If
-                                        ' The name carries only the day in yyyy-MM-dd form, so
-                                        ' every backup made on the same day targets the same file.
-                                        ' LastTimeFileBackupWasMade is not updated here.
-                                        zipArchive.Save(IO.Path.Combine(MyAppSettings.OtherOptions.DefaultUserFilesFolder, "Backup\" & "LplBackup." & Date.Today.ToString("yyyy-MM-dd") & ".zip"))
-                                    End If
+                                    End Using
                                 End Sub)
             tsk.Start()
         Catch exM As Exception
