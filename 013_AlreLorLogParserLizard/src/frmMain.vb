@@ -95,7 +95,7 @@ Public Class MyWinCommonDialogsService
 	Public Overrides Sub OpenFileEditor(fname As String, lineNo As Integer)
 		Dim frmHMTB As New frmMultilineHighlightTextBox
 		frmHMTB.HideFormOnClosing = False
-		frmHMTB.OpenFile(fname, 1, 100 * 1000)
+		frmHMTB.OpenFile(fname, lineNo, 100 * 1000)
 		frmHMTB.WindowState = FormWindowState.Normal
 		GlobalAppProperties.AppForms.OpenForm(frmHMTB, True)
 	End Sub
