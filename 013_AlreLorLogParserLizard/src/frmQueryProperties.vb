@@ -8,6 +8,8 @@ Public Class frmQueryProperties
     Public Property QueryInputProperties As String
     Public Property QueryOutputProperties As String
 
+    Private baseFormTitle As String
+
     Private Sub frmQueryProperties_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' btnOk has no designer DialogResult, so Enter runs its click handler, which captures the
         ' settings before closing.
@@ -105,7 +107,7 @@ Public Class frmQueryProperties
             Dim configFileSaveAs As String = ServiceProviders.Instance.GetProvider(Of Services.UI.ICommonDialogsService)().ShowSaveFile(selectedTypeText, "Encrypted LPL I/O Configuration file (*.lplioecfg)|*.lplioecfg|LPL I/O Configuration file (*.lpliocfg)|*.lpliocfg|All files (*.*)|*.*", Nothing, 0)
             If configFileSaveAs Is Nothing Then Exit Sub
 
-            Dim cfgText As String = LplHelpers.DumpObject(propgInputTypeProperties.SelectedObject)
+            Dim cfgText As String = LplHelpers.DumpObject(If(Me.IsInputPageSelected, propgInputTypeProperties.SelectedObject, propgOutputTypeProperties.SelectedObject))
             ' Only the ".lpliocfg" extension is written as plain text. Any other name, including
             ' one chosen under "All files", is encrypted. loadConfig_Click uses the same rule to
             ' decide whether to decrypt.
@@ -127,13 +129,14 @@ Public Class frmQueryProperties
             queryParamStr.Append(" -ConfigFile=").Append(Utilities.StringFromCSharp.ToEscapedCSharpLiteral(configFileSaveAs, True))
 
             ' Answering Yes stores the file as the default for this format, and the clipboard
-            ' offer is then skipped. The clipboard is offered only when defaults are declined.
+            ' offer is then skipped. The clipboard is offered only when defaults are declined, and
+            ' only for input settings, which are what -ConfigFile loads.
             If GlobalAppProperties.MessageBoxes.ShowConfirm("The configuration file was saved successfully. Do you want to use these settings as the default values for this I/O format type? To remove the defaults, delete or move the saved file. Click Yes to save these settings as defaults.", "") Then
                 ' The key is the section name followed by the button caption, so changing an enum
                 ' description changes which key is read and written.
                 GlobalAppProperties.AppStateService.SetValue(propertySectionName & selectedTypeText, configFileSaveAs)
                 MyAppSettings.SaveApplicationState()
-            ElseIf GlobalAppProperties.MessageBoxes.ShowConfirm("Do you want to copy this configuration parameter to the clipboard so you can paste it into the query and always use the configuration file properties?" & vbCrLf & vbCrLf & queryParamStr.ToString(), "") Then
+            ElseIf Me.IsInputPageSelected AndAlso GlobalAppProperties.MessageBoxes.ShowConfirm("Do you want to copy this configuration parameter to the clipboard so you can paste it into the query and always use the configuration file properties?" & vbCrLf & vbCrLf & queryParamStr.ToString(), "") Then
                 WinForms.WinHelpers.ClipboardThreadSafe.SetText(queryParamStr.ToString())
             End If
         Catch ex As Exception
@@ -208,7 +211,8 @@ Public Class frmQueryProperties
         btnInputType.Text = Utilities.EnumDescriptionAttribute.GetEnumDescription(QueryInputType)
         ' This routine also refreshes the output button caption, not only the input one.
         btnOutputType.Text = Utilities.EnumDescriptionAttribute.GetEnumDescription(QueryOutputType)
-        Me.Text &= ": " & btnInputType.Text
+        If baseFormTitle Is Nothing Then baseFormTitle = Me.Text
+        Me.Text = baseFormTitle & ": " & btnInputType.Text
 
 #Disable Warning BC42016 ' Implicit conversion from 'String' to 'Object'.
         Dim inputTypePropertiesObject As Object = Nothing
