@@ -79,7 +79,9 @@ Public Class frmRunQueryParameters
 
     Private Sub btnSaveParameters_Click(sender As Object, e As EventArgs) Handles btnSaveParameters.Click
 
+        Dim previousParameters As RunQueryParameters = Me.Parameters
         SaveParameters()
+        If Me.Parameters Is previousParameters Then Exit Sub
         ' Yes marks save-only, as distinct from OK, which means save and run.
         Me.DialogResult = Windows.Forms.DialogResult.Yes
         Me.Close()
@@ -88,7 +90,9 @@ Public Class frmRunQueryParameters
 
     Private Sub btnOk_Click(sender As Object, e As EventArgs) Handles btnOk.Click
 
+        Dim previousParameters As RunQueryParameters = Me.Parameters
         SaveParameters()
+        If Me.Parameters Is previousParameters Then Exit Sub
         Me.DialogResult = DialogResult.OK
         Me.Close()
 
@@ -232,15 +236,17 @@ Public Class frmRunQueryParameters
 
                 ' Characters invalid in file names are replaced with spaces in the task name.
                 Dim taskName As String = "LPL Task " & Utilities.StringHelpers.ReplaceInvalidFileNameChars(Me.QueryName, " ")
-                Dim taskService As New Microsoft.Win32.TaskScheduler.TaskService
-                Dim task = taskService.NewTask()
-                task.RegistrationInfo.Description = "Log Parser Lizard task created with default properties on " & DateTime.Now.ToString & ". Please change the name and Task Scheduler settings as needed. Query name: " & Me.QueryName & "."
-                task.Triggers.Add(New Microsoft.Win32.TaskScheduler.MonthlyTrigger)
-                task.Actions.Add(New Microsoft.Win32.TaskScheduler.ExecAction(Application.ExecutablePath, commandLine))
-                ' The task is registered disabled with a monthly trigger, to be edited in Task
-                ' Scheduler.
-                task.Settings.Enabled = False
-                taskService.RootFolder.RegisterTaskDefinition(taskName, task)
+                Using taskService As New Microsoft.Win32.TaskScheduler.TaskService
+                    Using task = taskService.NewTask()
+                        task.RegistrationInfo.Description = "Log Parser Lizard task created with default properties on " & DateTime.Now.ToString & ". Please change the name and Task Scheduler settings as needed. Query name: " & Me.QueryName & "."
+                        task.Triggers.Add(New Microsoft.Win32.TaskScheduler.MonthlyTrigger)
+                        task.Actions.Add(New Microsoft.Win32.TaskScheduler.ExecAction(Application.ExecutablePath, commandLine))
+                        ' The task is registered disabled with a monthly trigger, to be edited in Task
+                        ' Scheduler.
+                        task.Settings.Enabled = False
+                        taskService.RootFolder.RegisterTaskDefinition(taskName, task)
+                    End Using
+                End Using
 
                 GlobalAppProperties.MessageBoxes.ShowInfo("New task created: " & taskName & vbCrLf & vbCrLf & "IMPORTANT: This task is created in Windows Task Scheduler with the name """ & taskName & """. It is DISABLED by default. You should manually edit its properties and enable the task in Windows Task Scheduler.", "")
                 Process.Start("control", "schedtasks")
