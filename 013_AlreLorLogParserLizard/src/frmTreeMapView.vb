@@ -97,6 +97,7 @@ Public Class frmTreeMapView
     End Sub
     Private Sub PrintPreview()
         Dim view As New frmPrintPreview()
+        Me.Img = Me.GetImage()
         view.Text = "Preview - " & Me.Text
         view.DocumentViewer1.DocumentSource = Me.GetPrintSystem()
         view.WindowState = FormWindowState.Maximized
@@ -112,13 +113,14 @@ Public Class frmTreeMapView
     End Sub
     Private Function GetImage() As Bitmap
         Dim bt As New Bitmap(Me.TreeMapControl1.Width, Me.TreeMapControl1.Height)
-        Me.TreeMapControl1.DrawToBitmap(bt, Me.TreeMapControl1.Bounds)
+        Me.TreeMapControl1.DrawToBitmap(bt, New Rectangle(0, 0, Me.TreeMapControl1.Width, Me.TreeMapControl1.Height))
         Return bt
     End Function
     Private Function GetPrintSystem() As DevExpress.XtraPrinting.PrintingSystem
         Dim ps As DevExpress.XtraPrinting.PrintingSystem = New DevExpress.XtraPrinting.PrintingSystem()
         Dim link As DevExpress.XtraPrinting.Link = New DevExpress.XtraPrinting.Link()
         AddHandler link.CreateDetailArea, AddressOf Me.Link_CreateDetailArea
+        AddHandler ps.Disposed, Sub(s, a) link.Dispose()
         link.PrintingSystem = ps
         link.CreateDocument()
         Return ps
@@ -140,16 +142,21 @@ Public Class frmTreeMapView
             Return
         End If
         GlobalProperties.AppForms.StatusBarText = "Saving file..."
+        Dim previewImg As Bitmap = Me.Img
         Me.Img = Me.GetImage()
         ' The format follows the extension. ".pdf" in any case goes through the printing system;
         ' every other name is written by Bitmap.Save.
         If (fname.ToLower.EndsWith(".pdf")) Then
-            Dim ps = Me.GetPrintSystem()
+            Using ps = Me.GetPrintSystem()
 
-            ps.ExportToPdf(fname)
+                ps.ExportToPdf(fname)
+            End Using
         Else
             Me.Img.Save(fname)
         End If
+        Me.Img.Dispose()
+        ' An open preview may build its document again from its own bitmap.
+        Me.Img = previewImg
         HelpersUI.ReportFileSaved(fname)
     End Sub
 

@@ -61,7 +61,8 @@ namespace DevExpress.XtraPrinting
     {
         public Brick CreateBrick(string typeName) { return typeName == "TextBrick" ? new TextBrick() : new Brick(); }
         public void PrintDlg() { }
-        public void Dispose() { }
+        public event EventHandler Disposed;
+        public void Dispose() { Disposed?.Invoke(this, EventArgs.Empty); }
     }
 }
 
