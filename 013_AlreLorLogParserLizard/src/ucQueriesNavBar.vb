@@ -106,6 +106,8 @@ Public Class ucQueriesNavBar
             Dim doIt = GlobalAppProperties.MessageBoxes.ShowConfirm(_msg, "")
             If doIt Then
                 QueriesUIHelpers.MoveSelectedQueries(New Guid() {New Guid(e.Element.Tag.ToString())}, New Guid(e.TargetOwner.Tag.ToString()))
+            Else
+                e.Cancel = True
             End If
         End If
     End Sub
