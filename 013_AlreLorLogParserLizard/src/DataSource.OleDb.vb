@@ -113,8 +113,8 @@ Public Class OleDBDataSource
 
                         For Each row As DataRow In dataTable.Rows
                             Dim geo As Types.SqlGeography = TryCast(row(j), Types.SqlGeography)
-                            ' A null geography leaves both new cells as DBNull.
-                            If geo?.IsNull = False Then
+                            ' A null geography, or one that is not a point, leaves both new cells as DBNull.
+                            If geo?.IsNull = False AndAlso Not geo.Lat.IsNull Then
                                 row(lat) = geo.Lat.Value
                                 row(lon) = geo.Long.Value
                             End If
