@@ -197,7 +197,7 @@ Public Class SqlServerDataSource
 
                         For Each dr As DataRow In dt.Rows
 
-                            Dim gv As Microsoft.SqlServer.Types.SqlGeography = CType(dr(columnIndex), Microsoft.SqlServer.Types.SqlGeography)
+                            Dim gv As Microsoft.SqlServer.Types.SqlGeography = TryCast(dr(columnIndex), Microsoft.SqlServer.Types.SqlGeography)
 
                             ' A Nothing or SQL NULL geography, or one that is not a point, leaves both new cells as DBNull.
                             If gv?.IsNull = False AndAlso Not gv.Lat.IsNull Then
