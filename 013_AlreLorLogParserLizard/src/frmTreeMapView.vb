@@ -88,7 +88,9 @@ Public Class frmTreeMapView
             Case "ExportView"
                 Export()
             Case "CopyImageToClipboard"
-                Clipboard.SetImage(GetImage)
+                Using bmp As Bitmap = GetImage()
+                    Clipboard.SetImage(bmp)
+                End Using
             Case "PrintPreview"
                 PrintPreview()
             Case "Share"
