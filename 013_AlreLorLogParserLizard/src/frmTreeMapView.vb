@@ -111,7 +111,7 @@ Public Class frmTreeMapView
     ''' </summary>
     Private Property Img As Bitmap
     Private Sub Link_CreateDetailArea(ByVal sender As Object, ByVal e As DevExpress.XtraPrinting.CreateAreaEventArgs)
-        e.Graph.DrawImage(Img, Me.TreeMapControl1.Bounds)
+        e.Graph.DrawImage(Img, New Rectangle(0, 0, Me.TreeMapControl1.Width, Me.TreeMapControl1.Height))
     End Sub
     Private Function GetImage() As Bitmap
         Dim bt As New Bitmap(Me.TreeMapControl1.Width, Me.TreeMapControl1.Height)
