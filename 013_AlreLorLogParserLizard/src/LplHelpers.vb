@@ -337,7 +337,8 @@ Public Class LplHelpers
                         If Not prp.PropertyType.IsArray AndAlso Not prp.PropertyType.IsPrimitive AndAlso
                            Not prp.PropertyType.IsEnum _
                            AndAlso prp.PropertyType IsNot GetType(String) AndAlso prp.PropertyType IsNot GetType(DateTime) _
-                           AndAlso prp.PropertyType IsNot GetType(Date) Then
+                           AndAlso prp.PropertyType IsNot GetType(Date) AndAlso prp.PropertyType IsNot GetType(Decimal) _
+                           AndAlso prp.PropertyType IsNot GetType(Guid) Then
 
                             If prp.PropertyType.GetInterface(GetType(IEnumerable(Of )).FullName) IsNot Nothing Then
                                 Continue For
