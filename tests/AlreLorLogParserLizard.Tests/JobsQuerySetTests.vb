@@ -57,6 +57,23 @@ Public Class JobsQuerySetTests
     End Sub
 
     <Fact>
+    Public Sub SetWithEveryQueryDeletedKeepsItsGroups()
+        Dim setFile = Path.Combine(JobsSetup.Root(), "emptied.xml")
+        JobsSetup.NewQuerySet(setFile, "Only", "SELECT 1 AS N")
+        ' As the navigator's "Delete Selected Queries" does with every query selected.
+        Dim qs As New QueriesSet(setFile)
+        qs.LoadSet()
+        For Each id In qs.Queries.DataTable.Rows.Cast(Of DataRow)().Select(Function(r) CType(r("QueryGUID"), Guid)).ToList()
+            qs.GetQueryRef(id).MarkAsDeleted()
+        Next
+        qs.SaveAllChanges()
+        Dim saved As New QueriesSet(setFile)
+        saved.LoadSet()
+        Assert.Contains("Jobs", saved.Groups.DataTable.Rows.Cast(Of DataRow)().Select(Function(r) r("QueryGroupName").ToString()))
+        Assert.Equal(0, saved.Queries.RowCount)
+    End Sub
+
+    <Fact>
     Public Sub DataTableAndDataSetFilesOpenInDataView()
         Dim ds As New DataSet("Saved")
         ds.Tables.Add("Hits").Columns.Add("Page")
