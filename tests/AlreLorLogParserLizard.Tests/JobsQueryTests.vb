@@ -63,6 +63,17 @@ Public Class JobsQueryTests
         Assert.Equal({7, 8}, t.Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("N"))))
     End Sub
 
+    <Fact>
+    Public Sub InlineScriptInOneLineQueryRuns()
+        MyAppSettings.UseVbNetScript = True
+        Try
+            Dim t = RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT <% Output.Append(6 * 7) %> AS N").Tables.Cast(Of DataTable)().Last()
+            Assert.Equal(42L, CLng(t.Rows(0)("N")))
+        Finally
+            MyAppSettings.UseVbNetScript = False
+        End Try
+    End Sub
+
     Friend Shared Function ExportRun(name As String, Optional flags As RunQueryParameters.RunQueryParametersFlags = RunQueryParameters.RunQueryParametersFlags.SaveToCSV Or RunQueryParameters.RunQueryParametersFlags.SaveGridToXlsx) As String
         Dim outDir = Path.Combine(JobsSetup.Root(), name)
         Dim rp As New RunQueryParameters With {.OutputFolder = outDir, .OutputFileName = "sq", .Flags = flags}
