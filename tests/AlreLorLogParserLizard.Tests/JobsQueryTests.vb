@@ -131,6 +131,30 @@ Public Class JobsQueryTests
     End Sub
 
     <Fact>
+    Public Sub RunWithParametersDialogStaysOpenOnInvalidParameters()
+        Dim afterOk As DialogResult? = Nothing
+        Dim clicking = False
+        RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 5 AS N", withResults:=
+            Sub(w) JobsSetup.RunAnswering(Sub() JobsSetup.ClickItem(w, "Run With Parameters"),
+                                          Function(d)
+                                              ' The error message is answered; the dialog is closed once OK has been tried.
+                                              If TypeOf d IsNot frmRunQueryParameters Then Return DialogResult.Cancel
+                                              If clicking Then Return DialogResult.None
+                                              If afterOk.HasValue Then Return DialogResult.Cancel
+                                              clicking = True
+                                              ' Saving to a file with no output folder does not validate.
+                                              CType(JobsSetup.Field(d, "txtFolder"), Control).Text = ""
+                                              CType(JobsSetup.Field(d, "flagsCommandFlags"), ucFlags).Value = RunQueryParameters.RunQueryParametersFlags.SaveToCSV
+                                              CType(JobsSetup.Field(d, "btnOk"), Button).PerformClick()
+                                              afterOk = d.DialogResult
+                                              clicking = False
+                                              Return DialogResult.None
+                                          End Function))
+        Assert.Contains(JobsSetup.Dialogs, Function(t) t.Contains("Please set the output folder"))
+        Assert.Equal(DialogResult.None, afterOk)
+    End Sub
+
+    <Fact>
     Public Sub AfterTheTrialExportsRefuse()
         Dim cfg = AlreLor.CommonServiceProviders.Configuration
         Dim key = "DFR_" & GlobalAppProperties.AppContext.ApplicationVersionMajor
