@@ -159,11 +159,12 @@ Public Class frmQueryProperties
             If configFileOpen Is Nothing Then Exit Sub
 
             Dim cfgText As String = IO.File.ReadAllText(configFileOpen)
+            Dim selectedProperties As Object = If(Me.IsInputPageSelected, propgInputTypeProperties.SelectedObject, propgOutputTypeProperties.SelectedObject)
             If configFileOpen.ToLower.EndsWith(".lpliocfg") Then
-                LplHelpers.SetObject(propgInputTypeProperties.SelectedObject, cfgText)
+                LplHelpers.SetObject(selectedProperties, cfgText)
             Else
                 ' default
-                LplHelpers.SetObject(propgInputTypeProperties.SelectedObject, Cryptography.Symmetric.QuickDecrypt(cfgText))
+                LplHelpers.SetObject(selectedProperties, Cryptography.Symmetric.QuickDecrypt(cfgText))
             End If
 
             Dim queryParamStr As System.Text.StringBuilder = NewMethod()
@@ -174,7 +175,7 @@ Public Class frmQueryProperties
             queryParamStr.Append(" -i=").Append(inputTypeUsed.ToString())
             queryParamStr.Append(" -ConfigFile=").Append(Utilities.StringFromCSharp.ToEscapedCSharpLiteral(configFileOpen, True))
 
-            If GlobalAppProperties.MessageBoxes.ShowConfirm("Do you want to copy this configuration parameter to the clipboard so you can paste it into the query and always use the configuration file properties?" & vbCrLf & vbCrLf & queryParamStr.ToString(), "") Then
+            If Me.IsInputPageSelected AndAlso GlobalAppProperties.MessageBoxes.ShowConfirm("Do you want to copy this configuration parameter to the clipboard so you can paste it into the query and always use the configuration file properties?" & vbCrLf & vbCrLf & queryParamStr.ToString(), "") Then
                 WinForms.WinHelpers.ClipboardThreadSafe.SetText(queryParamStr.ToString())
             End If
         Catch ex As Exception
