@@ -118,7 +118,7 @@ Public Class frmQueryProperties
                 IO.File.WriteAllText(configFileSaveAs, Cryptography.Symmetric.QuickEncrypt(cfgText))
             End If
 
-            Dim queryParamStr As System.Text.StringBuilder = NewMethod()
+            Dim queryParamStr As System.Text.StringBuilder = NewQueryParamBuilder()
             queryParamStr.Append("-- QUERY PROPERTIES: ")
 
             ' The type comes from the properties object itself rather than from QueryInputType, so
@@ -147,7 +147,7 @@ Public Class frmQueryProperties
     ''' <summary>
     ''' Each call returns a new empty builder, so the save and load handlers never share text.
     ''' </summary>
-    Private Shared Function NewMethod() As System.Text.StringBuilder
+    Private Shared Function NewQueryParamBuilder() As System.Text.StringBuilder
         Dim queryParamStr As New System.Text.StringBuilder()
         Return queryParamStr
     End Function
@@ -167,7 +167,7 @@ Public Class frmQueryProperties
                 LplHelpers.SetObject(selectedProperties, Cryptography.Symmetric.QuickDecrypt(cfgText))
             End If
 
-            Dim queryParamStr As System.Text.StringBuilder = NewMethod()
+            Dim queryParamStr As System.Text.StringBuilder = NewQueryParamBuilder()
             queryParamStr.Append("-- QUERY PROPERTIES: ")
 
             Dim inputTypeUsed As DataFactory.InputTypes = DataFactory.GetInputFormatType(propgInputTypeProperties.SelectedObject)
