@@ -49,9 +49,9 @@ Partial Public Class DashboardViewerEx
     Public Shadows ReadOnly Property Dashboard As DevExpress.DashboardCommon.Dashboard
         Get
             If MyBase.Dashboard Is Nothing Then
-                Dim tempVar As New DevExpress.DashboardCommon.Dashboard()
-                tempVar.Title.Visible = False
-                MyBase.Dashboard = tempVar
+                Dim newDashboard As New DevExpress.DashboardCommon.Dashboard()
+                newDashboard.Title.Visible = False
+                MyBase.Dashboard = newDashboard
             End If
 
             If MyAppSettings.IsTrialExpiredProSilent() Then
