@@ -374,11 +374,11 @@ Partial Public Class frmLogReportCommand
                     .AddNew()
                     .CopyRowValues(Query)
                     ' The saved file carries no query GUID and no input format.
-                    .sfld_QueryGUID = "" 'To avoid the issue #343
+                    .sfld_QueryGUID = ""
                     .sfld_Query = txtCommand.Text
                     .MetaData.AdvancedProperties.LastModificationTime = DateTime.Now
                     .MetaData.AdvancedProperties.LastModificationBy = Environment.UserName
-                    .sfld_InputFormat = "" 'Remove Input Format to avoid future #343
+                    .sfld_InputFormat = ""
                     .SaveMetaData()
 
                     .fld_Flags = 0
