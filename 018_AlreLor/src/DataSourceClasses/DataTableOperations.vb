@@ -483,8 +483,8 @@ Public Class DataTableOperations
         While (T1.Rows.Count > 0)
             Dim pcn As String = ParentColumn & "_Second"
             Dim cn As Integer = 2
-            While T1.Columns.Item(pcn) IsNot Nothing
-                pcn = T1.Columns(iCount).ColumnName & "_Second" & cn
+            While Result.Columns.Item(pcn) IsNot Nothing
+                pcn = ParentColumn & "_Second" & cn
                 cn += 1
             End While
 
@@ -499,6 +499,7 @@ Public Class DataTableOperations
             Else
                 T1 = Project(T1, ChildColumn, ParentColumn)
             End If
+            T1.Columns(ChildColumn).SetOrdinal(Result.Columns(ChildColumn).Ordinal)
             T1.TableName = "temp"
             ' Keeping only pairs not yet in Result is what lets the loop stop on cyclic data.
             T1 = Difference(T1, Result)
@@ -541,8 +542,16 @@ Public Class DataTableOperations
     ''' <param name="WhereClause">Expression that determines rows to be returned</param>
     ''' <returns>Resulting <see cref="DataTable"/></returns>
     Public Shared Function Restrict(Table As DataTable, WhereClause As String) As DataTable
-        ' A clause that matches no rows passes an empty array to RowsToTable.
-        Return RowsToTable(Table.Select(WhereClause))
+        ' A clause that matches no rows gives an empty table with the same columns.
+        Dim Rows() As DataRow = Table.Select(WhereClause)
+        If Rows.Length = 0 Then
+            Dim Empty As New DataTable("Converted")
+            For Each Column As DataColumn In Table.Columns
+                Empty.Columns.Add(New DataColumn(Column.ColumnName, Column.DataType))
+            Next
+            Return Empty
+        End If
+        Return RowsToTable(Rows)
     End Function
 
 End Class
