@@ -74,7 +74,7 @@ Namespace DataSourceClasses
                     QueryProperies = New CommandLineArguments(LplProps)
                 End If
                 If Not String.IsNullOrWhiteSpace(BatchProps) Then
-                    QueryProperies = New CommandLineArguments(BatchProps)
+                    BatchProperies = New CommandLineArguments(BatchProps)
                 End If
             End Sub
 
@@ -139,10 +139,10 @@ Namespace DataSourceClasses
                     cSplit = [Enum].Parse(GetType(QuerySplittersEnum), mcol(0).Groups("splitter").Value?.ToString.ToUpper())
                     Dim restOfLine As String = mcol(0)?.Groups("restofline")?.Value
                     If Not String.IsNullOrWhiteSpace(restOfLine) AndAlso cSplit = QuerySplittersEnum.GO AndAlso
-                        Array.IndexOf(spliters, restOfLine.Trim.ToUpper) >= 0 Then
-                        cSplit = [Enum].Parse(GetType(QuerySplittersEnum), restOfLine)
+                        Array.IndexOf(spliters, restOfLine.Substring(CommentString.Length).Trim.ToUpper) >= 0 Then
+                        cSplit = [Enum].Parse(GetType(QuerySplittersEnum), restOfLine.Substring(CommentString.Length).Trim.ToUpper)
                     Else
-                        sb.Append(restOfLine)
+                        If Not String.IsNullOrEmpty(restOfLine) Then sb.AppendLine(restOfLine)
                     End If
                 Else
                     Dim tbl = r2.Matches(line)
