@@ -84,25 +84,27 @@ Namespace DataSourceClasses
             Output.Length = 0
 
             Dim sqlCon = m_DbConnections.GetOrAdd(m_connectionid.ToString & "_" & DbConnectionString)
-            Dim sccmd As SQLiteCommand = sqlCon.CreateCommand
-            sccmd.CommandText = Command
-            sccmd.CommandTimeout = Me.CommandTimeout
+            Using sccmd As SQLiteCommand = sqlCon.CreateCommand
+                sccmd.CommandText = Command
+                sccmd.CommandTimeout = Me.CommandTimeout
 
-            Try
-                ' Opened only when closed. The connection is never closed here and stays cached
-                ' for later calls.
-                If sqlCon.State = ConnectionState.Closed Then sqlCon.Open()
-            Catch ex As SQLiteException
-                Throw
-            End Try
+                Try
+                    ' Opened only when closed. The connection is never closed here and stays cached
+                    ' for later calls.
+                    If sqlCon.State = ConnectionState.Closed Then sqlCon.Open()
+                Catch ex As SQLiteException
+                    Throw
+                End Try
 
-            Dim sccomm As New SQLiteDataAdapter(sccmd)
-            ' Filled rows are accepted, so every row comes back Unchanged.
-            sccomm.FillLoadOption = LoadOption.Upsert
-            sccomm.AcceptChangesDuringFill = True
-            Dim scds As New DataSet
-            sccomm.Fill(scds)
-            Return scds
+                Using sccomm As New SQLiteDataAdapter(sccmd)
+                    ' Filled rows are accepted, so every row comes back Unchanged.
+                    sccomm.FillLoadOption = LoadOption.Upsert
+                    sccomm.AcceptChangesDuringFill = True
+                    Dim scds As New DataSet
+                    sccomm.Fill(scds)
+                    Return scds
+                End Using
+            End Using
 
         End Function
 
