@@ -44,11 +44,12 @@ Public Class SqlServerDataSource
                          "State: " & e.Errors(i).State.ToString() & vbLf &
                          "Class: " & e.Errors(i).Class.ToString() & vbLf &
                          "Server: " & e.Errors(i).Server
-                     ' A message reaches the user dialog only when its number is 17 or above and
-                     ' not in SuppressMessages. Every other message is logged at debug level.
-                     If e.Errors(i).Number < 17 OrElse e.Errors(i).Number.IsIn(SuppressMessages) Then
+                     ' A message reaches the user dialog only when its severity class is above 10 (an
+                     ' error, not an informational message) and its number is not in SuppressMessages.
+                     ' Every other message is logged at debug level.
+                     If e.Errors(i).Number.IsIn(SuppressMessages) Then
                          CommonServiceProviders.Logger.Debug($"SQL Server message from '{e.Errors(i).Server}': {e.Errors(i).Message}")
-                     ElseIf e.Errors(i).Number < 17 Then
+                     ElseIf e.Errors(i).Class <= 10 Then
                          CommonServiceProviders.Logger.Debug(errorMsg)
                      Else
                          CommonServiceProviders.MessageBox.ShowError(errorMsg)
@@ -169,7 +170,7 @@ Public Class SqlServerDataSource
                             Dim geography As SqlGeography = r(intColIndex)
                             ' Rows whose value is Nothing or SqlGeography.Null keep DBNull in the
                             ' new columns.
-                            If geography?.IsNull = False Then
+                            If geography?.IsNull = False AndAlso Not geography.Lat.IsNull AndAlso Not geography.Long.IsNull Then
                                 r(NewLatColName) = geography.Lat.Value
                                 r(NewLongColName) = geography.Long.Value
                             End If
@@ -192,7 +193,7 @@ Public Class SqlServerDataSource
                         Dim NewLongColName As String = colName + ".STY"
                         For Each r As DataRow In dataTable.Rows
                             Dim SqlGeometry As SqlGeometry = CType(r(intColIndex), SqlGeometry)
-                            If SqlGeometry?.IsNull = False Then
+                            If SqlGeometry?.IsNull = False AndAlso Not SqlGeometry.STX.IsNull AndAlso Not SqlGeometry.STY.IsNull Then
                                 r(NewLatColName) = SqlGeometry.STX.Value
                                 r(NewLongColName) = SqlGeometry.STY.Value
                             End If
