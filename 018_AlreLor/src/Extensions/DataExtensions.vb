@@ -69,11 +69,11 @@ Public Module DataExtensions
             dr.BeginEdit()
             For Each prop As System.Reflection.PropertyInfo In pArray2
                 Try
-                    ' Items of another type fail here silently, and their cells keep their
+                    ' Items of another type fail here and are logged, and their cells keep their
                     ' defaults.
                     dr.Item(prop.Name) = prop.GetValue(rec, Nothing)
                 Catch ex As Exception
-
+                    CommonServiceProviders.Logger.Warning("Error while converting IEnumerable to DataTable. Can't get value for property " & prop.Name & ": " & ex.Message)
                 End Try
             Next
             dr.EndEdit()
