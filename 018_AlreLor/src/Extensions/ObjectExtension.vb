@@ -1,3 +1,4 @@
+Imports System.ComponentModel
 Imports System.IO
 Imports System.Reflection
 Imports System.Runtime.CompilerServices
@@ -83,6 +84,13 @@ Public Module ObjectExtension
 
         Dim fi = GetEventField(obj.[GetType](), eventName)
         If fi Is Nothing Then Return
+        If fi.IsStatic Then
+            ' A static field holds the key of the event in the component's handler list.
+            Dim events = GetHiddenProperty(Of EventHandlerList)(obj, "Events")
+            If events Is Nothing Then Return
+            events(fi.GetValue(Nothing)) = Nothing
+            Return
+        End If
         ' Setting the backing delegate field to Nothing detaches every handler at once.
         fi.SetValue(obj, Nothing)
     End Sub
