@@ -134,6 +134,7 @@ Public Class Helpers
 		Dim stream As Stream = Nothing
 
 		Dim asm = Assembly.GetEntryAssembly()
+		If asm Is Nothing Then Throw New MissingManifestResourceException($"Can't find embedded resource, no entry assembly: {EmbededResourcefileName}")
 		Dim rname = GetEmbadedResourceFullName(asm, EmbededResourcefileName)
 
 		If String.IsNullOrEmpty(rname) Then Throw New MissingManifestResourceException($"Can't find embedded resource in entry assembly {asm.FullName}: {EmbededResourcefileName}")
