@@ -5,10 +5,8 @@ Public Class ServiceProviders
 
     Private Providers As New ConcurrentDictionary(Of Type, List(Of Object))
     Dim lock_SetProvider As New Object
-    Dim lock_AddProviderWithoutDefault As New Object
     Dim lock_AddProviderWithDefault As New Object
     Dim lock_GetOrCreateDefault As New Object
-    Dim lock_GetProvidersList As New Object
 
     ''' <summary>
     ''' Sets or Replaces a provider
@@ -29,7 +27,7 @@ Public Class ServiceProviders
     End Sub
 
     Public Sub AddProvider(Of Tprovider)(providerObject As Tprovider, Optional bCheckIfExists As Boolean = True)
-        SyncLock lock_AddProviderWithoutDefault
+        SyncLock lock_SetProvider
             If (bCheckIfExists) Then
                 If (Providers.ContainsKey(GetType(Tprovider))) Then
                     Throw New ArgumentException("There is already a service provider of type " + GetType(Tprovider).Name)
@@ -76,21 +74,21 @@ Public Class ServiceProviders
     Public Function GetOrCreateDefault(Of Tprovider, TdefaultProviderType As New)() As Tprovider
         SyncLock lock_GetOrCreateDefault
             If Not Providers.ContainsKey(GetType(Tprovider)) Then
-                AddProvider(Of TdefaultProviderType)()
+                AddProvider(Of Tprovider)(DirectCast(CObj(New TdefaultProviderType()), Tprovider))
             End If
         End SyncLock
         Return GetProvider(Of Tprovider)()
     End Function
 
     Public Function GetProvidersList(Of Tprovider)() As IList(Of Tprovider)
-        SyncLock lock_GetProvidersList
+        SyncLock lock_SetProvider
             Dim oProviderList As List(Of Object)
             If Not Providers.TryGetValue(GetType(Tprovider), oProviderList) Then
                 oProviderList = New List(Of Object)
                 Providers.TryAdd(GetType(Tprovider), oProviderList)
             End If
 
-            Return oProviderList
+            Return oProviderList.Cast(Of Tprovider)().ToList()
         End SyncLock
     End Function
 End Class
