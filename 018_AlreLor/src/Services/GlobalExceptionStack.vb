@@ -27,28 +27,36 @@ Public Class GlobalExcStackReportingException
 
     Public Sub New()
         If (GlobalExceptionStackService IsNot Nothing) Then
-            GlobalExceptionStackService.Exceptions.Push(Me)
+            SyncLock GlobalExceptionStackService.Exceptions
+                GlobalExceptionStackService.Exceptions.Push(Me)
+            End SyncLock
         End If
     End Sub
 
     Public Sub New(message As String)
         MyBase.New(message)
         If (GlobalExceptionStackService IsNot Nothing) Then
-            GlobalExceptionStackService.Exceptions.Push(Me)
+            SyncLock GlobalExceptionStackService.Exceptions
+                GlobalExceptionStackService.Exceptions.Push(Me)
+            End SyncLock
         End If
     End Sub
 
     Public Sub New(innerException As Exception)
         MyBase.New(innerException.Message, innerException)
         If (GlobalExceptionStackService IsNot Nothing) Then
-            GlobalExceptionStackService.Exceptions.Push(innerException)
+            SyncLock GlobalExceptionStackService.Exceptions
+                GlobalExceptionStackService.Exceptions.Push(innerException)
+            End SyncLock
         End If
     End Sub
 
     Public Sub New(message As String, innerException As Exception)
         MyBase.New(message, innerException)
         If (GlobalExceptionStackService IsNot Nothing) Then
-            GlobalExceptionStackService.Exceptions.Push(innerException)
+            SyncLock GlobalExceptionStackService.Exceptions
+                GlobalExceptionStackService.Exceptions.Push(innerException)
+            End SyncLock
         End If
     End Sub
 End Class
