@@ -9,9 +9,9 @@ Public MustInherit Class LoggerBase : Implements ILogger
     Public MustOverride Sub Write(type As ILogger.MessageType, Message As String, Optional Exception As Exception = Nothing) Implements ILogger.Write
     Public Overridable Sub Write(Message As String, Optional Exception As Exception = Nothing) Implements ILogger.Write
         If (Exception Is Nothing) Then
-            Write(ILogger.MessageType.Error, Message, Exception)
-        Else
             Write(ILogger.MessageType.Info, Message, Exception)
+        Else
+            Write(ILogger.MessageType.Error, Message, Exception)
         End If
     End Sub
 
@@ -81,6 +81,7 @@ Public Class ThreadSafeLogger : Inherits LoggerBase : Implements IDisposable
     Public Property Logger As ILogger = Nothing
     Private m_Cancel As Boolean = False
     Private m_Writting As Boolean = False
+    Private m_Worker As Task = Nothing
     Public Sub New(logger As ILogger)
         Me.Logger = logger
         RunWorker()
@@ -88,7 +89,7 @@ Public Class ThreadSafeLogger : Inherits LoggerBase : Implements IDisposable
 
     Private Sub RunWorker()
         m_Messages = New ConcurrentQueue(Of LogMessage)
-        Task.Run(Sub()
+        m_Worker = Task.Run(Sub()
                      Do Until m_Cancel = True
                          Dim msg As LogMessage
                          While m_Messages.TryDequeue(msg)
@@ -138,6 +139,9 @@ Public Class ThreadSafeLogger : Inherits LoggerBase : Implements IDisposable
             End If
 
             m_Cancel = True
+            If (m_Worker IsNot Nothing) Then
+                m_Worker.Wait()
+            End If
 
             Dim msg As LogMessage
             While m_Messages.TryDequeue(msg)
