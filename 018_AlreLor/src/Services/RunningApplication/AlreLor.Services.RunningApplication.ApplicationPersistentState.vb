@@ -47,6 +47,7 @@ Public Class SimpleApplicationPersistentState
             '2. Encrypt it:
             stateObjectsBytes = Cryptography.Symmetric.QuickEncrypt(stateObjectsBytes)
             '3. Save it: 
+            System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(AppStatePath))
             System.IO.File.WriteAllText(AppStatePath, stateObjectsBytes)
         Catch ex As Exception
             If Debugger.IsAttached Then
