@@ -137,7 +137,7 @@ Public Class MarketingHelpersServiceBase
 
             Case IMarketingHelperService.MarketingHelperType.ShareOnLinkedIn
                 ret = "https://www.linkedin.com/shareArticle?mini=true&url=" + Uri.EscapeUriString(GetUrl(IMarketingHelperService.MarketingHelperType.ProductURL) + $"/?{src_param}=shr_lin") + "&title=" + Uri.EscapeUriString("Take a look at this awesome " + CommonServiceProviders.AppContext.ApplicationName) +
-                    "&summary=" + Uri.EscapeUriString(GetText(IMarketingHelperService.MarketingHelperType.ShareOnLinkedIn) + " #logparser #dashboard #report #SQL #data #dataanalysis #devops #logmanagement " + GetUrl(IMarketingHelperService.MarketingHelperType.ProductURL) + $"?{src_param}=shr_lin")
+                    "&summary=" + Uri.EscapeUriString(GetText(IMarketingHelperService.MarketingHelperType.ShareOnLinkedIn) + " #logparser #dashboard #report #SQL #data #dataanalysis #devops #logmanagement " + GetUrl(IMarketingHelperService.MarketingHelperType.ProductURL) + $"?{src_param}=shr_lin").Replace("#", "%23")
             Case IMarketingHelperService.MarketingHelperType.LikeOurFacebookPage
                 Return "https://www.facebook.com/pages/ExampleVendor/100000000000000"
             Case IMarketingHelperService.MarketingHelperType.AlreLorWebSite
