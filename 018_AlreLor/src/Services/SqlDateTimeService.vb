@@ -13,9 +13,9 @@ Public Class SqlDateTimeService
     Public Function GetTime() As Date Implements IDateTimeService.GetTime
         If (m_cmd Is Nothing) Then
             Dim conn As New SqlConnection(ConnectionString)
+            conn.Open()
             m_cmd = conn.CreateCommand()
             m_cmd.CommandText = "select getdate()"
-            conn.Open()
         End If
         Return m_cmd.ExecuteScalar()
     End Function
