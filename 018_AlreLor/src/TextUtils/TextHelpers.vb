@@ -12,14 +12,16 @@ Public Class TextHelpers
 
     Public Shared Function MaskSensitiveInformation(ByVal input As String, Optional MaskText As String = "**** THE LINE IS REMOVED. MAY CONTAIN SENSITIVE INFORMATION ****") As String
         '' Mask passwords
-        input = Regex.Replace(input, "^.*pwd\s*=.?;.*$", MaskText, RegexOptions.Multiline Or RegexOptions.IgnoreCase)
-        input = Regex.Replace(input, "^.*[^\w]password[^\w].*$", MaskText, RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+        input = Regex.Replace(input, "^.*pwd\s*=.*?;.*$", MaskText, RegexOptions.Multiline Or RegexOptions.IgnoreCase)
+        input = Regex.Replace(input, "^.*(?<!\w)password(?!\w).*$", MaskText, RegexOptions.Multiline Or RegexOptions.IgnoreCase)
         ' RegEx for password in URL
         input = Regex.Replace(input, "(?<g1>\w+:\/\/)\S+?@(?<g2>\S+)", "$1$2")
         input = Regex.Replace(input, "^.*((file|gopher|news|nntp|telnet|http|ftp|https|ftps|sftp|s3)://)+[^:]*:([^@]*)@.*?$", MaskText, RegexOptions.Multiline Or RegexOptions.IgnoreCase)
 
         Return input
     End Function
+
+    <ThreadStatic> Private Shared s_importChain As HashSet(Of String)
 
     Public Shared Function ProcessImportText(input As String, comment As String) As String
         Dim linput() As String = input.Split(vbCrLf)
@@ -52,9 +54,15 @@ Public Class TextHelpers
                     End Try
 
 
-                    Dim TextContent As String = InputOutput.StreamFactory.ReadAllText(sFilePath)
-                    TextContent = ProcessImportText(TextContent, comment)
-                    sb.AppendLine(TextContent)
+                    If s_importChain Is Nothing Then s_importChain = New HashSet(Of String)(StringComparer.Ordinal)
+                    If Not s_importChain.Add(sFilePath) Then Throw New ApplicationException("Recursive import detected")
+                    Try
+                        Dim TextContent As String = InputOutput.StreamFactory.ReadAllText(sFilePath)
+                        TextContent = ProcessImportText(TextContent, comment)
+                        sb.AppendLine(TextContent)
+                    Finally
+                        s_importChain.Remove(sFilePath)
+                    End Try
                 Catch ex As Exception
                     sb.AppendLine(String.Format("{0} ERROR: importing external content '{1}'. Error: {2}", comment, sFileName, ex.Message.Replace(vbCrLf, ";")))
                 End Try
