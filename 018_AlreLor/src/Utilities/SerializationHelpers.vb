@@ -83,7 +83,7 @@ Public Class SerializationHelpers
             format.NumberDecimalSeparator = "."
             Dim first As Boolean = True
             For Each prp As PropertyInfo In obj.GetType().GetProperties()
-                If prp.GetGetMethod().GetParameters().Length <> 0 Then Continue For
+                If prp.GetGetMethod() Is Nothing OrElse prp.GetGetMethod().GetParameters().Length <> 0 Then Continue For
                 Try
                     If prp.Name = "FormatType" Then Continue For
                     If prp.Name = "LpDirection" Then Continue For
@@ -103,7 +103,7 @@ Public Class SerializationHelpers
 
                     Dim ov As Object = prp.GetValue(obj, Nothing)
                     If ov Is Nothing Then Continue For
-                    If prp.PropertyType.IsArray OrElse prp.PropertyType.IsPrimitive OrElse prp.PropertyType.IsEnum OrElse prp.PropertyType Is GetType(String) OrElse prp.PropertyType Is GetType(DateTime) OrElse prp.PropertyType Is GetType(DateTime) Then
+                    If prp.PropertyType.IsArray OrElse prp.PropertyType.IsPrimitive OrElse prp.PropertyType.IsEnum OrElse prp.PropertyType Is GetType(String) OrElse prp.PropertyType Is GetType(DateTime) OrElse prp.PropertyType Is GetType(Decimal) OrElse prp.PropertyType Is GetType(Guid) Then
                     Else
                         ' lets check if this property is a class
                         ' first we want to see if it implements a enumerable interface... If so skip it
@@ -173,13 +173,13 @@ Public Class SerializationHelpers
 
                     value = StringFromCSharp.ToEscapedCSharpLiteral(value, False)
                     value = value.Replace("\""", """""")
-                    If value.IndexOf(" ") > 0 Then
+                    If value.IndexOf(" ") >= 0 Then
                         sbRes.Append("""")
                         sbRes.Append(value)
                         sbRes.Append("""")
-                    ElseIf value.ToUpper() = "TRUE" Then
+                    ElseIf prp.PropertyType Is GetType(Boolean) AndAlso value.ToUpper() = "TRUE" Then
                         sbRes.Append("ON")
-                    ElseIf value.ToUpper() = "FALSE" Then
+                    ElseIf prp.PropertyType Is GetType(Boolean) AndAlso value.ToUpper() = "FALSE" Then
                         sbRes.Append("OFF")
                     Else
                         sbRes.Append(value)
@@ -207,7 +207,7 @@ Public Class SerializationHelpers
                 End If
 
 
-                If prp.PropertyType.IsPrimitive OrElse prp.PropertyType.IsEnum OrElse prp.PropertyType Is GetType(String) OrElse prp.PropertyType Is GetType(DateTime) OrElse prp.PropertyType Is GetType(DateTime) Then
+                If prp.PropertyType.IsPrimitive OrElse prp.PropertyType.IsEnum OrElse prp.PropertyType Is GetType(String) OrElse prp.PropertyType Is GetType(DateTime) OrElse prp.PropertyType Is GetType(Decimal) OrElse prp.PropertyType Is GetType(Guid) Then
                 Else
                     If prp.PropertyType.GetInterface(GetType(System.Collections.Generic.IEnumerable(Of )).FullName) IsNot Nothing Then
                         Continue For
