@@ -28,7 +28,7 @@ Public Class VBEvalProvider
                     If Not domainAssembly.IsDynamic Then
                         Dim location As String = ""
                         If domainAssembly.GlobalAssemblyCache Then
-                            location = domainAssembly.GetName().Name
+                            location = domainAssembly.GetName().Name & ".dll"
                         Else
                             location = domainAssembly.Location
                         End If
@@ -181,6 +181,10 @@ Public Class VBEvalProvider
             ' This name must match the wrapper's namespace and class. In full-code mode the
             ' supplied code has to declare it, or CreateInstance returns Nothing.
             evaluator = compiledAssembly.CreateInstance("AlreLor.ScriptingServices.EvalRunTime")
+            If evaluator Is Nothing Then
+                Me.m_oCompilerErrors.Add(New CompilerError("", 0, 0, "", "Type 'AlreLor.ScriptingServices.EvalRunTime' was not found in the compiled code."))
+                Return Nothing
+            End If
             Dim evaluatorType As Type = evaluator.GetType()
             Dim mi As MethodInfo = evaluatorType.GetMethod("EvaluateIt")
 
