@@ -22,6 +22,13 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub SplitQueryReadsCommentAfterSeparator()
+        Dim parts = QueryHelpers.SplitQuery("select 1" & vbCrLf & "GO -- UNION" & vbCrLf & "select 2" & vbCrLf & "GO -- note" & vbCrLf & "select 3")
+        Assert.Equal(QuerySplittersEnum.UNION, parts(1).OperationType)
+        Assert.Equal("-- note" & Environment.NewLine & "select 3", parts(2).Query)
+    End Sub
+
+    <Fact>
     Public Sub IntersectKeepsRowsInBothTables()
         Dim t1 As New DataTable("a"), t2 As New DataTable("b")
         t1.Columns.Add("x", GetType(Integer)) : t2.Columns.Add("x", GetType(Integer))
