@@ -17,8 +17,10 @@ Public Class ServicesTests
         Dim logger As New MultiLogger()
         logger.AddLogger(New Log4NetLogger())
         logger.Warning("disk almost full")
+        logger.Write("query done")
         appender.Close()
         Assert.Contains("WARN disk almost full", File.ReadAllText(logFile))
+        Assert.Contains("INFO query done", File.ReadAllText(logFile))
     End Sub
 
     <Fact>
@@ -31,8 +33,15 @@ Public Class ServicesTests
 
     <Fact>
     Public Sub MaskSensitiveInformationRemovesPasswordLines()
-        Dim masked = TextHelpers.MaskSensitiveInformation("open db" & vbLf & "Server=x; password=secret;" & vbLf & "done", "***")
-        Assert.Equal("open db" & vbLf & "***" & vbLf & "done", masked)
+        Dim masked = TextHelpers.MaskSensitiveInformation("open db" & vbLf & "Server=x; password=secret;" & vbLf & "Data Source=x;Pwd=secret;" & vbLf & "password=secret" & vbLf & "done", "***")
+        Assert.Equal("open db" & vbLf & "***" & vbLf & "***" & vbLf & "***" & vbLf & "done", masked)
+    End Sub
+
+    <Fact>
+    Public Sub ImportOfItselfEndsWithErrorLine()
+        Dim sqlFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sql")
+        File.WriteAllText(sqlFile, "select 1" & vbCrLf & "-- INCLUDE FILE: " & sqlFile)
+        Assert.Contains("-- ERROR: importing external content", TextHelpers.ProcessImportText(File.ReadAllText(sqlFile), "--"))
     End Sub
 
     <Fact>
