@@ -15,6 +15,11 @@ Public Class Sample
     Public Property Scratch As String
 End Class
 
+Public Class Priced
+    Public Property Price As Decimal
+    Public Property Word As String
+End Class
+
 Public Class UtilitiesTests
     Public Sub New()
         EnsureServices()
@@ -39,6 +44,15 @@ Public Class UtilitiesTests
         Assert.Equal("two words", CType(obj, Sample).Name)
         Assert.Equal(5, CType(obj, Sample).Count)
         Assert.True(CType(obj, Sample).Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub CommandLineFromObjectIsReadBack()
+        Dim cmd = SerializationHelpers.GetCommandLineParametersFromObject(New Priced With {.Price = 2.5D, .Word = "true"})
+        Dim obj As Object = New Priced()
+        SerializationHelpers.SetObjectFromCmdLineString(obj, cmd)
+        Assert.Equal(2.5D, CType(obj, Priced).Price)
+        Assert.Equal("true", CType(obj, Priced).Word)
     End Sub
 
     <Fact>
