@@ -4,7 +4,7 @@ Public Class ServiceProviders
     Public Shared Property Instance As ServiceProviders = New ServiceProviders
 
     Private Providers As New ConcurrentDictionary(Of Type, List(Of Object))
-    Dim lock_SetProvider As New Object
+    Dim lock_Providers As New Object
     Dim lock_AddProviderWithDefault As New Object
     Dim lock_GetOrCreateDefault As New Object
 
@@ -14,7 +14,7 @@ Public Class ServiceProviders
     ''' <typeparam name="Tprovider"></typeparam>
     ''' <param name="providerObject">Instance of the object to be initiated</param>
     Public Sub SetProvider(Of Tprovider)(providerObject As Tprovider)
-        SyncLock lock_SetProvider
+        SyncLock lock_Providers
             Dim oProviderList As List(Of Object)
             If Not Providers.TryGetValue(GetType(Tprovider), oProviderList) Then
                 oProviderList = New List(Of Object)
@@ -27,7 +27,7 @@ Public Class ServiceProviders
     End Sub
 
     Public Sub AddProvider(Of Tprovider)(providerObject As Tprovider, Optional bCheckIfExists As Boolean = True)
-        SyncLock lock_SetProvider
+        SyncLock lock_Providers
             If (bCheckIfExists) Then
                 If (Providers.ContainsKey(GetType(Tprovider))) Then
                     Throw New ArgumentException("There is already a service provider of type " + GetType(Tprovider).Name)
@@ -81,7 +81,7 @@ Public Class ServiceProviders
     End Function
 
     Public Function GetProvidersList(Of Tprovider)() As IList(Of Tprovider)
-        SyncLock lock_SetProvider
+        SyncLock lock_Providers
             Dim oProviderList As List(Of Object)
             If Not Providers.TryGetValue(GetType(Tprovider), oProviderList) Then
                 oProviderList = New List(Of Object)
