@@ -189,13 +189,13 @@ Public Class SqlServerDataSource
                     Next
                     For Each intColIndex As Integer In intGeometryColIndexes
                         Dim colName As String = dataTable.Columns(intColIndex).ColumnName
-                        Dim NewLatColName As String = colName + ".STX"
-                        Dim NewLongColName As String = colName + ".STY"
+                        Dim NewXColName As String = colName + ".STX"
+                        Dim NewYColName As String = colName + ".STY"
                         For Each r As DataRow In dataTable.Rows
                             Dim SqlGeometry As SqlGeometry = CType(r(intColIndex), SqlGeometry)
                             If SqlGeometry?.IsNull = False AndAlso Not SqlGeometry.STX.IsNull AndAlso Not SqlGeometry.STY.IsNull Then
-                                r(NewLatColName) = SqlGeometry.STX.Value
-                                r(NewLongColName) = SqlGeometry.STY.Value
+                                r(NewXColName) = SqlGeometry.STX.Value
+                                r(NewYColName) = SqlGeometry.STY.Value
                             End If
                         Next
                     Next
