@@ -227,7 +227,6 @@ Namespace DataSourceClasses
                                 right.Add(dataColumn2)
                             End If
                         Next
-                        Dim cols = GetSameColumnNames(t1, t2)
                         Return DataTableOperations.Join(t1, t2, left.ToArray, right.ToArray)
                     Case QuerySplittersEnum.RELATION_ON_FIRST_COLUMN
                         ' Needs t1 inside a DataSet that can hold a relation to t2. No constraints
