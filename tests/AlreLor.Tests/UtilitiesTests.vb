@@ -64,6 +64,16 @@ Public Class UtilitiesTests
     End Sub
 
     <Fact>
+    Public Sub VBEvalProviderReferencesLoadedGacAssemblies()
+        ' System.Numerics comes from the GAC and is loaded once a type of it is used.
+        Assert.NotNull(GetType(Numerics.BigInteger).Assembly)
+        Dim eval As New VBEvalProvider()
+        Dim result = eval.Eval("Return New System.Numerics.BigInteger(6 * 7).ToString()", New Object() {""})
+        Assert.Empty(eval.CompilerErrors)
+        Assert.Equal("42", result)
+    End Sub
+
+    <Fact>
     Public Sub VBEvalProviderReportsCompileErrors()
         Dim eval As New VBEvalProvider()
         Assert.Null(eval.Eval("Return NoSuchThing(", New Object() {""}))
