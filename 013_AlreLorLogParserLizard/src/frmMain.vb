@@ -474,12 +474,12 @@ Public Class MarketingHelperService
 		If urlType = IMarketingHelperService.MarketingHelperType.AppUrl Then
 			Return "https://vendor.example/product.aspx"
 		ElseIf urlType = IMarketingHelperService.MarketingHelperType.SocialNetwork_Twitter Then
-			Return "https://twitter.com/intent/tweet?text=" & System.Uri.EscapeUriString(GetRandomTweet())
+			Return "https://twitter.com/intent/tweet?text=" & System.Uri.EscapeUriString(GetRandomTweet()).Replace("#", "%23")
 		ElseIf urlType = IMarketingHelperService.MarketingHelperType.SocialNetwork_LinkedIn Then
 			' The shared link is the application URL from the AppUrl branch, with a random tweet
 			' as the summary.
 			Return "https://www.linkedin.com/shareArticle?mini=true&url=" & System.Uri.EscapeUriString(GetUrl(IMarketingHelperService.MarketingHelperType.AppUrl)) _
-					& "&title=" & System.Uri.EscapeUriString(AppContext.ApplicationName) & "&summary=" & System.Uri.EscapeUriString(GetRandomTweet())
+					& "&title=" & System.Uri.EscapeUriString(AppContext.ApplicationName) & "&summary=" & System.Uri.EscapeUriString(GetRandomTweet()).Replace("#", "%23")
 		End If
 		Return MyBase.GetUrl(urlType)
 	End Function
