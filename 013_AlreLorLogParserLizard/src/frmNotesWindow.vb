@@ -26,10 +26,12 @@ Public Class frmNotesWindow
     End Sub
 
     ''' <summary>
-    ''' Cancel and hide instead of closing, so unsaved notes survive until the application ends.
+    ''' When the user closes it, cancel and hide instead of closing, so unsaved notes survive until
+    ''' the application ends; closing the main window or the application is not blocked.
     ''' </summary>
-    Private Sub frmNotesWindow_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub frmNotesWindow_Closing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
 
+        If e.CloseReason <> CloseReason.UserClosing Then Return
         e.Cancel = True
         Me.Visible = False
 
