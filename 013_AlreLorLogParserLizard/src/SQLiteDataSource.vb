@@ -159,22 +159,24 @@ Public Class SQLiteDataSource
         ' Reopens a cached connection that an earlier call closed through CloseConnection.
         If DbConnection.State = Data.ConnectionState.Closed Then DbConnection.Open()
 
-        Dim DbCommand As IDbCommand = DbConnection.CreateCommand()
+        Using DbCommand As IDbCommand = DbConnection.CreateCommand()
 
-        DbCommand.CommandText = Command
-        DbCommand.CommandTimeout = CommandTimeout
+            DbCommand.CommandText = Command
+            DbCommand.CommandTimeout = CommandTimeout
 
-        Dim DbDataAdapter As IDbDataAdapter = New SQLiteDataAdapter(CType(DbCommand, SQLiteCommand))
+            Using DbDataAdapter As New SQLiteDataAdapter(CType(DbCommand, SQLiteCommand))
 
-        Dim DtResult As New DataSet()
+                Dim DtResult As New DataSet()
 
-        ' Each result set of a multi-statement command becomes its own table in the DataSet.
-        DbDataAdapter.Fill(DtResult)
+                ' Each result set of a multi-statement command becomes its own table in the DataSet.
+                DbDataAdapter.Fill(DtResult)
 
-        ' If Fill throws, this line is skipped and the connection stays open in the cache.
-        If CloseConnection Then DbConnection.Close()
+                ' If Fill throws, this line is skipped and the connection stays open in the cache.
+                If CloseConnection Then DbConnection.Close()
 
-        Return DtResult
+                Return DtResult
+            End Using
+        End Using
 
     End Function
 
