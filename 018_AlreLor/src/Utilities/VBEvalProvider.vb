@@ -167,7 +167,7 @@ Public Class VBEvalProvider
 
         results = provider.CompileAssemblyFromSource(CompilerParameters, scriptCode.ToString)
 
-        If (results.Errors.Count <> 0) Then
+        If (results.Errors.HasErrors) Then
             ' Replaces the collection rather than filling it, so a collection obtained before this
             ' call is not updated.
             Me.m_oCompilerErrors = results.Errors
