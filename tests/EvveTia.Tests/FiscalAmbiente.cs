@@ -41,6 +41,9 @@ namespace EvveTia.Tests
         public static byte[] Pfx()
         {
             var rsa = new RSACryptoServiceProvider(2048);
+            // Mono's PKCS#12 import loses a private key one of whose parameters starts with a zero byte, so such a key is drawn again.
+            for (var k = rsa.ExportParameters(true); Array.Exists(new[] { k.D, k.P, k.Q, k.DP, k.DQ, k.InverseQ }, a => a[0] == 0); k = rsa.ExportParameters(true))
+                rsa = new RSACryptoServiceProvider(2048);
             var b = new Mono.Security.X509.X509CertificateBuilder(3)
             {
                 SerialNumber = new byte[] { 7 }, IssuerName = "CN=Teste Fiscal", SubjectName = "CN=Teste Fiscal:11222333000181",
