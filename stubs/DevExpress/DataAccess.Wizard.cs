@@ -6,7 +6,7 @@ using System.Collections.Generic;
 
 namespace DevExpress.DataAccess.Wizard
 {
-    public enum DataSourceType { Xpo, Entity, Sql, Object, Excel }
+    public enum DataSourceType { Xpo }
 
     public interface IWizardRunnerContext { }
 }
