@@ -6,6 +6,7 @@ using System.Runtime.InteropServices;
 using DalviZa.Db;
 using EvveTia.Classes.AcessoDados;
 using EvveTia.Classes.Cadastros;
+using EvveTia.Classes.Caixa;
 using EvveTia.Classes.Config;
 using EvveTia.Classes.Convenio;
 using EvveTia.Classes.Geral;
@@ -56,6 +57,14 @@ namespace EvveTia.Tests
             var cmd = CommandSql.Update(Lancamento());
             Assert.Equal("Update SNGPC..RecImsCab Set DataLanc=@DataLanc,HoraLanc=@HoraLanc,DataPresc=@DataPresc,ConselhoPresc=@ConselhoPresc,CodVendedor=@CodVendedor " +
                          "Where CodEmpresa = @CodEmpresa And NumLanc = @NumLanc ", cmd.CommandText);
+        }
+
+        [Fact]
+        public void Detalhe_do_cupom_aceita_so_a_lista_de_excecoes_entre_aspas()
+        {
+            DAL.StringConnection = SemServidor;
+            Assert.Throws<SqlException>(() => Pdv.DetalhaFormaPagtoCupom(1, "123", DateTime.Today, "'3;10.00','5;2.50'", "ECF1"));
+            Assert.Throws<ArgumentException>(() => Pdv.DetalhaFormaPagtoCupom(1, "123", DateTime.Today, "3;10.00", "ECF1"));
         }
 
         [Fact]

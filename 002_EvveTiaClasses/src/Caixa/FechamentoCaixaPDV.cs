@@ -21,7 +21,7 @@ namespace EvveTia.Classes.Caixa {
 
         private static DbHelper db = new DbHelper();
 
-        private static string ListaLiterais(string lista) {
+        internal static string ListaLiterais(string lista) {
             // Only accepts a comma-separated list of single-quoted literals, with inner quotes
             // doubled, such as '3;10.00','5;2.50'. Anything else throws ArgumentException naming
             // the Excessoes parameter. An empty string fails the pattern, so callers only pass a

@@ -493,21 +493,24 @@ select nroTerminal_Lc, Numero_lc from(
             sql = "SET DATEFORMAT DMY;Select  codFPagto_cfp  as Codigo,CASE codFPagto_cfp WHEN '-1' THEN 'TROCO' WHEN '-2' THEN 'DESCONTO' ELSE fp.descricao_fp END as FormaPagto,cfp.valor_cfp as Total,cfp.nrocupom_cfp as Cupom,DataHora_cfp as DataHora, (SELECT TOP 1 Pessoa.Nome FROM CAIXA..CUPOMFISCAL  as cf " +
                     " LEFT JOIN DETNEW..Pessoa on Pessoa.CodPessoa = Cliente_cf WHERE  Cf.NroCupom_Cf = cfp.nrocupom_cfp and cf.codempresa_cf = cfp.codempresa_cfp) " +
                     " AS Cliente,Nsu_Cfp as NSU from CAIXA..cupomformapagto as cfp left join CAIXA..FormaPagto as fp on fp.codigo_fp=cfp.codFPagto_cfp and cfp.CodEmpresa_cfp ='" + Loja.ToString() + "' " +
-                    " WHERE  cfp.CodEmpresa_cfp=" + Loja.ToString() + " AND cfp.nrocupom_cfp =" + NroCupom + " and nroecf_cfp ='" + NroEcf + "' AND cfp.DataHora_cfp Between  '" + Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Data.ToString("dd/MM/yyyy 23:59:59") + "'";
+                    " WHERE  cfp.CodEmpresa_cfp=" + Loja.ToString() + " AND cfp.nrocupom_cfp = @NroCupom and nroecf_cfp = @NroEcf AND cfp.DataHora_cfp Between  '" + Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Data.ToString("dd/MM/yyyy 23:59:59") + "'";
             if (Excessoes.Length > 0)
             {
-                sql = sql + " AND CAST(codFPagto_cfp as varchar) +';'+ cast(cast(Valor_cfp as numeric(18,2)) as varchar) NOT IN(" + Excessoes + ")";
+                sql = sql + " AND CAST(codFPagto_cfp as varchar) +';'+ cast(cast(Valor_cfp as numeric(18,2)) as varchar) NOT IN(" + FechamentoCaixaPDV.ListaLiterais(Excessoes) + ")";
             }
             sql = sql + " UNION ALL Select  cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_LcF)) as int)  as Codigo,CASE cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_LcF)) as int) WHEN '-1' THEN 'TROCO' WHEN '-2' THEN 'DESCONTO' ELSE fp.descricao_fp END as FormaPagto,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_LcF)) as numeric(18,2)) as Total,cfp.Numero_lcf as Cupom,DataHora_Lcf as DataHora, (SELECT TOP 1 Pessoa.Nome FROM CAIXA..LogCaixa  as cf " +
                     "  LEFT JOIN DETNEW..Pessoa on Pessoa.CodPessoa = cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col5_Lc)) as numeric(18,2)) WHERE Cf.Numero_lc = cfp.Numero_Lcf and cf.codempresa_Lc = cfp.codempresa_Lcf) " +
                     " AS Cliente,coalesce(cast( convert(varchar(20),DECRYPTBYPASSPHRASE('SENHA_BANCO',Col3_Lcf)) as VARCHAR),'') as NSU from CAIXA..LogCaixaSoldaren as cfp left join CAIXA..FormaPagto as fp on fp.codigo_fp=cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_LcF)) as int) and cfp.CodEmpresa_Lcf ='" + Loja.ToString() + "' " +
-                    " WHERE  cfp.CodEmpresa_Lcf=" + Loja.ToString() + " AND cfp.Numero_lcf =" + NroCupom + " and NroTerminal_lcf ='" + NroEcf + "' AND cfp.DataHora_lcf Between  '" + Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Data.ToString("dd/MM/yyyy 23:59:59") + "'";
+                    " WHERE  cfp.CodEmpresa_Lcf=" + Loja.ToString() + " AND cfp.Numero_lcf = @NroCupom and NroTerminal_lcf = @NroEcf AND cfp.DataHora_lcf Between  '" + Data.ToString("dd/MM/yyyy 00:00:00") + "' AND '" + Data.ToString("dd/MM/yyyy 23:59:59") + "'";
             if (Excessoes.Length > 0)
             {
-                sql = sql + " AND CAST( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_LcF))  as varchar) +';'+ cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_LcF)) as varchar) NOT IN(" + Excessoes + ")";
+                sql = sql + " AND CAST( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_LcF))  as varchar) +';'+ cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_LcF)) as varchar) NOT IN(" + FechamentoCaixaPDV.ListaLiterais(Excessoes) + ")";
             }
 
-            DataTable table = DAL.GetDataTable(CommandSql.Select(sql.Replace("@senhaSoldaren", Geral.Geral.GetSenha(SenhaCrip))));
+            IDbCommand cmd = CommandSql.Select(sql.Replace("@senhaSoldaren", Geral.Geral.GetSenha(SenhaCrip)));
+            cmd.Parameters.Add(DAL.ObjectParameter("@NroCupom", NroCupom));
+            cmd.Parameters.Add(DAL.ObjectParameter("@NroEcf", NroEcf ?? ""));
+            DataTable table = DAL.GetDataTable(cmd);
             return table;
         }
         public static DataTable DetalhaItensCupom(int Loja, DateTime data, long NroCupom, string NroEcf)
@@ -517,14 +520,16 @@ select nroTerminal_Lc, Numero_lc from(
                 "left join DETNEW..Produto on produto.CodProduto = CodProduto_Cf " +
                 "left join DETNEW..Vendedor on Vendedor.CodVendedor = NroVendedor_Cf " +
                 "where CodEmpresa_cf =" + Loja.ToString() +
-                " and DataHora_Cf between '" + data.ToString("dd/MM/yyyy") + " 00:00:00' and '" + data.ToString("dd/MM/yyyy") + " 23:59:59' and NroCupom_cf = " + NroCupom.ToString() + " AND NroEcf_cf ='" + NroEcf + "' and Status_Cf <>'C'";
+                " and DataHora_Cf between '" + data.ToString("dd/MM/yyyy") + " 00:00:00' and '" + data.ToString("dd/MM/yyyy") + " 23:59:59' and NroCupom_cf = " + NroCupom.ToString() + " AND NroEcf_cf = @NroEcf and Status_Cf <>'C'";
             sql = sql + " UNION ALL select NroOperador_Lc as Oper,NomeVendedor,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar) ,DescricaoProduto,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as numeric(18,0)) as Qtd,CAST ((cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2)) /cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col3_Lc)) as int)) as numeric(18,2))  as Valor,0 as Desco,cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col4_Lc)) as numeric(18,2)) as Total from caixa..LogCaixa " +
                 "left join DETNEW..Produto on produto.CodProduto = cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col2_Lc)) as varchar) " +
                 "left join DETNEW..Vendedor on Vendedor.CodVendedor = cast( convert(varchar(20),DECRYPTBYPASSPHRASE(@senhaSoldaren,Col1_Lc)) as numeric(18,0)) " +
                 "where CodEmpresa_Lc =" + Loja.ToString() +
-                " and DataHora_Lc between '" + data.ToString("dd/MM/yyyy") + " 00:00:00' and '" + data.ToString("dd/MM/yyyy") + " 23:59:59' and Numero_Lc = " + NroCupom.ToString() + " and NroTerminal_lc = '" + NroEcf + "'";
+                " and DataHora_Lc between '" + data.ToString("dd/MM/yyyy") + " 00:00:00' and '" + data.ToString("dd/MM/yyyy") + " 23:59:59' and Numero_Lc = " + NroCupom.ToString() + " and NroTerminal_lc = @NroEcf";
 
-            DataTable table = DAL.GetDataTable(CommandSql.Select(sql.Replace("@senhaSoldaren", Geral.Geral.GetSenha(SenhaCrip))));
+            IDbCommand cmd = CommandSql.Select(sql.Replace("@senhaSoldaren", Geral.Geral.GetSenha(SenhaCrip)));
+            cmd.Parameters.Add(DAL.ObjectParameter("@NroEcf", NroEcf ?? ""));
+            DataTable table = DAL.GetDataTable(cmd);
             return table;
         }
         public static void DeletaFPagamento(int NumLoja, long NroCupom, int CodFpAnt, double Valor, string NroEcf)
