@@ -273,7 +273,7 @@ namespace EvveTia.Classes.Beneficios
 
                     // Person links are removed before the cards, while the subquery can still find
                     // the range's cards in CartoesBeneficio.
-                    AcessoDados.DAL.ExecuteNonQuery(AcessoDados.CommandSql.Select("DELETE FROM DETNEW..CartoesPessoa WHERE NumCartao IN" +
+                    AcessoDados.DAL.ExecuteNonQuery(AcessoDados.CommandSql.Select("DELETE FROM DETNEW..CartaoPessoa WHERE NumCartao IN" +
                         "(select NumCartao from DETNEW..CartoesBeneficio where CodBeneficio =" + CodBeneficio.ToString() +
                                 " and NumCartao >= " + FaixaInicial.ToString() +
                                 " and NumCartao<= " + FaixaFinal.ToString() + ") "));
