@@ -7,12 +7,12 @@ namespace EvveTia.Classes.Beneficios
     public class CartoesBeneficio
     {
         [Coluna(CHAVE_PRIMARIA = true)]
-        public float NumCartao { get; set; }
+        public double NumCartao { get; set; }
         [Coluna(CHAVE_PRIMARIA = true)]
         public int CodBeneficio { get; set; }
         public int PontosAcum { get; set; }
 
-        public static CartoesBeneficio Buscar(float numCartao)
+        public static CartoesBeneficio Buscar(double numCartao)
         {
             var cmd = DbHelper.CriarComando("SELECT NumCartao, CodBeneficio, PontosAcum FROM DETNEW..CartoesBeneficio WHERE NumCartao = @NumCartao");
             cmd.AddParametros("@NumCartao", numCartao);

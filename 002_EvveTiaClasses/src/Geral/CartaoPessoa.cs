@@ -17,10 +17,10 @@ namespace EvveTia.Classes.Geral
     {
         public long CodPessoa { get; set; }
         /// <summary>
-        /// The card number is a float, so large numbers lose digits, and it is formatted with the
-        /// current culture when concatenated into SQL.
+        /// The card number is a double, so numbers of up to 15 digits keep every digit, and it
+        /// goes into SQL as a whole number.
         /// </summary>
-        public float NumCartao { get; set; }
+        public double NumCartao { get; set; }
 
         [Coluna(NAO_MAPEADA = true)]
         public string DescricaoBen { get; set; }
@@ -54,9 +54,9 @@ namespace EvveTia.Classes.Geral
                         listaCartao.Add(new CartaoPessoa()
                         {
                             CodPessoa = Convert.ToInt32(dr[0]),
-                            NumCartao = Convert.ToSingle(dr[1]),
+                            NumCartao = Convert.ToDouble(dr[1]),
                             DescricaoBen = Convert.ToString(dr[2]),
-                            Cartao = CartoesBeneficio.Buscar(Convert.ToSingle(dr[1])),
+                            Cartao = CartoesBeneficio.Buscar(Convert.ToDouble(dr[1])),
                         });
                     }
                 }
@@ -89,9 +89,9 @@ namespace EvveTia.Classes.Geral
                     cartao = new CartaoPessoa()
                     {
                         CodPessoa = dr[0].ToInt64(),
-                        NumCartao = Convert.ToSingle(dr[1]),
+                        NumCartao = Convert.ToDouble(dr[1]),
                         DescricaoBen = Convert.ToString(dr[2]),
-                        Cartao = CartoesBeneficio.Buscar(Convert.ToSingle(dr[1]))
+                        Cartao = CartoesBeneficio.Buscar(Convert.ToDouble(dr[1]))
                     };
                 }
             }
@@ -104,7 +104,7 @@ namespace EvveTia.Classes.Geral
             banco.LimparParametros();
             // LimparParametros clears any parameters left from an earlier command before the
             // literal SQL runs.
-            banco.ExecuteNonQuery("INSERT INTO DETNEW..CartaoPessoa(CodPessoa,NumCartao) VALUES(" + CartaoPes.CodPessoa + "," + CartaoPes.NumCartao + ")", eTipoReplicacao.Sim);
+            banco.ExecuteNonQuery("INSERT INTO DETNEW..CartaoPessoa(CodPessoa,NumCartao) VALUES(" + CartaoPes.CodPessoa + "," + Convert.ToInt64(CartaoPes.NumCartao) + ")", eTipoReplicacao.Sim);
         }
         public static void Excluir(CartaoPessoa CartaoPes)
         {
@@ -112,7 +112,7 @@ namespace EvveTia.Classes.Geral
             banco.LimparParametros();
             // Deletes only the one person/card pair; the NumCartao text has to match the stored
             // value exactly.
-            banco.ExecuteNonQuery("DELETE FROM DETNEW..CartaoPessoa WHERE CodPessoa = " + CartaoPes.CodPessoa + " AND NumCartao =" + CartaoPes.NumCartao, eTipoReplicacao.Sim);
+            banco.ExecuteNonQuery("DELETE FROM DETNEW..CartaoPessoa WHERE CodPessoa = " + CartaoPes.CodPessoa + " AND NumCartao =" + Convert.ToInt64(CartaoPes.NumCartao), eTipoReplicacao.Sim);
         }
         public static void ExcluirPessoa(Int32 Codpessoa)
         {
