@@ -511,6 +511,8 @@ namespace EvveTia.Classes.Produtos
             // them.
             if (!(ProdCodBarra.ListaGeral.Count > 0)) ProdCodBarra.Carregar();
             ProdPromocaoMult.Carregar(codEmpresa);
+            // With no product read, the empty result is returned as it is, as Buscar does.
+            if (retorno.BProduto == null) return retorno;
 
            
 
