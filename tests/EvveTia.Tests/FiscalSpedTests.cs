@@ -86,6 +86,17 @@ namespace EvveTia.Tests
         }
 
         [Fact]
+        public void SpedFiscal_C190_ReportsABaseReductionOnlyForTheReducedBaseCsts()
+        {
+            var bc = new Fiscal.BlocoCGerarTxt();
+
+            Assert.Equal("|C190|040|5102|0,00|100,00|0,00|0,00|0,00|0,00|0,00|0,00||",
+                bc.GerarRegC190(new NFSaidaItens { CST = "40", CFOP = "5102", TotalItem = 100f }, 3, "1").ToString());
+            Assert.Equal("|C190|020|5102|18,00|100,00|60,00|10,80|0,00|0,00|40,00|0,00||",
+                bc.GerarRegC190(new NFSaidaItens { CST = "20", CFOP = "5102", TotalItem = 100f, ValorBCIcms = 60f, AliquotaIcms = 18f, ValorIcms = 10.8f }, 3, "1").ToString());
+        }
+
+        [Fact]
         public void SpedContribuicoes_WritesOpeningEstablishmentInvoiceClosingAndOtherOperationRecords()
         {
             var b0 = new Contrib.Bloco0GerarTxt();

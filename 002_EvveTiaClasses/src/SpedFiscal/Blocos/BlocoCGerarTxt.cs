@@ -816,9 +816,9 @@ namespace EvveTia.Classes.SpedFiscal.Blocos
 
 
                 //|C190|
-                registro.VL_RED_BC = (Convert.ToDecimal(registro.VL_OPR) - Convert.ToDecimal(registro.VL_BC_ICMS)).ToString();//GRAVAR CAMPO 0 [REG]
-                // VL_RED_BC computed above is overwritten here with VL_OPR minus VL_BC_ICMS, so
-                // valorRedBC_lei never reaches the file. Example: VL_OPR "100,00" and VL_BC_ICMS
+                registro.VL_RED_BC = DalviZa.Util.Extensoes.IN(notaItem.CST, new string[] { "70", "20" }) ? (Convert.ToDecimal(registro.VL_OPR) - Convert.ToDecimal(registro.VL_BC_ICMS)).ToString() : registro.VL_RED_BC;//GRAVAR CAMPO 0 [REG]
+                // For CST 20 or 70 the VL_RED_BC computed above is overwritten here with VL_OPR minus
+                // VL_BC_ICMS; other CSTs keep valorRedBC_lei. Example: VL_OPR "100,00" and VL_BC_ICMS
                 // "60,00" give "40,00". Convert.ToDecimal uses the current culture, so these comma
                 // strings only parse as expected under a culture whose decimal separator is a
                 // comma. The result uses decimal.ToString() with no format, so it can carry more
