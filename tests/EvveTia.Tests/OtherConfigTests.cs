@@ -4,11 +4,12 @@ using System.Linq;
 using System.Xml.Linq;
 using System.Xml.XPath;
 using EvveTia.Classes.Config;
+using EvveTia.Classes.Recarga;
 using Xunit;
 
 namespace EvveTia.Tests
 {
-    /// <summary>002's configuration helpers: the program's XmlConfigProg.xml and the label text splitter.</summary>
+    /// <summary>002's configuration helpers: the program's XmlConfigProg.xml and the label text splitter; the recharge error reply's XML.</summary>
     public class OtherConfigTests
     {
         [Fact]
@@ -45,6 +46,14 @@ namespace EvveTia.Tests
                 PaginaWeb.stringPathXmlConfig = antes;
                 Directory.Delete(pasta, true);
             }
+        }
+
+        [Fact]
+        public void CellcardRErro_le_o_xml_que_ele_mesmo_grava()
+        {
+            var lido = cellcardRErro.Deserialize(new cellcardRErro { codigo = "12", mensagem = "Saldo insuficiente" }.Serialize());
+            Assert.Equal("12", lido.codigo);
+            Assert.Equal("Saldo insuficiente", lido.mensagem);
         }
     }
 }

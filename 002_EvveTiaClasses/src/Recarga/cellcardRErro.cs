@@ -52,9 +52,7 @@ namespace EvveTia.Classes.Recarga {
             {
                 if (serializer == null)
                 {
-                    // This serializer is built for cellcardErro, not for this class, so every
-                    // method below produces and expects cellcardErro.
-                    serializer = new XmlSerializer(typeof(cellcardErro));
+                    serializer = new XmlSerializer(typeof(cellcardRErro));
                 }
                 return serializer;
             }
@@ -81,7 +79,7 @@ namespace EvveTia.Classes.Recarga {
         /// Returns false instead of throwing. In that case obj is null and exception holds the
         /// cause.
         /// </summary>
-        public static bool Deserialize(string xml, out cellcardErro obj, out System.Exception exception)
+        public static bool Deserialize(string xml, out cellcardRErro obj, out System.Exception exception)
         {
             exception = null;
             obj = null;
@@ -97,7 +95,7 @@ namespace EvveTia.Classes.Recarga {
             }
         }
 
-        public static bool Deserialize(string xml, out cellcardErro obj)
+        public static bool Deserialize(string xml, out cellcardRErro obj)
         {
             System.Exception exception;
             return Deserialize(xml, out obj, out exception);
@@ -106,11 +104,11 @@ namespace EvveTia.Classes.Recarga {
         /// <summary>
         /// Malformed XML or a wrong root element throws here, and so does a null string.
         /// </summary>
-        public static cellcardErro Deserialize(string xml)
+        public static cellcardRErro Deserialize(string xml)
         {
             using (StringReader stringReader = new StringReader(xml))
             {
-                return (cellcardErro)Serializer.Deserialize(XmlReader.Create(stringReader));
+                return (cellcardRErro)Serializer.Deserialize(XmlReader.Create(stringReader));
             }
         }
 
@@ -143,7 +141,7 @@ namespace EvveTia.Classes.Recarga {
             }
         }
 
-        public static bool LoadFromFile(string fileName, out cellcardErro obj, out System.Exception exception)
+        public static bool LoadFromFile(string fileName, out cellcardRErro obj, out System.Exception exception)
         {
             exception = null;
             obj = null;
@@ -159,7 +157,7 @@ namespace EvveTia.Classes.Recarga {
             }
         }
 
-        public static bool LoadFromFile(string fileName, out cellcardErro obj)
+        public static bool LoadFromFile(string fileName, out cellcardRErro obj)
         {
             System.Exception exception;
             return LoadFromFile(fileName, out obj, out exception);
@@ -169,7 +167,7 @@ namespace EvveTia.Classes.Recarga {
         /// Reads the whole file into memory before parsing it. A missing file throws
         /// FileNotFoundException.
         /// </summary>
-        public static cellcardErro LoadFromFile(string fileName)
+        public static cellcardRErro LoadFromFile(string fileName)
         {
             string xml;
             using (FileStream fileStream = new FileStream(fileName, FileMode.Open, FileAccess.Read))
