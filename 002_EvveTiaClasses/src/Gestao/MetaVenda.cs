@@ -318,9 +318,9 @@ and Ano = {Ano}
         public static IDataReader BuscarVendaVendedor(int CodEmpresa,int Mes, int Ano)
         {
             // Monthly sales total per seller name, ordered by name. Sellers with no Vendedor row
-            // are grouped together under a NULL name. This method refills caixa..TMPcupomfiscal
-            // before reading it; the truncate, then insert, then select order must stay inside the
-            // one batch.
+            // are grouped together under a NULL name. This method fills the session temp table
+            // #TMPcupomfiscal before reading it; the create, then insert, then select order must
+            // stay inside the one batch.
             return DAL.GetDataReader(CommandSql.Select($@" declare 
 @Mes int= {Mes},
 @ano int= {Ano},
@@ -328,8 +328,8 @@ and Ano = {Ano}
 
 /*---------------------------------------------------------------------------- Buscando vendas------------------------------------------------------------------------------*/
 
-truncate table caixa..TMPcupomfiscal;
-insert into caixa..TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
+select top 0 CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf into #TMPcupomfiscal from caixa..TMPcupomfiscal;
+insert into #TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
     select codempresa_cf,Cliente_cf ,nrovendedor_cf,codproduto_cf,Quantidade_Cf,PrecoUnitario_Cf,(CASE WHEN PrecoTotal_cf = (Quantidade_cf *0.01) THEN  (Quantidade_Cf * PrecoUnitario_Cf) ELSE PrecoTotal_cf END) as PrecoTotal_cf ,DataHora_Cf,Status_Cf,PrecoCad_cf,COALESCE(Prevenda_cf,0) as Prevenda_cf from caixa..cupomfiscal 
     where Status_cf IN('F','N') and MONTH(DataHora_Cf) = @Mes  and year(datahora_cf) = @ano  and CodEmpresa_cf = @Empresa
     UNION ALL 
@@ -346,7 +346,7 @@ select nomevendedor,
 	   sum(PrecoTotal_Cf) as Vendas
 
 
-from caixa..tmpcupomfiscal as tmp
+from #tmpcupomfiscal as tmp
 left join detnew..vendedor on vendedor.codvendedor = NroVendedor_Cf
 
 group by nomevendedor
@@ -372,8 +372,8 @@ order by nomevendedor
 
 /*---------------------------------------------------------------------------- Buscando vendas------------------------------------------------------------------------------*/
 
-truncate table caixa..TMPcupomfiscal;
-insert into caixa..TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
+select top 0 CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf into #TMPcupomfiscal from caixa..TMPcupomfiscal;
+insert into #TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
     select codempresa_cf,Cliente_cf ,nrovendedor_cf,codproduto_cf,Quantidade_Cf,PrecoUnitario_Cf,(CASE WHEN PrecoTotal_cf = (Quantidade_cf *0.01) THEN  (Quantidade_Cf * PrecoUnitario_Cf) ELSE PrecoTotal_cf END) as PrecoTotal_cf ,DataHora_Cf,Status_Cf,PrecoCad_cf,COALESCE(Prevenda_cf,0) as Prevenda_cf from caixa..cupomfiscal 
     where Status_cf IN('F','N') and MONTH(DataHora_Cf) = @Mes  and year(datahora_cf) = @ano  and CodEmpresa_cf = @Empresa
     UNION ALL 
@@ -392,7 +392,7 @@ select top 5
 		sum(precototal_cf) as Vendas,
 		CAST((sum(precototal_cf) - sum(precocusto * quantidade_cf)) / sum(precototal_cf) * 100 as numeric(18,2)) AS MB
 
-from caixa..TMPcupomfiscal as tmp
+from #TMPcupomfiscal as tmp
 inner join detnew..prodloja on prodloja.codproduto = tmp.codproduto_cf and prodloja.codempresa = tmp.codempresa_cf
 inner join detnew..prodprecificacao on prodprecificacao.codprecificacao = prodloja.codprecificacao
 inner join detnew..prodpreco on prodpreco.codproduto = prodloja.codproduto and prodpreco.codempresa = prodloja.codempresa
@@ -413,8 +413,8 @@ order by CAST((sum(precototal_cf) - sum(precocusto * quantidade_cf)) / sum(preco
             // every daily row of the same seller, so summing them across rows multiplies the goal
             // by the number of days. The seller filter is a WHERE after the join; when CodVendedor
             // is empty, the WHERE is left out and every seller is returned. This method reads from
-            // caixa..TMPcupomfiscal and refills it first. Here pre-sales with status D come in
-            // with quantity, unit price and total all negated.
+            // the session temp table #TMPcupomfiscal and fills it first. Here pre-sales with
+            // status D come in with quantity, unit price and total all negated.
             string sql = $@"
  declare 
 @Mes int= {Mes},
@@ -424,9 +424,9 @@ order by CAST((sum(precototal_cf) - sum(precocusto * quantidade_cf)) / sum(preco
 
 /*---------------------------------------------------------------------------- Buscando vendas------------------------------------------------------------------------------*/
 
-truncate table caixa..TMPcupomfiscal;
+select top 0 CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf into #TMPcupomfiscal from caixa..TMPcupomfiscal;
 
-insert into caixa..TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
+insert into #TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
     select codempresa_cf,Cliente_cf ,nrovendedor_cf,codproduto_cf,Quantidade_Cf,PrecoUnitario_Cf,(CASE WHEN PrecoTotal_cf = (Quantidade_cf *0.01) THEN  (Quantidade_Cf * PrecoUnitario_Cf) ELSE PrecoTotal_cf END) as PrecoTotal_cf ,DataHora_Cf,Status_Cf,PrecoCad_cf,COALESCE(Prevenda_cf,0) as Prevenda_cf from caixa..cupomfiscal 
     where Status_cf IN('F','N') and MONTH(DataHora_Cf) = @Mes  and year(datahora_cf) = @ano  and CodEmpresa_cf = @Empresa
     UNION ALL 
@@ -527,7 +527,7 @@ select
 from(
 
   
-    SELECT CodEmpresa_cf, Cliente_cf , NroVendedor_Cf ,CodProduto_Cf,SUM(Quantidade_cf) as Quantidade_cf,sum(PrecoTotal_cf) as PrecoTotal_cf,Prevenda_cf,DataHora_Cf FROM caixa..TMPcupomfiscal
+    SELECT CodEmpresa_cf, Cliente_cf , NroVendedor_Cf ,CodProduto_Cf,SUM(Quantidade_cf) as Quantidade_cf,sum(PrecoTotal_cf) as PrecoTotal_cf,Prevenda_cf,DataHora_Cf FROM #TMPcupomfiscal
     group by CodEmpresa_cf,CodProduto_Cf,NroVendedor_Cf,Cliente_cf,Prevenda_cf,DataHora_Cf
     ) as CupomFiscal
    
@@ -626,8 +626,8 @@ group by metavenda.CodVendedor
 @ultimoDiaMes int = {UltimoDiaMes}
 /*---------------------------------------------------------------------------- Buscando vendas------------------------------------------------------------------------------*/
 
-truncate table caixa..TMPcupomfiscal;
-insert into caixa..TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
+select top 0 CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf into #TMPcupomfiscal from caixa..TMPcupomfiscal;
+insert into #TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_Cf,Quantidade_Cf,PrecoUnitario_Cf,PrecoTotal_Cf,DataHora_Cf,Status_Cf,PrecoCad_cf,PreVenda_cf ) 
     select codempresa_cf,Cliente_cf ,nrovendedor_cf,codproduto_cf,Quantidade_Cf,PrecoUnitario_Cf,(CASE WHEN PrecoTotal_cf = (Quantidade_cf *0.01) THEN  (Quantidade_Cf * PrecoUnitario_Cf) ELSE PrecoTotal_cf END) as PrecoTotal_cf ,DataHora_Cf,Status_Cf,PrecoCad_cf,COALESCE(Prevenda_cf,0) as Prevenda_cf from caixa..cupomfiscal 
     where Status_cf IN('F','N') and MONTH(DataHora_Cf) = @Mes  and year(datahora_cf) = @ano  and CodEmpresa_cf = @Empresa
     UNION ALL 
@@ -702,7 +702,7 @@ select
 from(
 
   
-    SELECT CodEmpresa_cf, Cliente_cf , NroVendedor_Cf ,CodProduto_Cf,SUM(Quantidade_cf) as Quantidade_cf,sum(PrecoTotal_cf) as PrecoTotal_cf,Prevenda_cf,DataHora_Cf FROM caixa..TMPcupomfiscal
+    SELECT CodEmpresa_cf, Cliente_cf , NroVendedor_Cf ,CodProduto_Cf,SUM(Quantidade_cf) as Quantidade_cf,sum(PrecoTotal_cf) as PrecoTotal_cf,Prevenda_cf,DataHora_Cf FROM #TMPcupomfiscal
     group by CodEmpresa_cf,CodProduto_Cf,NroVendedor_Cf,Cliente_cf,Prevenda_cf,DataHora_Cf
     ) as CupomFiscal
    
