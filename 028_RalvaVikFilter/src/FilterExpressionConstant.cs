@@ -48,7 +48,7 @@ namespace RalvaVik.Filter
                     right = "'" + right.ToString().Replace("'", "''") + "'";
                 }
             }
-            var str = LeftParameter + GetOperandSql(ComparisonExpression, right);
+            var str = SqlName(LeftParameter) + GetOperandSql(ComparisonExpression, right);
             if (!string.IsNullOrWhiteSpace(str))
             {
                 str = (Negate ? " NOT " : "") + "(" + str + ")";

@@ -94,6 +94,12 @@ namespace RalvaVik.Filter
             return value.Replace("''", "'").Replace("'", "''");
         }
 
+        // A name that is not a plain word is written as a quoted identifier, so its text stays one name.
+        protected static string SqlName(string name)
+        {
+            return Regex.IsMatch(name, @"^[^\W\d]\w*\z") ? name : "\"" + name.Replace("\"", "\"\"") + "\"";
+        }
+
         protected string GetOperandKql(Comparisons op, dynamic right)
         {
             switch (op)

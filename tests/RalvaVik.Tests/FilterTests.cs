@@ -36,6 +36,12 @@ namespace RalvaVik.Tests
         }
 
         [Fact]
+        public void Field_names_that_are_not_plain_words_stay_one_name_in_sql()
+        {
+            Assert.Equal("(\"O'Brien Id\" = 5)", ExpressionReader.Evaluate("[\"O'Brien Id\", \"=\", 5]").ConvertToSQL());
+        }
+
+        [Fact]
         public void A_decimal_constant_compares_equal_to_the_same_double_in_the_record()
         {
             var run = Run(Job("RalvaVik.Filter.Filter, RalvaVikFilter", new JArray(Setting("Filter", "Filter", "[\"Price\", \"=\", 19.99]")),
