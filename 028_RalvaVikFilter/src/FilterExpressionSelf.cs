@@ -20,7 +20,7 @@ namespace RalvaVik.Filter
         }
         public override string ConvertToSQL()
         {
-            var str = LeftParameter + GetOperandSql(ComparisonExpression, RightParameter);
+            var str = SqlName(LeftParameter) + GetOperandSql(ComparisonExpression, SqlName(RightParameter));
             if (!string.IsNullOrWhiteSpace(str))
             {
                 str = (Negate ? " NOT " : "") + "(" + str + ")";
