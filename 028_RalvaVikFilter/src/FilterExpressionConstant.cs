@@ -70,12 +70,12 @@ namespace RalvaVik.Filter
             if (right == null)
             {
                 if (ComparisonExpression == Comparisons.Equal)
-                    str = "isnull(" + LeftParameter + ") == true";
+                    str = "isnull(" + KqlName(LeftParameter) + ") == true";
                 else if (ComparisonExpression == Comparisons.NotEqual)
-                    str = "isnull(" + LeftParameter + ") == false";
+                    str = "isnull(" + KqlName(LeftParameter) + ") == false";
             }
             else
-                str = LeftParameter + GetOperandKql(ComparisonExpression, right);
+                str = KqlName(LeftParameter) + GetOperandKql(ComparisonExpression, right);
             if (!string.IsNullOrWhiteSpace(str))
             {
                 str = (Negate ? " not " : "") + "(" + str + ")";

@@ -100,6 +100,11 @@ namespace RalvaVik.Filter
             return Regex.IsMatch(name, @"^[^\W\d]\w*\z") ? name : "\"" + name.Replace("\"", "\"\"") + "\"";
         }
 
+        protected static string KqlName(string name)
+        {
+            return Regex.IsMatch(name, @"^[^\W\d]\w*\z") ? name : "['" + name.Replace("\\", "\\\\").Replace("'", "\\'") + "']";
+        }
+
         protected string GetOperandKql(Comparisons op, dynamic right)
         {
             switch (op)

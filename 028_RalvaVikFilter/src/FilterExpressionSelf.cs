@@ -29,7 +29,7 @@ namespace RalvaVik.Filter
         }
         public override string ConvertToKQL()
         {
-            var str = LeftParameter + GetOperandKql(ComparisonExpression, RightParameter);
+            var str = KqlName(LeftParameter) + GetOperandKql(ComparisonExpression, KqlName(RightParameter));
             if (!string.IsNullOrWhiteSpace(str))
             {
                 str = (Negate ? " not " : "") + "(" + str + ")";

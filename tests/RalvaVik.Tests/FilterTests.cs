@@ -36,10 +36,12 @@ namespace RalvaVik.Tests
         }
 
         [Fact]
-        public void Field_names_that_are_not_plain_words_stay_one_name_in_sql()
+        public void Field_names_that_are_not_plain_words_stay_one_name_in_sql_and_kql()
         {
             Assert.Equal("(\"Unit Price\" < \"Last \"\"Net\"\" Price\")", ExpressionReader.Evaluate("[\"Unit Price\", \"<\", \"{Last \\\"Net\\\" Price}\"]").ConvertToSQL());
             Assert.Equal("(\"O'Brien Id\" = 5)", ExpressionReader.Evaluate("[\"O'Brien Id\", \"=\", 5]").ConvertToSQL());
+            Assert.Equal("(['Unit Price'] < ['Last \"Net\" Price'])", ExpressionReader.Evaluate("[\"Unit Price\", \"<\", \"{Last \\\"Net\\\" Price}\"]").ConvertToKQL());
+            Assert.Equal("(['O\\'Brien Id'] =~ 5)", ExpressionReader.Evaluate("[\"O'Brien Id\", \"=\", 5]").ConvertToKQL());
         }
 
         [Fact]
