@@ -10,6 +10,7 @@ namespace RalvaVik.Filter
     internal class FilterExpressionConstant : FilterExpressionLeaf
     {
         public object RightConstant { get; }
+        private readonly string likePattern;
 
         public FilterExpressionConstant(bool negate, string leftParam, Comparisons op, object rightConstant) : base(negate, leftParam, op)
         {
@@ -23,18 +24,15 @@ namespace RalvaVik.Filter
                 //Unescape for build [^0-9] range section
                 regexStr.Replace("\\[", "[").Replace("\\]", "]").Replace("\\^", "^");
                 //Set regex pattern
-                RightConstant = regexStr.ToString();
+                likePattern = regexStr.ToString();
             }
-            else
-            {
-                RightConstant = rightConstant;
-            }
+            RightConstant = rightConstant;
         }
         
         protected override bool EvaluateSelf(JObject data)
         {
             dynamic left = data[LeftParameter];
-            dynamic right = RightConstant;
+            dynamic right = likePattern ?? RightConstant;
             return EvaluateExpression(left, right);
         }
 

@@ -75,6 +75,7 @@ namespace RalvaVik.Filter
                 case Comparisons.LessThanOrEqual:
                     return " <= " + right?.ToString();
                 case Comparisons.StringLike:
+                    return " LIKE '" + EscapeSqlText((string)right.ToString().Trim('\'')) + "'";
                 case Comparisons.StringContains:
                     return " LIKE '%" + EscapeSqlText((string)right.ToString().Trim('\'')) + "%'";
                 case Comparisons.StringBeginsWith:
@@ -82,6 +83,7 @@ namespace RalvaVik.Filter
                 case Comparisons.StringEndsWith:
                     return " LIKE '%" + EscapeSqlText((string)right.ToString().Trim('\'')) + "'";
                 case Comparisons.StringNotLike:
+                    return " NOT LIKE '" + EscapeSqlText((string)right.ToString().Trim('\'')) + "'";
                 case Comparisons.StringNotContains:
                     return " NOT LIKE '%" + EscapeSqlText((string)right.ToString().Trim('\'')) + "%'";
                 default:

@@ -76,6 +76,7 @@ namespace RalvaVik.Tests
 
             Assert.True(like.Evaluate(JObject.Parse("{\"Name\": \"abcde\"}")));
             Assert.False(like.Evaluate(JObject.Parse("{\"Name\": \"xabc\"}")));
+            Assert.Equal("(Name LIKE 'a_c%')", like.ConvertToSQL());
         }
 
         [Fact]
