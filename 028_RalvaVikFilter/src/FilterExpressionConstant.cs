@@ -61,7 +61,7 @@ namespace RalvaVik.Filter
             {
                 if (right.GetType() == typeof(string)  || right.GetType() == typeof(bool))
                 {
-                    right = "\"" + right + "\"";
+                    right = "\"" + right.ToString().Replace("\\", "\\\\").Replace("\"", "\\\"") + "\"";
                 }
             }
             var str = "";

@@ -32,6 +32,8 @@ namespace RalvaVik.Tests
 
             Assert.Equal("NOT ((Speed > 50) OR (Name LIKE '%o''k%'))", filter.ConvertToSQL());
             Assert.Equal("not ((Speed > 50) or (Name contains \"o'k\"))", filter.ConvertToKQL());
+            Assert.Equal("(Path startswith \"C:\\\\temp\")", ExpressionReader.Evaluate("[\"Path\", \"startswith\", \"C:\\\\temp\"]").ConvertToKQL());
+            Assert.Equal("(Size =~ \"5\\\" disk\")", ExpressionReader.Evaluate("[\"Size\", \"=\", \"5\\\" disk\"]").ConvertToKQL());
             Assert.Equal("{ \"bool\": { \"must_not\": {\"term\": {\"Speed\": 5 }}}}", ExpressionReader.Evaluate("[\"Speed\", \"<>\", 5]").ConvertToQueryDSL());
         }
 
