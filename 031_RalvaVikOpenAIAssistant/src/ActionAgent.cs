@@ -411,8 +411,8 @@ namespace RalvaVik.OpenAIAssistant
 
                         try
                         {
-                            // Each record overwrites the same cache file, so the file always holds
-                            // the script for the record in progress.
+                            // Each record writes the same cache file, which holds the script for
+                            // the record in progress until its process is done.
                             File.WriteAllText(filePath, script);
                         }
                         catch (Exception ex)
@@ -447,6 +447,11 @@ namespace RalvaVik.OpenAIAssistant
                             // A failed record is reported and left out of the output; the rest of
                             // the batch still goes on.
                             OnPublishError?.Invoke(this, new OnErrorArgs(UniqueId, DateTime.UtcNow, "Receive", ex.Message, ex.InnerException?.Message ?? "", null));
+                        }
+                        finally
+                        {
+                            // The mapped script holds the API key, so it is not left in the program folder.
+                            File.Delete(filePath);
                         }
                     }
 
