@@ -460,11 +460,10 @@ EXECUTE sp_executesql @sql;
                     Valor2 = 8
                 });
 
-                // Reads TotalVenda, the period revenue, not the TotalPrecoVenda stock column.
                 list.Add(new String2D()
                 {
                     Chave = "Total Estoque Preço Venda: ",
-                    Valor1 = row["TotalVenda"].ToDouble().ToString("C2"),
+                    Valor1 = row["TotalPrecoVenda"].ToDouble().ToString("C2"),
                     Valor2 = 9
                 });
 
