@@ -568,9 +568,8 @@ namespace EvveTia.Classes.Cadastros
 
             short totalPaginas = retorno.sucesso.total_paginas;
 
-            // Page numbers are bytes, so page 256 cannot be requested. The loop relies on the
-            // break below to end before pg overflows.
-            for (byte pg = Convert.ToByte(retorno.sucesso.pagina); pg <= totalPaginas; pg++)
+            // The loop relies on the break below to end before pg overflows.
+            for (short pg = retorno.sucesso.pagina; pg <= totalPaginas; pg++)
             {
                 if (retorno.erro != null)
                 {
@@ -645,7 +644,7 @@ namespace EvveTia.Classes.Cadastros
                 {
                     break;
                 }
-                retorno = ws.Consultar((byte)(pg + 1));
+                retorno = ws.Consultar((short)(pg + 1));
             }
 
             yield return "Salvando ABCFarma, aguarde...";

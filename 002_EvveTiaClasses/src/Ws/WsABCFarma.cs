@@ -30,7 +30,7 @@ namespace EvveTia.Classes.Ws.ABCFarma
             this.cnpjSoftwareHouse = cnpjSoftwareHouse;
         }
 
-        public RetornoABCFarma Consultar(byte pagina)
+        public RetornoABCFarma Consultar(short pagina)
         {
             if (string.IsNullOrEmpty(Url)) throw new InvalidOperationException("Endereço do serviço ABCFarma não configurado (WsABCFarma.Url).");
             using (var client = new WebClient { Encoding = Encoding.UTF8 })
