@@ -333,8 +333,8 @@ namespace EvveTia.Reports
 
     private void rptNFe_BeforePrint(object sender, System.Drawing.Printing.PrintEventArgs e)
     {
-      // Any exception stops filling at that step. Fields set so far stay, and the report still
-      // prints.
+      // Any exception stops filling and is passed on to the caller, so no partly filled
+      // document prints.
       try
       {
         // The binding source is emptied and refilled with a new list further down. The new list
@@ -494,7 +494,7 @@ namespace EvveTia.Reports
       }
       catch
       {
-        // ignored
+        throw;
       }
 
       // Runs the watermark check before printing starts. It depends on nF having been assigned
