@@ -198,8 +198,8 @@ namespace EvveTia.Classes.Geral
         }
 
         /// <summary>
-        /// Marks every pending 'N' row as sent in both tables. Type 0 sets RegEnvCLUP on RecImsCab
-        /// and EnvioIMS on Receitas; any other value sets RegEnviado and EnvioCLUP.
+        /// Marks every pending 'N' row as sent in both tables. Type 0 sets RegEnviado on RecImsCab
+        /// and EnvioIMS on Receitas; any other value sets RegEnvCLUP and EnvioCLUP.
         /// </summary>
         public static void AtualizarStatusExportacao(int Tipo)
         {
@@ -207,7 +207,7 @@ namespace EvveTia.Classes.Geral
             IDbCommand cmd;
             StringBuilder sbSql = new StringBuilder();
             sbSql.Append("Update SNGPC..RecImsCab Set ");
-            if (Tipo == 0)
+            if (Tipo != 0)
             {
                 sbSql.Append("RegEnvCLUP = 'S' ");
                 sbSql.Append("Where RegEnvCLUP = 'N' ");
