@@ -916,12 +916,12 @@ namespace EvveTia.Classes.Produtos
                             dr["MargemVenda4Perc"] = dr["MargemLucro4"];
                             dr["MargemMaximoPerc"] = (Convert.ToDecimal(dr["MargemMaximoValor"]) / MrgRef * 100).RoundDecimal(2);
                         }
-                        // Suggested price is reference × (1 + margin/100). Example: 10.00 at 30 %
-                        // gives 13.00.
-                        dr["VendaSugerido"] = (Convert.ToDecimal(dr["MargemVendaPerc"]) / 100 * MrgRef + MrgRef).RoundDecimal(2);
-                        dr["Venda2Sugerido"] = (Convert.ToDecimal(dr["MargemVenda2Perc"]) / 100 * MrgRef + MrgRef).RoundDecimal(2);
-                        dr["Venda3Sugerido"] = (Convert.ToDecimal(dr["MargemVenda3Perc"]) / 100 * MrgRef + MrgRef).RoundDecimal(2);
-                        dr["Venda4Sugerido"] = (Convert.ToDecimal(dr["MargemVenda4Perc"]) / 100 * MrgRef + MrgRef).RoundDecimal(2);
+                        // Suggested price is reference × (1 + margin/100), or × (1 − margin/100)
+                        // below PrecoMaximo. Example: 10.00 at 30 % gives 13.00.
+                        dr["VendaSugerido"] = (Convert.ToDecimal(dr["MargemVendaPerc"]) / 100 * MrgRef * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1) + MrgRef).RoundDecimal(2);
+                        dr["Venda2Sugerido"] = (Convert.ToDecimal(dr["MargemVenda2Perc"]) / 100 * MrgRef * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1) + MrgRef).RoundDecimal(2);
+                        dr["Venda3Sugerido"] = (Convert.ToDecimal(dr["MargemVenda3Perc"]) / 100 * MrgRef * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1) + MrgRef).RoundDecimal(2);
+                        dr["Venda4Sugerido"] = (Convert.ToDecimal(dr["MargemVenda4Perc"]) / 100 * MrgRef * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1) + MrgRef).RoundDecimal(2);
 
                         // Delimiter as a percentage over the reference. Example: delimiter 12.00
                         // against a reference of 10.00 gives 20.00.
