@@ -110,9 +110,8 @@ namespace EvveTia.Classes.PortalNFE
         {
             StreamWriter wr;
             wr = new StreamWriter(DirAcbr + @"\ENTNFE.TXT");
-            // Sends the same validate command as ValidaXml, with the key wrapped in quotes, and
-            // only the first reply line is checked.
-            wr.WriteLine("NFE.VALIDARNFE('" + Chave + "')");
+            // Sends the status query for the key; only the first reply line is checked.
+            wr.WriteLine("NFE.CONSULTARNFE(" + Chave + ")");
             wr.Close();
             AguardarResposta(DirAcbr + @"\SAINFE.TXT");
             StreamReader rd = new StreamReader(DirAcbr + @"\SAINFE.TXT");
