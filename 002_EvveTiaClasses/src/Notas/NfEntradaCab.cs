@@ -581,7 +581,7 @@ namespace EvveTia.Classes.Notas
                     NumNF = dr["NumNF"].ToString(),
                     SerieNF = dr["SerieNF"].ToString(),
                     Status = dr["Status"].ToString() == "F" ? "Finalizada" : "Aberta",
-                    DataEmissao = System.Convert.ToDateTime(dr["DataLanc"]),
+                    DataEmissao = System.Convert.ToDateTime(dr["DataEmissao"]),
                     DataLanc = System.Convert.ToDateTime(dr["DataLanc"]),
 
                 };
