@@ -60,7 +60,7 @@ namespace EvveTia.Classes.Produtos {
         }
         public static bool TemEmpresa(int codZona)
         {
-            return Convert.ToInt32("0" + DAL.ExecuteScalar(CommandSql.Select(string.Format("Select Count(CodEmpresa) from DETNEW..EmpresaNf where CodZona = {0}", codZona)))?.ToString()) > 1;
+            return Convert.ToInt32("0" + DAL.ExecuteScalar(CommandSql.Select(string.Format("Select Count(CodEmpresa) from DETNEW..EmpresaNf where CodZona = {0}", codZona)))?.ToString()) > 0;
 
         }
         public static bool Manipulacao(int tipo, ZonaPreco o)
