@@ -1017,7 +1017,7 @@ namespace EvveTia.Classes.Notas
                     NumNF = dr["NumNF"].ToString(),
                     SerieNF = dr["SerieNF"].ToString(),
                     Status = dr["Status"].ToString() == "F"  ? "Finalizada" : "Aberta",
-                    DataEmissao = Convert.ToDateTime(dr["DataLanc"]),
+                    DataEmissao = Convert.ToDateTime(dr["DataEmissao"]),
                     DataLanc = Convert.ToDateTime(dr["DataLanc"]),
                 };
             }
