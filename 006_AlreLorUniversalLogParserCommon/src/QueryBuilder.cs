@@ -133,9 +133,9 @@ namespace AlreLor.UniversalLogParser.Common
             if (!string.IsNullOrEmpty(options.Where))
             {
                 if (whereClauseBuilder.Length > 0) whereClauseBuilder.Append(" AND ");
-                // The custom condition is added without parentheses, so an OR inside it binds
-                // looser than the AND before it and can widen the generated filters.
-                whereClauseBuilder.Append(options.Where);
+                // The custom condition is wrapped in parentheses, so an OR inside it does not
+                // bind looser than the AND before it and widen the generated filters.
+                whereClauseBuilder.Append("(" + options.Where + ")");
             }
 
             // If any filters were added, append the WHERE clause

@@ -156,6 +156,8 @@ namespace AlreLorUniversalLogParserCommon.Tests
             var options = new QueryBuilderOptions { Select = "COUNT(*)", From = "datasource", Where = "Url <> '/d'", FilterDate = QueryBuilder.FilterByDateEnum.Last30Minutes, HttpStatusCodeFilter = QueryBuilder.HttpStatusCodeFilterEnum.Success | QueryBuilder.HttpStatusCodeFilterEnum.ServerError };
             var sql = new QueryBuilder().GetQuery(csv, "CSV", "", options);
             Assert.Equal(2L, Scalar(sql));
+            options.Where = "Url = '/a' OR Url = '/e'";
+            Assert.Equal(1L, Scalar(new QueryBuilder().GetQuery(csv, "CSV", "", options)));
         }
 
         [Fact]
