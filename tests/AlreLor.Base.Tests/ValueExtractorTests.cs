@@ -128,6 +128,7 @@ namespace AlreLor.Base.Tests
                 {
                     ["f1"] = Delimited("a,b"),
                     ["f2"] = Delimited("a,c"),
+                    ["f3"] = Delimited("d,e,c"),
                 })
             };
             ve.Init();

@@ -113,13 +113,9 @@ namespace AlreLor.InputOutput.ValueExtractors
                 m_FieldNamesToActiveVeMap = new int[m_FieldNames.Length];
                 for (int i = 0; i < m_FieldNamesToActiveVeMap.Length; i++)
                 {
-                    // A merged column past the active extractor's own count maps to -1 and reads
-                    // as null. Columns within its count are looked up by name, which may also give
-                    // -1.
-                    if (i >= m_ActiveVE.GetFieldCount())
-                        m_FieldNamesToActiveVeMap[i] = -1;
-                    else
-                        m_FieldNamesToActiveVeMap[i] = m_ActiveVE.GetFieldIndex(m_FieldNames[i]);
+                    // Every merged column is looked up by name in the active extractor; one it
+                    // lacks maps to -1 and reads as null.
+                    m_FieldNamesToActiveVeMap[i] = m_ActiveVE.GetFieldIndex(m_FieldNames[i]);
                 }
                 return true;
             }
