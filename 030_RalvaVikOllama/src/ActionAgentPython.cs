@@ -653,7 +653,7 @@ namespace RalvaVik.Ollama
 
                     // Replace swaps every input(...) match on the line, and the value is escaped
                     // first so the Python single-quoted literal cannot end early.
-                    string mappedLine = inputInner.Replace(line, $"'{EscapeSingleQuote(mappingDict[key])}'");
+                    string mappedLine = inputInner.Replace(line, m => $"'{EscapeSingleQuote(mappingDict[key])}'");
                     output += mappedLine + "\n";
                 }
                 else

@@ -71,5 +71,20 @@ namespace RalvaVik.Tests
                 Assert.Equal("system: Be brief | user: It's 'quoted'? @", (string)JArray.Parse(output.Split('\t')[1])[0]["GeneratedText"]);
             }
         }
+
+        [Fact]
+        public void Python_agent_sends_dollar_signs_as_they_are()
+        {
+            using (var chat = Chat())
+            {
+                var output = RunHost(Job("RalvaVik.Ollama.ActionAgentPython, RalvaVikOllama", new JArray(
+                        Setting("CheckBox", "UseEnvironmentVariables", true), Setting("DropDown", "OllamaHostUrl", chat.Url), Setting("DropDown", "OllamaModel", "llama3"),
+                        Upload("JsonStructureFile", "chat.json", "{\"messages\": {\"user\": {\"content\": \"\"}}}"),
+                        Setting("Grid", "InputGrid", "[{'Name': 'messages.user.content', 'Mapping': 'Question'}]")),
+                    "Question:String", new[] { new[] { new { Question = "$1 or $$?" } } })).Output;
+
+                Assert.Equal("user: $1 or $$? @", (string)JArray.Parse(output.Split('\t')[1])[0]["GeneratedText"]);
+            }
+        }
     }
 }
