@@ -220,10 +220,10 @@ namespace RalvaVik.OpenAIAssistant
         {
             if (endpoint == OutputEndpoint)
             {
-                var o = ParentOutputs;
+                var o = ParentOutputs.ToList();
 
-                // This adds to the cached ParentOutputs list itself, so each call appends another
-                // AssistantMessage column to it and to the inputs.
+                // A copy, so the cached ParentOutputs list and the inputs keep no AssistantMessage
+                // column from an earlier call.
                 o.Add(new Attribute(ATTR_OUTPUT_COL, Types.String));
 
                 return o;

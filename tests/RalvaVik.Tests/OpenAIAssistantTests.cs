@@ -62,5 +62,16 @@ namespace RalvaVik.Tests
                 Assert.StartsWith("error: Receive: HTTP Error 401", errors);
             }
         }
+
+        [Fact]
+        public void Asking_for_the_outputs_twice_adds_the_answer_column_once()
+        {
+            var agent = new RalvaVik.OpenAIAssistant.ActionAgent();
+            agent.OnRequestParentOutputAttributes += (s, e) => e.ParentOutputs = new[] { new XMIoT.Framework.Attribute("Q", XMIoT.Framework.Settings.Enums.Types.String) };
+            agent.GetOutputAttributes("Output", new Dictionary<string, string>());
+
+            Assert.Equal(new[] { "Q", "AssistantMessage" }, agent.GetOutputAttributes("Output", new Dictionary<string, string>()).Select(a => a.Name));
+            Assert.Equal(new[] { "Q" }, agent.GetInputAttributes("Input", new Dictionary<string, string>()).Select(a => a.Name));
+        }
     }
 }
