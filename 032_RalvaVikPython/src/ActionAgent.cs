@@ -343,9 +343,9 @@ namespace RalvaVik.Python
             var errors = new List<string>();
             if (!UseEnvironmentVariables)
             {
-                if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_HOME])) errors.Add("Python Home is empty");
-                if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH])) errors.Add("Python Path is empty");
-                if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL])) errors.Add("Python DLL Path is empty");
+                if (string.IsNullOrWhiteSpace(config[UseServerVariables ? ATTR_PYTHON_HOME_VAR : ATTR_PYTHON_HOME])) errors.Add("Python Home is empty");
+                if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[UseServerVariables ? ATTR_PYTHON_PATH_VAR : ATTR_PYTHON_PATH])) errors.Add("Python Path is empty");
+                if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[UseServerVariables ? ATTR_PYTHON_DLL_VAR : ATTR_PYTHON_DLL])) errors.Add("Python DLL Path is empty");
             }
             if (string.IsNullOrWhiteSpace(config[ATTR_FILE])) errors.Add("Python file is not uploaded");
 

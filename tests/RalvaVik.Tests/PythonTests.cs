@@ -80,5 +80,14 @@ namespace RalvaVik.Tests
             Assert.Contains("division by zero", run.Errors.Single().Message);
             Assert.Equal(0.25, (double)run.Output().Single()["result"]);
         }
+
+        [Fact]
+        public void Server_variables_stand_in_for_the_path_fields()
+        {
+            var errors = new RalvaVik.Python.ActionAgent().Validate(new System.Collections.Generic.Dictionary<string, string> { ["UseServerVariables"] = "true",
+                ["PythonHomeVariable"] = "PyHome", ["PythonPathVariable"] = "PyPath", ["PythonDLLVariable"] = "PyDll", ["File"] = "f" });
+
+            Assert.Empty(errors);
+        }
     }
 }
