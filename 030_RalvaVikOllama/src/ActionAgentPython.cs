@@ -328,18 +328,18 @@ namespace RalvaVik.Ollama
                 {
                     if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_HOME]))
                         errors.Add("Python Home is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH]))
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH]))
                         errors.Add("Python Path is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL]))
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL]))
                         errors.Add("Python DLL Path is not specified");
                 }
                 else
                 {
                     if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_HOME_VAR]))
                         errors.Add("Python Home is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH_VAR]))
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH_VAR]))
                         errors.Add("Python Path is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL_VAR]))
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL_VAR]))
                         errors.Add("Python DLL Path is not specified");
                 }
             }
