@@ -239,23 +239,23 @@ namespace RalvaVik.OpenAIAssistant
             config = new Configuration() { Parameters = parameters };
             var errors = new List<string>();
 
-            // Validation still demands Path and DLL with GPU acceleration chosen, although the
-            // form hides them then.
+            // With GPU acceleration chosen only Python Home is demanded, as the form hides Path
+            // and DLL then.
             if (!UseEnvironmentVariables)
             {
                 if (!UseConnVariables)
                 {
                     if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_HOME])) errors.Add("Python Home is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH])) errors.Add("Python Path is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL])) errors.Add("Python DLL Path is not specified");
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH])) errors.Add("Python Path is not specified");
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL])) errors.Add("Python DLL Path is not specified");
 
                 }
 
                 else
                 {
                     if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_HOME_VAR])) errors.Add("Python Home is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH_VAR])) errors.Add("Python Path is not specified");
-                    if (string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL_VAR])) errors.Add("Python DLL Path is not specified");
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_PATH_VAR])) errors.Add("Python Path is not specified");
+                    if (Accelerator != "GpuAccelerated" && string.IsNullOrWhiteSpace(config[ATTR_PYTHON_DLL_VAR])) errors.Add("Python DLL Path is not specified");
                 }
                 
             }
