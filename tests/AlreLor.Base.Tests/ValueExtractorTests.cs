@@ -88,6 +88,15 @@ namespace AlreLor.Base.Tests
         }
 
         [Fact]
+        public void RegEx_EmptyDateGroupGivesNull()
+        {
+            var ve = new RegExValueExtractor(@"^(?<D__DATE>[\d-]*)\s*(?<Msg>.*)");
+            ve.Init();
+            ve.SetObject("no date");
+            Assert.Null(ve.GetValue(ve.GetFieldIndex("D__DATE")));
+        }
+
+        [Fact]
         public void Dictionary_ReadsValuesByKey()
         {
             IValuesExtractor ve = new DictionaryExtractor(new Dictionary<string, object> { ["Name"] = "a", ["Count"] = 3 });

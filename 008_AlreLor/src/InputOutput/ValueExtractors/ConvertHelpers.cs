@@ -57,12 +57,16 @@ namespace AlreLor.InputOutput.ValueExtractors
         /// <summary>Keeps only the date part of the parsed value.</summary>
         public class DateTimeConverterDateOnly : ConverterBase
         {
+            protected internal override bool CustomNullHandling => true;
+
             public override object StringToField(string from) => DateTime.Parse(from, CultureInfo.CurrentCulture).Date;
         }
 
         /// <summary>Parses a time of day; the result is that time on DateTime.MinValue's date.</summary>
         public class DateTimeConverterTimeOnly : ConverterBase
         {
+            protected internal override bool CustomNullHandling => true;
+
             public override object StringToField(string from) => DateTime.MinValue + DateTime.Parse(from, CultureInfo.CurrentCulture).TimeOfDay;
         }
     }
