@@ -404,6 +404,7 @@ Public Class MediaFilesMetaDataInputFormat
 "bmp",
 "gif",
 "jpeg",
+"jpg",
 "pbm",
 "pgm",
 "ppm",
@@ -411,6 +412,7 @@ Public Class MediaFilesMetaDataInputFormat
 "pcx",
 "png",
 "tiff",
+"tif",
 "dng",
 "svg"
 }
