@@ -450,7 +450,7 @@ Partial Public Class frmLogReportCommand
         If fname = "" Then
             Dim sFilenName = ServiceProviders.Instance.GetProvider(Of ICommonDialogsService).ShowSaveFile((If(Query Is Nothing, Text, Query.sfld_QueryName)).ReplaceAll(Path.GetInvalidFileNameChars, " "), "Tab Separated Values file (TSV) (*.tsv)|*.tsv|Comma Separated Values file (CSV) (*.csv)|*.csv|Microsoft .NET DataTable with schema (*.schema.dt.xml)|*.dt.xml|Microsoft .NET DataTable without schema (*.dt.xml)|*.dt.xml|Microsoft .NET DataSet with schema (*.schema.ds.xml)|*.ds.xml|Microsoft .NET DataSet without schema (*.ds.xml)|*.ds.xml", Nothing, 0)
             If sFilenName Is Nothing Then Return
-            If sFilenName.IndexOf(".schema.", StringComparison.OrdinalIgnoreCase) >= 0 Then bWriteSchema = False
+            If sFilenName.IndexOf(".schema.", StringComparison.OrdinalIgnoreCase) < 0 Then bWriteSchema = False
             fname = sFilenName
 
         End If
@@ -477,11 +477,11 @@ Partial Public Class frmLogReportCommand
                     oDS = oDT.DataSet
                 End If
             End If
-            oDS.WriteXml(fname, IIf(bWriteSchema, XmlWriteMode.WriteSchema, XmlWriteMode.WriteSchema))
+            oDS.WriteXml(fname, IIf(bWriteSchema, XmlWriteMode.WriteSchema, XmlWriteMode.IgnoreSchema))
         ElseIf fname.ToLower.EndsWith(".dt.xml") Then
             ' A DataSet's results (as SQLite gives) are written from their first table, as the csv is.
             Dim oDT As DataTable = If(TypeOf Results.Data Is DataSet, CType(Results.Data, DataSet).Tables(0), CType(Results.Data, DataTable))
-            oDT.WriteXml(fname, IIf(bWriteSchema, XmlWriteMode.WriteSchema, XmlWriteMode.WriteSchema))
+            oDT.WriteXml(fname, IIf(bWriteSchema, XmlWriteMode.WriteSchema, XmlWriteMode.IgnoreSchema))
         ElseIf fname.ToLower.EndsWith(".csv") Then
             DataTableHelpers.DataTable2CSV(Results.Data, fname)
         Else

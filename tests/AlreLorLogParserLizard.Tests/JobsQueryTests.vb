@@ -107,6 +107,14 @@ Public Class JobsQueryTests
     End Sub
 
     <Fact>
+    Public Sub ResultsSavedAsDataSetWithoutSchemaHoldNoSchema()
+        Dim file = Path.Combine(JobsSetup.Root(), "plain.ds.xml")
+        RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 5 AS N", withResults:=Sub(w) JobsSetup.RunAnswering(Sub() JobsSetup.ClickItem(w, "Save Results to File"), JobsSetup.FileAnswer(file)))
+        Assert.Contains("<N>5</N>", IO.File.ReadAllText(file))
+        Assert.DoesNotContain("xs:schema", IO.File.ReadAllText(file))
+    End Sub
+
+    <Fact>
     Public Sub RunWithParametersDialogRunsAndSavesAsChosen()
         Dim outDir = Path.Combine(JobsSetup.Root(), "rwp")
         Dim autoRun As Control = Nothing, atAutoRun As Control = Nothing
