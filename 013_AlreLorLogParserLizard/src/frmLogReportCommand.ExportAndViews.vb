@@ -507,9 +507,13 @@ Partial Public Class frmLogReportCommand
         Dim fname As String = ServiceProviders.Instance.GetProvider(Of Services.UI.ICommonDialogsService).ShowSaveFile(Query.sfld_QueryName, "LPL Chart Properties File (*.LplChartProps)|*.LplChartProps|All files (*.*)|*.*", Nothing, 0)
         If fname Is Nothing Then Return
         WinForms.GlobalProperties.AppForms.StatusBarText = "Saving file..."
-        GlobalAppProperties.AppForms?.ShowWaitForm(Nothing, Nothing)
+        Try
+            GlobalAppProperties.AppForms?.ShowWaitForm(Nothing, Nothing)
 
-        chrtResultsChart.SaveToFile(fname)
+            chrtResultsChart.SaveToFile(fname)
+        Finally
+            GlobalAppProperties.AppForms?.CloseWaitForm()
+        End Try
 
     End Sub
 
