@@ -11,9 +11,8 @@ Public Class ExportToPDFAsync
                                                    op = If(localOptions, New PdfExportOptions)
                                                    ' Without caller options, only page 1 is exported.
                                                    If localOptions Is Nothing Then op.PageRange = "1"
-                                                   ' The path is the startup folder with a .pdf
-                                                   ' extension, e.g. C:\App gives C:\App.pdf.
-                                                   link1.PrintingSystemBase.Document.AsyncExportToPdf(System.IO.Path.ChangeExtension(Application.StartupPath, ".pdf"), op)
+                                                   ' Each export goes to a new file in the temp folder.
+                                                   link1.PrintingSystemBase.Document.AsyncExportToPdf(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "lpl" & Guid.NewGuid().ToString("N") & ".pdf"), op)
                                                End Sub
 
 
