@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 using System.Threading;
 using System.Threading.Tasks;
 using System.Windows.Forms;
@@ -33,6 +34,29 @@ public class DotNetFormTests
         string result = DotNetForm.ShowSettingForm(0);
         Assert.Matches("^" + length + @"!br!\d+!br!\d+$", result);
         Assert.StartsWith(result + "!br!", DotNetForm.GetSettings());
+    }
+
+    [DllImport("libX11.so.6")] static extern IntPtr XOpenDisplay(IntPtr name);
+    [DllImport("libX11.so.6")] static extern int XSetInputFocus(IntPtr display, IntPtr window, int revertTo, IntPtr time);
+    [DllImport("libX11.so.6")] static extern int XCloseDisplay(IntPtr display);
+
+    [Fact]
+    public void SettingForm_Enter_ReturnsSameFieldsAsOk()
+    {
+        // Xvfb has no window manager: the dialog gets the X input focus, as a click would give it, before Enter is pressed.
+        Task.Run(() =>
+        {
+            for (int i = 0; i < 200 && !(SettingForm.form != null && SettingForm.form.Visible); i++) Thread.Sleep(50);
+            Thread.Sleep(200);
+            SettingForm.form.Invoke((Action)(() =>
+            {
+                IntPtr d = XOpenDisplay(IntPtr.Zero);
+                XSetInputFocus(d, SettingForm.form.Handle, 1, IntPtr.Zero);
+                XCloseDisplay(d);
+                SendKeys.SendWait("{ENTER}");
+            }));
+        });
+        Assert.Matches(@"^\d+!br!\d+!br!\d+$", DotNetForm.ShowSettingForm(0));
     }
 
     [Fact]

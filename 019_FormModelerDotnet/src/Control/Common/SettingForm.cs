@@ -229,8 +229,9 @@ namespace FormModeler_Dotnet.Control.Common
             }
             else if (e.KeyCode == Keys.Return)
             {
-                // Unlike OK, Enter stores only the length text in result.
-                result = te_maxflattie.Text;
+                // Same result as OK: length, width index and height index joined by "!br!".
+                result = te_maxflattie.Text + "!br!" + cb_eurosize_width.SelectedIndex + "!br!"
+               + cb_eurosize_height.SelectedIndex;
 
                 Settings.Default.FlattieLength = te_maxflattie.Text;
                 Settings.Default.EuroWidth = cb_eurosize_width.SelectedIndex;
