@@ -39,6 +39,7 @@ namespace WsPBM.ADM
                     Cmbusuario.DataTextField = "Login";
                     Cmbusuario.DataSource = _persistencia.ExeculteReader("Select login from DETNEW..Usuario where Tipo IN('G','A') order by login");
                     Cmbusuario.DataBind();
+                    ((OleDbDataReader)Cmbusuario.DataSource).Close();
                 }
 
             }

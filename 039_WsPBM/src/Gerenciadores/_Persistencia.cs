@@ -27,7 +27,10 @@ namespace WsPBM.Gerenciadores
             strconexao = ConfiguraWS.Conexao;
             cnn = new OleDbConnection(ConfiguraWS.Conexao);
             Statica.CodEmpresa = ConfiguraWS.CodEmpresa;
+            // The connection is tried here and closed again: each command opens it and closes
+            // what it opened, so an instance holds no pooled connection between commands.
             connectar();
+            cnn.Close();
             
         }
         public bool connectar()
@@ -42,33 +45,42 @@ namespace WsPBM.Gerenciadores
 
         public object ExeculteScalar(string SqlCom)
         {
+            bool aberta = cnn.State == ConnectionState.Open;
             connectar();
             commando = new OleDbCommand(SqlCom, cnn);
-            return commando.ExecuteScalar();
+            try { return commando.ExecuteScalar(); }
+            finally { if (!aberta) cnn.Close(); }
         }
         public void ExeculteNoQuery(string SqlCom)
         {
+            bool aberta = cnn.State == ConnectionState.Open;
             connectar();
             commando = new OleDbCommand(SqlCom, cnn);
-            commando.ExecuteNonQuery();
+            try { commando.ExecuteNonQuery(); }
+            finally { if (!aberta) cnn.Close(); }
             _Replic R = new _Replic();
             R.GravaComando(Statica.CodEmpresa, PBM.Criptografia.EncryptPassword(SqlCom));
         }
 
         public void ExeculteNoQuerySR(string SqlCom, params object[] valores)
         {
+            bool aberta = cnn.State == ConnectionState.Open;
             connectar();
             commando = new OleDbCommand(SqlCom, cnn);
             foreach (object valor in valores)
                 commando.Parameters.AddWithValue("?", valor);
-            commando.ExecuteNonQuery();
+            try { commando.ExecuteNonQuery(); }
+            finally { if (!aberta) cnn.Close(); }
         }
 
         public OleDbDataReader ExeculteReader(string SqlCom)
         {
+            // A reader that opened the connection closes it when the caller closes the reader; one
+            // read while another reader holds it open leaves it open.
+            bool aberta = cnn.State == ConnectionState.Open;
             connectar();
             commando = new OleDbCommand(SqlCom, cnn);
-            return commando.ExecuteReader();
+            return commando.ExecuteReader(aberta ? CommandBehavior.Default : CommandBehavior.CloseConnection);
         }
         public OleDbDataAdapter ExeculteAdapter(string SqlCom)
         {

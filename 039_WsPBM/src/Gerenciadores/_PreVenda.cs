@@ -432,6 +432,7 @@ namespace WsPBM.Gerenciadores
                 Autss.Add(Aut);
 
             }
+            DadosPV.Close();
             return Autss;
         }
         public List<Autorizacao> PesquisaPreVendas(string Status, DateTime DataIni, DateTime DataF)
