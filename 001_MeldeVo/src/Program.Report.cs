@@ -272,7 +272,7 @@ namespace MeldeVo
                     report.Parameters[0].Visible = false;
                 }
                 // The export format depends only on the output file's extension. A path with no
-                // extension gives "" and matches no branch.
+                // extension gives "" and matches no branch, which is reported as an error.
                 string extensao = System.IO.Path.GetExtension(Program.parametro1);
 
                 // Comparison is done on the lowercased extension, so ".PDF" and ".pdf" both reach
@@ -314,9 +314,12 @@ namespace MeldeVo
                 }
                 else if (extensao.ToLower() == ".xlsx")
                 {
-                    // When no branch matches, nothing is written and no exception is raised, so
-                    // GenerateReport still returns the success values.
                     report.ExportToXlsx(Program.parametro1);
+                }
+                else
+                {
+                    // No exporter for this extension: GenerateReport returns its "ERRO_" values.
+                    throw new NotSupportedException("Extensão de arquivo não suportada: \"" + extensao + "\"");
                 }
 
             }

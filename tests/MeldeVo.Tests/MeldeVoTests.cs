@@ -80,12 +80,12 @@ public class MeldeVoTests
     }
 
     [Fact]
-    public void GenerateReport_UnknownExtensionWritesNothingButSucceeds()
+    public void GenerateReport_UnknownExtensionWritesNothingAndIsError()
     {
         string output = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".jpg");
         string codigoErro = null;
-        Assert.Equal(" ", new Report().GenerateReport(new[] { Layout("a"), output }, ref codigoErro));
-        Assert.Equal(" ", codigoErro);
+        Assert.StartsWith("Erro: ", new Report().GenerateReport(new[] { Layout("a"), output }, ref codigoErro));
+        Assert.StartsWith("ERRO_", codigoErro);
         Assert.False(File.Exists(output));
     }
 
