@@ -314,8 +314,8 @@ namespace RalvaVik.Ollama
 
         /// <summary>
         /// Stores the parameters as config, so the computed properties below read them. Python
-        /// settings are checked only when environment variables are not used. Note that this path
-        /// requires Python path and DLL even in GPU mode, while the template hides them there.
+        /// settings are checked only when environment variables are not used. Python path and DLL
+        /// are asked for only outside GPU mode, as the template hides them there.
         /// </summary>
         public string[] Validate(IDictionary<string, string> parameters)
         {
