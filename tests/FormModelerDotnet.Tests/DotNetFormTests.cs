@@ -11,7 +11,7 @@ using Xunit;
 
 public class DotNetFormTests
 {
-    // Waits on another thread for the dialog to show, then (after an optional edit) clicks one of its buttons on the dialog's own thread.
+    // Waits on another thread for the dialog to show, then (after an optional edit) clicks one of its buttons, if one is named, on the dialog's own thread.
     static Task<Form> ClickWhenShown(Func<Form> find, string button, Action<Form> edit = null)
     {
         return Task.Run(() =>
@@ -19,7 +19,7 @@ public class DotNetFormTests
             Form f = null;
             for (int i = 0; i < 200 && !((f = find()) != null && f.IsHandleCreated && f.Visible); i++) Thread.Sleep(50);
             Thread.Sleep(200);
-            f.Invoke((Action)(() => { edit?.Invoke(f); ((Button)f.Controls.Find(button, true)[0]).PerformClick(); }));
+            f.Invoke((Action)(() => { edit?.Invoke(f); if (button != null) ((Button)f.Controls.Find(button, true)[0]).PerformClick(); }));
             return f;
         });
     }
@@ -44,17 +44,12 @@ public class DotNetFormTests
     public void SettingForm_Enter_ReturnsSameFieldsAsOk()
     {
         // Xvfb has no window manager: the dialog gets the X input focus, as a click would give it, before Enter is pressed.
-        Task.Run(() =>
+        ClickWhenShown(() => SettingForm.form, null, f =>
         {
-            for (int i = 0; i < 200 && !(SettingForm.form != null && SettingForm.form.Visible); i++) Thread.Sleep(50);
-            Thread.Sleep(200);
-            SettingForm.form.Invoke((Action)(() =>
-            {
-                IntPtr d = XOpenDisplay(IntPtr.Zero);
-                XSetInputFocus(d, SettingForm.form.Handle, 1, IntPtr.Zero);
-                XCloseDisplay(d);
-                SendKeys.SendWait("{ENTER}");
-            }));
+            IntPtr d = XOpenDisplay(IntPtr.Zero);
+            XSetInputFocus(d, f.Handle, 1, IntPtr.Zero);
+            XCloseDisplay(d);
+            SendKeys.SendWait("{ENTER}");
         });
         Assert.Matches(@"^\d+!br!\d+!br!\d+$", DotNetForm.ShowSettingForm(0));
     }
