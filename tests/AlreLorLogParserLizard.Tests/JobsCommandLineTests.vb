@@ -23,7 +23,7 @@ Public Class JobsCommandLineTests
         Assert.True(LocalWebServer.WebServer.Instance.IsActive, "web server not started")
         LocalWebServer.WebServer.Instance.StopServer()
         ' The query window closes without an offer to save: opening and running a query edits nothing.
-        Assert.True(JobsSetup.WaitFor(Function() main.IsDisposed OrElse Not CBool(main.Invoke(Function() main.MdiChildren.OfType(Of frmLogReportCommand)().Any(Function(w) w.Visible))), reply:=DialogResult.No), "query window stayed open")
+        Assert.True(JobsSetup.WaitFor(Function() main.IsDisposed OrElse Not main.IsHandleCreated OrElse Not CBool(main.Invoke(Function() main.MdiChildren.OfType(Of frmLogReportCommand)().Any(Function(w) w.Visible))), reply:=DialogResult.No), "query window stayed open")
         Assert.DoesNotContain(JobsSetup.Dialogs, Function(d) d.Contains("Closing: Numbers"))
         Dim lines = File.ReadAllLines(csv).Where(Function(l) l.Trim() <> "").Select(Function(l) l.Trim(""""c)).ToArray()
         Assert.Equal({"N", "1", "2", "3"}, lines)
