@@ -496,12 +496,9 @@ namespace EvveTia.Classes.Notas
             if (lstBoletoItens.Count > 0)
             {
                 var boletoCab = new NfEntradaBoletoCab { ChaveNFE = nfCab.ChaveNFE, CodEmpresa = nfCab.CodEmpresa, NumLanc = nfCab.NumLanc, NumNF = nfCab.NumNF };
-                // This existence check reads the database before the batch runs. The batch deletes
-                // the slip header, so when one already existed, no new slip header is inserted.
-                if (!NfEntradaBoletoCab.ExistBoletoCab(boletoCab))
-                {
-                    lstCommand.AddRange(new List<NfEntradaBoletoCab> { boletoCab }.GerarListaComandos());
-                }
+                // The batch has already deleted the slip header above, so it is always inserted
+                // again with the slip items.
+                lstCommand.AddRange(new List<NfEntradaBoletoCab> { boletoCab }.GerarListaComandos());
                 lstCommand.AddRange(lstBoletoItens.GerarListaComandos());
             }
             new DbHelper().ExecuteNonQueryListaComandos(lstCommand, eTipoReplicacao.Replicacao2, new[] { nfCab.CodEmpresa });
