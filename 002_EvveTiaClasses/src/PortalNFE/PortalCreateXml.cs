@@ -237,14 +237,14 @@ namespace EvveTia.Classes.PortalNFE
             var imposto = new XElement(ns + "imposto");
 
             XElement icms;
-            // The child element name is "ICMS" plus the CST text, so CST "0" and "00" produce
-            // different element names.
+            // The child element name is "ICMS" plus the CST text; CST "0" is written as ICMS00
+            // with CST 00.
             if ((nfeIten.CST == "00") || (nfeIten.CST == "0"))
             {
                 icms = new XElement(ns + "ICMS",
-                    new XElement(ns + "ICMS" + nfeIten.CST,
+                    new XElement(ns + "ICMS00",
                         new XElement(ns + "orig", nfeIten.Origem),
-                        new XElement(ns + "CST", nfeIten.CST),
+                        new XElement(ns + "CST", "00"),
                         new XElement(ns + "modBC", nfeIten.ModBCIcms),
                         new XElement(ns + "vBC", nfeIten.ValorBCIcms),
                         new XElement(ns + "pICMS", nfeIten.AliquotaIcms),
