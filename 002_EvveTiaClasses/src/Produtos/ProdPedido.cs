@@ -1,4 +1,5 @@
 using EvveTia.Classes.AcessoDados;
+using EvveTia.Classes.Config;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -54,8 +55,8 @@ namespace EvveTia.Classes.Produtos
             // queries all products. The constant 1 fills the order column, and QuantAtual totals
             // of NULL become 0.
             string query = "Select CodEmpresa,1,CodProduto,coalesce(SUM(QuantAtual), 0) " +
-                "From DETNEW..PedidoRetornos " +
-                (!string.IsNullOrEmpty(Codigos) ? " Where CodProduto IN(" + string.Join(",", Codigos.Split(',').Select(s => long.Parse(s.Trim()))) + ") " : "") +
+                "From DETNEW..PedidoRetornos Where CodEmpresa IN(" + Lojas.ToStringIn() + ") " +
+                (!string.IsNullOrEmpty(Codigos) ? " And CodProduto IN(" + string.Join(",", Codigos.Split(',').Select(s => long.Parse(s.Trim()))) + ") " : "") +
                 " Group by CodEmpresa,CodProduto";
             using (IDataReader dr = DAL.GetDataReader(CommandSql.Select(query)))
             {
