@@ -486,7 +486,7 @@ namespace EvveTia.Classes.Produtos
                             BProdFabricante = new ProdFabricante
                             {
                                 CodFabricante = dr.GetInt32(2),
-                                NomeFantasia = dr.GetString(12)
+                                NomeFantasia = dr[12] != DBNull.Value ? dr.GetString(12) : null
                             }
                         });
                     }
@@ -1420,7 +1420,7 @@ namespace EvveTia.Classes.Produtos
             dtRetorno.Columns.Add("CUSTONF", typeof(decimal), "PrecoCusto");
             dtRetorno.Columns.Add("PercPrecoDelimitador", typeof(decimal));
 
-            // This loop has no catch. A DBNull price or a zero reference value throws and aborts
+            // This loop has no catch. A DBNull price other than the delimiter throws and aborts
             // the whole call.
             foreach (DataRow dr in dtRetorno.Rows)
             {
@@ -1439,8 +1439,9 @@ namespace EvveTia.Classes.Produtos
 
                 // Delimiter as a percentage over the reference, sign flipped for PrecoMaximo.
                 // Example: 12.00 against 10.00 gives 20. Unlike the suggested prices, this value
-                // is not rounded.
-                dr["PercPrecoDelimitador"] = (Convert.ToDecimal(dr["PrecoDelimitador"]) - Convert.ToDecimal(dr[Prp.PrecoReferencia])) / Convert.ToDecimal(dr[Prp.PrecoReferencia]) * 100 * (Prp.PrecoReferencia.ToUpper() == "PRECOMAXIMO" ? -1 : 1);
+                // is not rounded. A missing delimiter counts as 0, and a zero reference gives 0.
+                if (dr["PrecoDelimitador"] == DBNull.Value) dr["PrecoDelimitador"] = Convert.ToDecimal(0);
+                dr["PercPrecoDelimitador"] = Convert.ToDecimal(dr[Prp.PrecoReferencia]) == 0 ? 0 : (Convert.ToDecimal(dr["PrecoDelimitador"]) - Convert.ToDecimal(dr[Prp.PrecoReferencia])) / Convert.ToDecimal(dr[Prp.PrecoReferencia]) * 100 * (Prp.PrecoReferencia.ToUpper() == "PRECOMAXIMO" ? -1 : 1);
 
                 if (NovaMargem2 > 0)
                 {
@@ -1560,7 +1561,7 @@ namespace EvveTia.Classes.Produtos
                             BProdFabricante = new ProdFabricante
                             {
                                 CodFabricante = dr.GetInt32(2),
-                                NomeFantasia = dr.GetString(12)
+                                NomeFantasia = dr[12] != DBNull.Value ? dr.GetString(12) : null
                             }
                         });
                     }
