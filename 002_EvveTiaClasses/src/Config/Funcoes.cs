@@ -410,8 +410,7 @@ namespace EvveTia.Classes.Config
 
             try
             {
-                // Any failure returns a fresh new T() rather than null, so callers cannot tell bad
-                // XML from an empty object.
+                // Any failure returns null, so callers can tell bad XML from an empty object.
                 result = new T();
                 System.IO.StringReader reader = new System.IO.StringReader(xml);
                 xmlSerializer = new System.Xml.Serialization.XmlSerializer(result.GetType());
@@ -420,7 +419,7 @@ namespace EvveTia.Classes.Config
             }
             catch (Exception)
             {
-                return result;
+                return default(T);
             }
         }
         #endregion
