@@ -99,6 +99,7 @@ namespace EvveTia.Classes.Produtos {
         public int PagaComissao { get; set; } = 0;
 
         public static List<Produto> lstGeral = new List<Produto>();
+        private static string filtroGeral;
 
         public class ProdutoGrupo {
 
@@ -470,10 +471,10 @@ namespace EvveTia.Classes.Produtos {
             try {
 
                 // When Origem is above zero, the list from the last load is returned while it is
-                // under 5 minutes old, whatever SoControlado or FiltraDesativado ask for. The
-                // cache is shared across all callers through static fields.
+                // under 5 minutes old and was loaded with the same Origem, SoControlado and
+                // FiltraDesativado. The cache is shared across all callers through static fields.
                 if (Origem > 0)
-                    if ((DateTime.Now - UltAtualizacao).TotalMinutes < 5)
+                    if ((DateTime.Now - UltAtualizacao).TotalMinutes < 5 && filtroGeral == Origem + ";" + SoControlado + ";" + FiltraDesativado)
                         return lstGeral;
 
 
@@ -514,6 +515,7 @@ namespace EvveTia.Classes.Produtos {
                 // The timestamp and the list are set only after a full read succeeds, so a failed
                 // query leaves the previous cache in place.
                 UltAtualizacao = DateTime.Now;
+                filtroGeral = Origem + ";" + SoControlado + ";" + FiltraDesativado;
                 lstGeral = lista;
                 return lstGeral;
             }
