@@ -65,7 +65,7 @@ namespace WsPBM.Gerenciadores
 
             DataTable dt = new DataTable();
 
-            dt.Load(_persistencia.ExeculteReader("Select cpf,NomeVendedor from Vendedor order by Nome"));
+            dt.Load(_persistencia.ExeculteReader("Select cpf,NomeVendedor from Vendedor order by NomeVendedor"));
 
             return dt;
 
