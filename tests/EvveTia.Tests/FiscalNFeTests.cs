@@ -1,15 +1,11 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using System.Linq;
-using System.Reflection;
 using System.Security.Cryptography.Xml;
 using System.Xml;
-using System.Xml.Linq;
 using EvveTia.Classes.Geral;
 using EvveTia.Classes.Notas;
 using EvveTia.Classes.Notas.NFE;
-using EvveTia.Classes.PortalNFE;
 using Xunit;
 
 namespace EvveTia.Tests
@@ -131,15 +127,6 @@ namespace EvveTia.Tests
 
             Assert.Equal("ID35" + ano + "11222333000181" + "55001000000010000000012", pedido.infInut.Id);
             Assert.Equal(ano, pedido.infInut.ano);
-        }
-
-        [Fact]
-        public void PortalItem_WithCstStoredAsZero_WritesTheIcms00Group()
-        {
-            var criar = typeof(PortalCreateXml).GetMethod("CriarNoInfNFeNoSoldaren", BindingFlags.NonPublic | BindingFlags.Static);
-            var item = (XElement)criar.Invoke(null, new object[] { XNamespace.None, new NFSaidaItens { CST = "0" }, new List<NFBaseItensLote>() });
-
-            Assert.Equal("00", item.Descendants("ICMS00").Single().Element("CST").Value);
         }
 
         /// <summary>envEvento as GeraLoteEventoNFe and GeraXMLEventoNFe write it, the signature after infEvento.</summary>

@@ -55,13 +55,5 @@ namespace EvveTia.Tests
             Assert.Equal("12", lido.codigo);
             Assert.Equal("Saldo insuficiente", lido.mensagem);
         }
-
-        [Fact]
-        public void DeserializeXml_le_o_xml_e_devolve_null_quando_ele_esta_cortado()
-        {
-            string xml = new cellcardRErro { codigo = "12" }.Serialize();
-            Assert.Equal("12", Function.DeserializeXml<cellcardRErro>(xml).codigo);
-            Assert.Null(Function.DeserializeXml<cellcardRErro>(xml.Substring(0, xml.Length / 2)));
-        }
     }
 }

@@ -152,21 +152,21 @@ namespace EvveTia.Classes.Integracoes.ClienteMelhorCompra
                 // below.
                 string mensagem = (retornoApp.mensage ?? string.Empty).Replace("'", "''");
       
-                // On success, the code inserts a log row when the company has no loyalty log row
-                // for that day. When one exists, it updates the company's rows of that day to status 1.
+                // On success, the code inserts a log row when the loyalty log has no row for that
+                // day. When one exists, it updates the day's log rows to status 1.
                 if (retornoApp.status == 200)
                 {
                     // Placeholder 0 uses the default DateTime format, so the date lookup depends
                     // on the current culture.
                     string sql = string.Format(
-                   @"declare @DataReferencia as date = (select top(1) Data from HISTORICO..LogClienteMelhorCompra where cast(data as date) = '{0}' and CodEmpresa = {1})
+                   @"declare @DataReferencia as date = (select top(1) Data from HISTORICO..LogClienteMelhorCompra where cast(data as date) = '{0}')
                                     if @DataReferencia is null
 	                                    begin
 		                                    INSERT INTO HISTORICO..LogClienteMelhorCompra VALUES({1}, '{2}', '{3}', 1)
 	                                    end 
                                     else
 	                                    begin
-		                                    UPDATE HISTORICO..LogClienteMelhorCompra set Status = 1, Mensagem = '{4}'  where cast(data as date) = '{5}' and CodEmpresa = {1}
+		                                    UPDATE HISTORICO..LogClienteMelhorCompra set Status = 1, Mensagem = '{4}'  where cast(data as date) = '{5}'
 	                                    end", dataReferencia, codEmpresa, dataReferencia.ToString(), mensagem, mensagem, dataReferencia);
                     database.ExecuteNonQuery(DbHelper.CriarComando(sql), eTipoReplicacao.SomenteLocal);
                 }
