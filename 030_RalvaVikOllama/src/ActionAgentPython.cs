@@ -502,9 +502,9 @@ namespace RalvaVik.Ollama
                             // Grid names for messages have the form "messages.<role>.content", so
                             // index 1 is the role.
                             var role = input.Split('.')[1];
-                            // Throws if the event lacks the mapped field, and that exception
-                            // escapes the per-event try blocks.
-                            var content = eventObj[mapping].ToString();
+                            // A mapped field the event lacks reads as no content, so that message
+                            // is dropped below, as other lacking fields go in as null.
+                            var content = eventObj[mapping]?.ToString();
 
                             // Empty message contents are dropped so the model never sees a blank
                             // turn.

@@ -65,10 +65,11 @@ namespace RalvaVik.Tests
                         Setting("DropDown", "OllamaHostUrl", chat.Url), Setting("DropDown", "OllamaModel", "llama3"),
                         Upload("JsonStructureFile", "chat.json", "{\"messages\": {\"system\": {\"content\": \"\"}, \"user\": {\"content\": \"\"}}}"),
                         Setting("Grid", "InputGrid", "[{'Name': 'messages.system.content', 'Mapping': 'Sys'}, {'Name': 'messages.user.content', 'Mapping': 'Question'}]")),
-                    "Sys:String,Question:String", new[] { new[] { new { Sys = "Be brief", Question = "It's 'quoted'?" } } }));
+                    "Sys:String,Question:String", new[] { new object[] { new { Sys = "Be brief", Question = "It's 'quoted'?" }, new { Sys = "Be brief" } } }));
 
                 Assert.DoesNotContain("error:", errors);
                 Assert.Equal("system: Be brief | user: It's 'quoted'? @", (string)JArray.Parse(output.Split('\t')[1])[0]["GeneratedText"]);
+                Assert.Equal("system: Be brief @", (string)JArray.Parse(output.Split('\t')[1])[1]["GeneratedText"]);
             }
         }
 
