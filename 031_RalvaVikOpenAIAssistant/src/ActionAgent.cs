@@ -369,13 +369,13 @@ namespace RalvaVik.OpenAIAssistant
             {
                 foreach (JObject evt in events)
                 {
-                    // One dictionary is reused for every record in the batch, so only user_input
-                    // changes between records; thread_id keeps the value set before the loop even
-                    // after threadId is updated.
+                    // One dictionary is reused for every record in the batch; user_input changes
+                    // per record, an absent field giving an empty message, and thread_id follows
+                    // threadId as records update it.
                     if (!inputDict.ContainsKey("user_input"))
-                        inputDict.Add("user_input", evt[config[ATTR_USER_INPUT]].ToString());
+                        inputDict.Add("user_input", evt[config[ATTR_USER_INPUT]]?.ToString());
                     else
-                        inputDict["user_input"] = evt[config[ATTR_USER_INPUT]].ToString();
+                        inputDict["user_input"] = evt[config[ATTR_USER_INPUT]]?.ToString();
 
                     // Mapping always starts from the untouched resource script, so values placed
                     // for an earlier record never carry over.
@@ -480,6 +480,7 @@ namespace RalvaVik.OpenAIAssistant
                                     // for the next record and the next batch; if the script sets
                                     // no thread_id it becomes an empty string rather than null.
                                     threadId = thread?.ToString() ?? "";
+                                    if (PersistThread) inputDict[ATTR_THREAD_ID] = threadId;
                                     outEvents.Add(outEvent);
                                 }
                                 catch (Exception ex)

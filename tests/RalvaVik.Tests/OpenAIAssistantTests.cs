@@ -41,10 +41,11 @@ namespace RalvaVik.Tests
                         Setting("CheckBox", "UseEnvironmentVariables", true), Setting("DropDown", "Accelerator", "Cpu"),
                         Setting("TextBox", "OpenApiKey", "sk-test"), Setting("TextBox", "AssistantId", "asst_1"),
                         Setting("DropDown", "UserInput", "Q"), Setting("CheckBox", "PersistThread", true)),
-                    "Q:String", new[] { new[] { new { Q = "Hi" } }, new[] { new { Q = "Again" } } }), "OPENAI_BASE_URL", service.Url + "v1");
+                    "Q:String", new[] { new object[] { new { Q = "Hi" }, new { Q = "Again" } }, new object[] { new { Q = "More" }, new { } } }), "OPENAI_BASE_URL", service.Url + "v1");
 
                 Assert.Equal("", errors);
-                Assert.Equal("Output\t[{\"Q\":\"Hi\",\"AssistantMessage\":\"asst_1 heard: Hi (1)\"}]\nOutput\t[{\"Q\":\"Again\",\"AssistantMessage\":\"asst_1 heard: Again (2)\"}]\n", output);
+                Assert.Equal("Output\t[{\"Q\":\"Hi\",\"AssistantMessage\":\"asst_1 heard: Hi (1)\"},{\"Q\":\"Again\",\"AssistantMessage\":\"asst_1 heard: Again (2)\"}]\n" +
+                    "Output\t[{\"Q\":\"More\",\"AssistantMessage\":\"asst_1 heard: More (3)\"},{\"AssistantMessage\":\"asst_1 heard:  (4)\"}]\n", output);
             }
         }
 
