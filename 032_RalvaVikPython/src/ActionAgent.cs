@@ -525,10 +525,10 @@ namespace RalvaVik.Python
                         List<string> arguments = new List<string>();
                         // Arguments are taken in the mapping dictionary's order. They must line up
                         // with the sys.argv numbering that MapInputs gave the input lines in
-                        // script order. A missing event field fails here.
+                        // script order. A missing event field gives an empty argument.
                         foreach (KeyValuePair<string, string> mapping in mappingDict)
                         {
-                            arguments.Add(evt[mapping.Value].ToString());
+                            arguments.Add(evt[mapping.Value]?.ToString() ?? "");
                         }
 
                         // The interpreter is python.exe under PythonHome. With environment
@@ -581,8 +581,9 @@ namespace RalvaVik.Python
 
 
                             // Every configured output gets a key. An output the script did not
-                            // print is published as an empty string. When the output is empty, no
-                            // output fields are added at all.
+                            // print is published as an empty string, unless the appended input
+                            // payload holds that name. When the output is empty, no output fields
+                            // are added at all.
                             foreach (KeyValuePair<string, string> output in outputs)
                             {
                                 if (consoleOutput.ContainsKey(output.Key))
@@ -591,7 +592,7 @@ namespace RalvaVik.Python
                                 }
                                 else
                                 {
-                                    outputEvent.Add(output.Key, "");
+                                    if (!outputEvent.ContainsKey(output.Key)) outputEvent.Add(output.Key, "");
                                 }
                             }
                         }
@@ -653,7 +654,7 @@ namespace RalvaVik.Python
                                         }
                                         else
                                         {
-                                            outputEvent.Add(output.Key, "");
+                                            if (!outputEvent.ContainsKey(output.Key)) outputEvent.Add(output.Key, "");
                                         }
                                     }
 
@@ -747,7 +748,7 @@ namespace RalvaVik.Python
                         // literal, not as raw code, so it always reaches the script as text. For
                         // example, the field value it's a\b becomes 'it\'s a\\b'. The event field
                         // is looked up through the mapping, so each input variable must have a
-                        // mapping whose field exists in the event.
+                        // mapping; a field the event lacks gives an empty string.
                         string literal = ToPythonString(evt[mappingDict[varName]]);
                         newLine = inputInner.Replace(line, match => literal);
                     }
@@ -763,7 +764,7 @@ namespace RalvaVik.Python
 
         private static string ToPythonString(JToken value)
         {
-            string text = value.ToString();
+            string text = value?.ToString() ?? "";
             // Backslashes are doubled before quotes are escaped. In the other order, the backslash
             // added in front of each quote would itself be doubled and the quote would end the
             // literal. Carriage returns and newlines are escaped so the literal stays on one

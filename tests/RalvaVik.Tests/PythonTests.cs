@@ -44,7 +44,7 @@ namespace RalvaVik.Tests
                     Setting("CheckBox", "UseEnvironmentVariables", true), Upload("File", "double.py", Script),
                     Setting("Grid", "InputsGrid", "[{'Name': 'speed', 'Mapping': 'Speed'}]"),
                     Setting("Grid", "GlobalsGrid", "[{'Name': 'count'}]"),
-                    Setting("Grid", "OutputsGrid", "[{'Name': 'doubled', 'Type': 'Double'}, {'Name': 'count', 'Type': 'Int'}]"),
+                    Setting("Grid", "OutputsGrid", "[{'Name': 'doubled', 'Type': 'Double'}, {'Name': 'count', 'Type': 'Int'}, {'Name': 'Speed', 'Type': 'Double'}]"),
                     Setting("DropDown", "PayloadChange", "AppendToExisting")),
                 "Speed:Double", new[] { new[] { new { Speed = 60.0 }, new { Speed = 1.5 } } }));
 
@@ -75,9 +75,11 @@ namespace RalvaVik.Tests
                     Setting("CheckBox", "UseEnvironmentVariables", true), Upload("File", "fail.py", "speed = input('speed')\nresult = 1 / int(speed)\n"),
                     Setting("Grid", "InputsGrid", "[{'Name': 'speed', 'Mapping': 'Speed'}]"),
                     Setting("Grid", "OutputsGrid", "[{'Name': 'result', 'Type': 'Double'}]")),
-                "Speed:Int", new[] { new[] { new { Speed = 0 }, new { Speed = 4 } } }));
+                "Speed:Int", new[] { new object[] { new { Speed = 0 }, new { Other = 1 }, new { Speed = 4 } } }));
 
-            Assert.Contains("division by zero", run.Errors.Single().Message);
+            Assert.Contains("division by zero", run.Errors[0].Message);
+            Assert.Contains("invalid literal for int() with base 10: ''", run.Errors[1].Message);
+            Assert.Equal(2, run.Errors.Count);
             Assert.Equal(0.25, (double)run.Output().Single()["result"]);
         }
 
