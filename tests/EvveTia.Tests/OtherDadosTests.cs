@@ -40,6 +40,11 @@ namespace EvveTia.Tests
             DataBaseHelper.UrlBanco = SemServidor;
             Assert.Throws<SqlException>(() => RecImsCab.GravarLanc(Lancamento(), new List<RecImsItens>()));
             Assert.Throws<SqlException>(() => Transferencia.AlterarStatusLocal(new Transferencia { CodOrigem = 1, CodDestino = 2, CodProduto = 9, Id = 1 }));
+            var faixas = new System.Data.DataTable();
+            faixas.Columns.Add("VendasAcimaIgual", typeof(decimal));
+            faixas.Columns.Add("GeraPontos", typeof(int));
+            faixas.Rows.Add(100m, 2);
+            Assert.Throws<SqlException>(() => EvveTia.Classes.Beneficios.BeneficioFaixaPontuacao.GravarFaixasPontuacao(faixas.Rows, 3));
         }
 
         [Fact]
@@ -98,6 +103,8 @@ namespace EvveTia.Tests
             Assert.Equal(4, dal.LojaAtual);
             Assert.Equal("Data Source=127.0.0.1,1;User Id=u;Password=p;Connect Timeout=2;Initial Catalog=soldarenNEW", DataBaseHelper.UrlBanco);
             Assert.Throws<SqlException>(() => dal.Conveniados.Buscar(7L));
+            // Saving an existing member that cannot reach the database reports the failure.
+            Assert.False(dal.Conveniados.Gravar(new Conveniados { CodPessoa = 7 }));
             Assert.Throws<SqlException>(() => dal.Convenio.Listar());
             Assert.Throws<SqlException>(() => dal.ComprasConvenio.BuscaCompras(7, DateTime.Today.AddDays(-30), DateTime.Today, "%"));
             Assert.Throws<SqlException>(() => dal.ComprasConvenio.BuscaAutorizacoesFaturasAnaliticaAbertasEPendentes("7"));

@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using DalviZa.Db;
 using DalviZa.Util;
@@ -23,7 +24,7 @@ namespace EvveTia.Classes.Beneficios
 
         /// <summary>
         /// Replaces every band of the benefit with the rows still present in the table. Errors are
-        /// logged and swallowed, so the caller is never told the save failed.
+        /// logged and rethrown, so the caller is told the save failed.
         /// </summary>
         public static void GravarFaixasPontuacao(DataRowCollection faixasPontuacao, int codBeneficio)
         {
@@ -47,20 +48,24 @@ namespace EvveTia.Classes.Beneficios
                 }
 
                 // The delete runs even when nothing is left to insert, so an empty or all-deleted
-                // table clears every band of the benefit.
-                ExcluirFaixaPontuacao(codBeneficio);
+                // table clears every band of the benefit. Delete and insert run in one transaction,
+                // so a failed insert leaves the old bands.
+                var excluir = DbHelper.CriarComando("DELETE FROM DETNEW..BeneficioFaixaPontuacao WHERE CodBeneficio = @CodBeneficio");
+                excluir.AddParametros("@CodBeneficio", codBeneficio);
+                var comandos = new List<IDbCommand> { excluir };
 
                 if (insertValues.Length > 0)
                 {
                     // Drops the trailing comma left after the last "(...)," group.
                     insertValues = insertValues.Substring(0, insertValues.Length - 1);
-                    _db.ExecuteNonQuery(DbHelper.CriarComando($"INSERT INTO DETNEW..BeneficioFaixaPontuacao VALUES{insertValues}"),
-                        eTipoReplicacao.GeraUnica);
+                    comandos.Add(DbHelper.CriarComando($"INSERT INTO DETNEW..BeneficioFaixaPontuacao VALUES{insertValues}"));
                 }
+                _db.ExecuteNonQueryListaComandos(comandos, eTipoReplicacao.GeraUnica, null, true);
             }
             catch (Exception ex)
             {
                 Log.GerarLog(ex, "Beneficio", "GravarFaixasPontuacao");
+                throw;
             }
 
         }

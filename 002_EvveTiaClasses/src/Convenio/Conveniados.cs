@@ -70,15 +70,13 @@ namespace EvveTia.Classes.Convenio
             {
                 DbHelper Banco = new DbHelper();
                 // A positive code means an existing member: both rows are deleted and reinserted
-                // instead of updated, and each step is replicated. If a later step fails, the
-                // earlier deletes stay applied and the method only returns false.
+                // instead of updated, in one replicated transaction. If a step fails, none stays
+                // applied and the method returns false.
                 if (con.CodPessoa > 0)
                 {
 
-                    Banco.ExecuteNonQueryObjeto(con, eTipoPersistencia.EXCLUIR, eTipoReplicacao.REPLICAR);
-                    Banco.ExecuteNonQueryObjeto(con, eTipoPersistencia.INSERIR, eTipoReplicacao.REPLICAR);
-                    Banco.ExecuteNonQueryObjeto(con.BPessoa, eTipoPersistencia.EXCLUIR, eTipoReplicacao.REPLICAR);
-                    Banco.ExecuteNonQueryObjeto(con.BPessoa, eTipoPersistencia.INSERIR, eTipoReplicacao.REPLICAR);
+                    Banco.ExecuteNonQueryListaComandos(new[] { con.GerarComando(eTipoPersistencia.EXCLUIR), con.GerarComando(eTipoPersistencia.INSERIR),
+                        con.BPessoa.GerarComando(eTipoPersistencia.EXCLUIR), con.BPessoa.GerarComando(eTipoPersistencia.INSERIR) }, eTipoReplicacao.REPLICAR, null, true);
                 }
                 else
                 {

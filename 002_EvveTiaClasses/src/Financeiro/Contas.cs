@@ -289,9 +289,9 @@ namespace EvveTia.Classes.Financeiro
             saldo.SaldoAtual = 0.00;
             // Repeats the same end-of-day adjustment, so it has no further effect.
             DataF = new DateTime(DataF.Year, DataF.Month, DataF.Day, 23, 59, 59);
-            // Both settings are looked up by Geral.Geral.NumeroLoja, not by the Numloja argument.
-            string saldoini = DataBaseExtensoes.GetConfiguracaoGeral("C_SALDOINI_L" + Geral.Geral.NumeroLoja.ToString());
-            string datasaldoini = DataBaseExtensoes.GetConfiguracaoGeral("C_DATASALDOINI_L" + Geral.Geral.NumeroLoja.ToString());
+            // Both settings are looked up by the Numloja argument.
+            string saldoini = DataBaseExtensoes.GetConfiguracaoGeral("C_SALDOINI_L" + Numloja.ToString());
+            string datasaldoini = DataBaseExtensoes.GetConfiguracaoGeral("C_DATASALDOINI_L" + Numloja.ToString());
             // An empty setting counts as zero. Any other text is parsed with the current culture,
             // so the decimal separator must match that culture or the parse throws.
             double Saldoinicial = Convert.ToDouble(string.IsNullOrEmpty(saldoini) ? "0.00" : saldoini);
@@ -332,6 +332,7 @@ namespace EvveTia.Classes.Financeiro
                 saldo.CreditoReal = Convert.ToDouble(dataReader.GetValue(4));
                 saldo.DebitoReal = Convert.ToDouble(dataReader.GetValue(5));
             }
+            dataReader.Close();
 
 
             // Compares calendar days only. When the period starts on the configured date, the
@@ -380,6 +381,7 @@ namespace EvveTia.Classes.Financeiro
                     saldo.SaldoAtual = saldo.SaldoAnterior + (saldo.TotalCreditos - saldo.TotalDebitos);
                     saldo.SaldoReal = saldo.SaldoRAnterior + (saldo.CreditoReal - saldo.DebitoReal);
                 }
+                dataReader.Close();
             }
 
             return saldo;

@@ -63,7 +63,7 @@ namespace EvveTia.Classes.Geral
 
         public static int GetNumUltMsg(int codEmpresa)
         {
-            return System.Convert.ToInt32("0" + ConfiguracaoGeral.C_NUMULTEMAIL_ + codEmpresa);
+            return System.Convert.ToInt32("0" + DataBaseExtensoes.GetConfiguracaoGeral("C_NumUltEmail_" + codEmpresa));
         }
 
         public static void SetNumUltMsg(int codEmpresa, int NumeroMsg)

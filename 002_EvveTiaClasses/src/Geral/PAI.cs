@@ -574,12 +574,10 @@ EXECUTE sp_executesql @sql;
                         // 3ª query
                         foreach (System.Data.DataRow row in colunaSkusPorTipo.Rows)
             {
-                        // Reads the MEDICAMENTOS GENERICO column under the Propagados label; the
-                        // line has no SKU row of its own here.
                         list.Add(new String2D()
                         {
                             Chave = "Quantidade de SKU Propagados: ",
-                            Valor1 = row["MEDICAMENTOS GENERICO"].ToInt64().ToString("N0"),
+                            Valor1 = row["MEDICAMENTOS PROPAGADOS"].ToInt64().ToString("N0"),
                             Valor2 = 22
                         });
 

@@ -142,8 +142,9 @@ namespace EvveTia.Classes.Gestao
             // The WHERE clause locates the row by its old values, so the key fields themselves
             // (store, group, type, seller, month, year) can be changed. Every row matching all six
             // old values is updated, not just one. Single quotes in Tipo are doubled so that they
-            // stay inside the SQL string literal.
-            sql.Append(String.Format("Update Detnew..MetaVenda SET CodGrupoMeta = {0}, Tipo = '{1}', MetaG1 = '{2}',MetaG2 = '{3}',CodVendedor = '{4}', ValorComissao = '{5}', CodEmpresa = {6}, Mes = '{7}', Ano = {8}  WHERE CodEmpresa = {9} AND CodGrupoMeta = {10} AND Tipo = '{11}' AND  CodVendedor = {12} AND MES = {13} AND Ano = {14} ", meta.CodGrupoMeta,meta.Tipo?.Replace("'", "''"),meta.MetaG1,meta.MetaG2,meta.CodVendedor,meta.ValorComissao,meta.CodEmpresa,meta.Mes,meta.Ano,metaAntiga.CodEmpresa, metaAntiga.CodGrupoMeta,metaAntiga.Tipo?.Replace("'", "''"),metaAntiga.CodVendedor,metaAntiga.Mes,metaAntiga.Ano));
+            // stay inside the SQL string literal. Numbers are written with the invariant culture,
+            // so a fractional goal keeps its decimal point.
+            sql.Append(String.Format(System.Globalization.CultureInfo.InvariantCulture, "Update Detnew..MetaVenda SET CodGrupoMeta = {0}, Tipo = '{1}', MetaG1 = '{2}',MetaG2 = '{3}',CodVendedor = '{4}', ValorComissao = '{5}', CodEmpresa = {6}, Mes = '{7}', Ano = {8}  WHERE CodEmpresa = {9} AND CodGrupoMeta = {10} AND Tipo = '{11}' AND  CodVendedor = {12} AND MES = {13} AND Ano = {14} ", meta.CodGrupoMeta,meta.Tipo?.Replace("'", "''"),meta.MetaG1,meta.MetaG2,meta.CodVendedor,meta.ValorComissao,meta.CodEmpresa,meta.Mes,meta.Ano,metaAntiga.CodEmpresa, metaAntiga.CodGrupoMeta,metaAntiga.Tipo?.Replace("'", "''"),metaAntiga.CodVendedor,metaAntiga.Mes,metaAntiga.Ano));
             new DbHelper().ExecuteNonQuery(DbHelper.CriarComando(sql.ToString(), 120, CommandType.Text));
             
         }
