@@ -447,19 +447,17 @@ namespace EvveTia.Classes.Forms.Report
                         reportView.EnviaLoja = Convert.ToInt32(chkEnvLoja.Checked);
                         Geral.Geral.NumeroLoja = 0;
                         // An edit is written as a delete followed by a fresh insert under the same
-                        // NumRelatorio, so the record keeps its number. Both run in one transaction,
-                        // so a failed insert leaves the old record; only then are they sent to the
-                        // stores: the delete always, the insert only when EnviaLoja is set, as on a
-                        // first save.
-                        var comandos = new List<IDbCommand> { AcessoDados.CommandSql.Delete(reportView), AcessoDados.CommandSql.Insert(reportView) };
-                        new DalviZa.Db.DbHelper().ExecuteNonQueryListaComandos(comandos, DalviZa.Db.eTipoReplicacao.Nenhum, null, true);
+                        // NumRelatorio, so the record keeps its number. The insert path follows
+                        // EnviaLoja the same way as on a first save.
                         if (reportView.EnviaLoja == 1)
                         {
-                            AcessoDados.DAL.ReplicarListCommand(comandos);
+                            Gerenciador.Delete<ReportView>(reportView);
+                            Gerenciador.Insert<ReportView>(reportView);
                         }
                         else
                         {
-                            AcessoDados.DAL.ReplicarListCommand(comandos.GetRange(0, 1));
+                            Gerenciador.Delete<ReportView>(reportView);
+                            Gerenciador.InsertSR<ReportView>(reportView);
                         }
                         LimparCampos();
                         Geral.Message.Show("Relatório Alterado com Sucesso !!!", TipoMensagem.Information);
