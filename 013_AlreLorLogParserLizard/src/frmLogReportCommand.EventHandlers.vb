@@ -427,12 +427,13 @@ Partial Public Class frmLogReportCommand
 												DataSetHelpers.MoveTablesToDataSet(ds, srcDt, qs.TableName)
 												ProcessTableOperation(destDt, srcDt, qs.OperationType)
 											ElseIf qs.OperationType = QuerySplittersEnum.Union OrElse qs.OperationType = QuerySplittersEnum.UnionAll Then
-												' For Union the combined table replaces destDt, so
+												' For Union the combined table replaces destDt (Union
+												' All merges into destDt itself, which stays), so
 												' ds ends with the merged table, and a following
 												' Union batch builds on it.
 												Dim tmpDt As DataTable = ProcessTableOperation(destDt, srcDt, qs.OperationType)
 												DataSetHelpers.MoveTablesToDataSet(ds, tmpDt, qs.TableName)
-												ds.Tables.Remove(destDt)
+												If tmpDt IsNot destDt Then ds.Tables.Remove(destDt)
 												destDt = ds.Tables(ds.Tables.Count - 1)
 											Else
 												' For Except and Minus the result is added next to

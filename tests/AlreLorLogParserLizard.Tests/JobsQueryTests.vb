@@ -45,6 +45,15 @@ Public Class JobsQueryTests
         Assert.Equal(8L, CLng(t.Rows(0)("Total")))
     End Sub
 
+    <Theory>
+    <InlineData("UNION")>
+    <InlineData("UNIONALL")>
+    Public Sub UnionBatchCombinesEachTableItReturns(splitter As String)
+        ' The second batch returns two tables; both are combined with the first batch's table.
+        Dim ds = RunInNewQueryWindow(DataFactory.InputTypes.SQLite, "SELECT 1 AS N" & vbCrLf & splitter & vbCrLf & "SELECT 2 AS N; SELECT 3 AS N")
+        Assert.Equal({1L, 2L, 3L}, ds.Tables.Cast(Of DataTable)().Single().Rows.Cast(Of DataRow)().Select(Function(r) CLng(r("N"))))
+    End Sub
+
     <Fact>
     Public Sub ComEngineFormatReachesStandInAndSaysSo()
         Dim ds = RunInNewQueryWindow(DataFactory.InputTypes.CSVI, "SELECT * FROM x.csv")
