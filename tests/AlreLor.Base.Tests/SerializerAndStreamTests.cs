@@ -37,6 +37,9 @@ namespace AlreLor.Base.Tests
         {
             var o = new Tagged { Tags = new[] { "a", "b" }, Name = "n" };
             Assert.Equal("Tags[1]=a; Tags[2]=b; Name=n", GenericObjectSerializer.DumpObjectToParsableString(o));
+            o.Tags = new[] { "a;b", "c&d" };
+            Assert.Equal("Tags[1]=a_b; Tags[2]=c&d; Name=n", GenericObjectSerializer.DumpObjectToParsableString(o));
+            Assert.Equal("Tags[1]=a%3bb&Tags[2]=c%26d&Name=n", GenericObjectSerializer.DumpObjectAsUriString(o));
         }
 
         public class Node

@@ -271,9 +271,10 @@ namespace AlreLor.Utilities
 
                     foreach (var item in (Array) val)
                     {
-                        // Elements are formatted with the current culture and are not escaped.
+                        // Elements are formatted with the current culture, and string elements are
+                        // escaped like string properties.
                         sb.Append(string.Format("{0}{1}{2}{3}[{4}]{5}{6}", prefix, keyMark, recursivePrefix, prop.Name,
-                            count, valueAssigner, item));
+                            count, valueAssigner, item is string s ? valueEscapeFunc(s) : item));
                         count++;
                         prefix = separator;
                     }
@@ -405,7 +406,7 @@ namespace AlreLor.Utilities
                     var count = 1;
                     foreach (var item in (Array) val)
                     {
-                        res.Add(string.Format("{0}{1}[{2}]", recursivePrefix, prop.Name,count), $"{item}");
+                        res.Add(string.Format("{0}{1}[{2}]", recursivePrefix, prop.Name,count), item is string s ? valueEscapeFunc(s) ?? "" : $"{item}");
                         count++;
                     }
                 }
