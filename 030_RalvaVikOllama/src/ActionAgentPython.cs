@@ -437,8 +437,8 @@ namespace RalvaVik.Ollama
 
             //Read resource and fill in parameters from config
             pythonScript = Encoding.Default.GetString(Properties.Resources.ResourceManager.GetObject(PYTHON_RESOURCE_NAME) as byte[]);
-            // For GPU mode the script is written next to the assembly, so a separate python.exe
-            // process can run it.
+            // For GPU mode the script is written next to the assembly, where each event's own
+            // script file is written for a separate python.exe process to run.
             if(Accelerator == "GpuAccelerated"){
                 //Cache Saved so that python can read the file
                 filePath = cachePath+"\\"+"local_generic.py";
@@ -550,15 +550,18 @@ namespace RalvaVik.Ollama
                                 homePath = config[ATTR_PYTHON_HOME];
                             }
                         }
+                        else
+                            homePath = Environment.GetEnvironmentVariable("PYTHONHOME");
                         // The GPU path runs python.exe from the Python home folder. With
-                        // environment variables the home is empty, giving the relative path
-                        // "\python.exe".
+                        // environment variables the home is PYTHONHOME of the process, as on
+                        // the CPU path.
                         string pythonExe = string.Format("{0}\\python.exe", homePath);
+                        // Each event writes its script to a file of its own, so other instances
+                        // and overlapping Receive calls cannot overwrite it.
+                        var scriptPath = cachePath+"\\"+Guid.NewGuid().ToString("N")+"_"+"local_generic.py";
                         try
                         {
-                            // Every event rewrites the same cache file, so concurrent Receive
-                            // calls on one instance would overwrite each other's script.
-                            System.IO.File.WriteAllText(filePath, mappedScript); 
+                            System.IO.File.WriteAllText(scriptPath, mappedScript); 
                         }
                         catch (Exception e)
                         {    
@@ -572,7 +575,7 @@ namespace RalvaVik.Ollama
                                 StartInfo = new ProcessStartInfo
                                 {   
                                     FileName = pythonExe,
-                                    Arguments = "\"" + filePath + "\"",
+                                    Arguments = "\"" + scriptPath + "\"",
                                     RedirectStandardOutput = true,
                                     UseShellExecute = false,
                                     CreateNoWindow = true
@@ -590,6 +593,10 @@ namespace RalvaVik.Ollama
                         catch (Exception e)
                         {
                             OnPublishError?.Invoke(this, new OnErrorArgs(UniqueId, DateTime.UtcNow, "Receive", e.Message, e.InnerException?.Message ?? "", null));                  
+                        }
+                        finally
+                        {
+                            System.IO.File.Delete(scriptPath);
                         }
                     
                     }
