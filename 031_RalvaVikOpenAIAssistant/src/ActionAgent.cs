@@ -403,17 +403,19 @@ namespace RalvaVik.OpenAIAssistant
 
                             }
                         }
+                        else pythonHome = Environment.GetEnvironmentVariable("PYTHONHOME");
 
                         // On the GPU path the interpreter is found as python.exe under Python
-                        // Home; with environment variables chosen, pythonHome stays empty and the
-                        // path becomes a bare \python.exe.
+                        // Home; with environment variables chosen, Python Home comes from the
+                        // PYTHONHOME environment variable, as it does for the embedded engine.
                         string pythonExe = $"{pythonHome}\\python.exe";
+                        string scriptPath = $"{cachePath}\\{Guid.NewGuid():N}_{PYTHON_RESOURCE_NAME}.py";
 
                         try
                         {
-                            // Each record writes the same cache file, which holds the script for
-                            // the record in progress until its process is done.
-                            File.WriteAllText(filePath, script);
+                            // Each record writes a cache file of its own, so no other record or
+                            // instance overwrites its script before its process is done.
+                            File.WriteAllText(scriptPath, script);
                         }
                         catch (Exception ex)
                         {
@@ -427,7 +429,7 @@ namespace RalvaVik.OpenAIAssistant
                                 StartInfo = new ProcessStartInfo
                                 {
                                     FileName = pythonExe,
-                                    Arguments = "\"" + filePath + "\"",
+                                    Arguments = "\"" + scriptPath + "\"",
                                     RedirectStandardOutput = true,
                                     UseShellExecute = false,
                                     CreateNoWindow = true
@@ -451,7 +453,7 @@ namespace RalvaVik.OpenAIAssistant
                         finally
                         {
                             // The mapped script holds the API key, so it is not left in the program folder.
-                            File.Delete(filePath);
+                            File.Delete(scriptPath);
                         }
                     }
 
