@@ -685,9 +685,9 @@ namespace RalvaVik.Python
 
         /// <summary>
         /// Splits on newline only, drops lines whose first non-blank character is #, and records as
-        /// an input every line that contains "=input(" once spaces are removed. The name is the
-        /// text before the first '='. For example, "speed = input()" adds speed. A trailing newline
-        /// is added to every kept line.
+        /// an input every line that inputLine matches, the lines MapInputs rewrites. The name is the
+        /// text before the first '='. For example, "speed = input()" and "speed = float(input())"
+        /// add speed. A trailing newline is added to every kept line.
         /// </summary>
         public void ParsePython(byte[] bytes, out string script, out List<string> inputs)
         {
@@ -702,7 +702,7 @@ namespace RalvaVik.Python
                 {
                     if (!line.TrimStart().StartsWith("#"))
                     {
-                        if (line.Replace(" ", "").Contains("=input("))
+                        if (inputLine.IsMatch(line))
                         {
                             var varName = line.Split('=')[0].Trim();
                             inputs.Add(varName);

@@ -53,6 +53,27 @@ namespace RalvaVik.Tests
         }
 
         [Fact]
+        public void An_input_inside_a_conversion_call_gets_its_template_row_and_event_value()
+        {
+            const string script = "speed = float(input('speed'))\nlabel = input('label')\ndoubled = speed * 2\n";
+            var agent = new RalvaVik.Python.ActionAgent();
+            agent.OnRequestParentOutputAttributes += (s, e) => e.ParentOutputs = new System.Collections.Generic.List<XMIoT.Framework.Attribute>();
+            var filled = XMIoT.Framework.Settings.Settings.Parse(agent.GetConfigurationTemplate(Component("RalvaVik.Python.ActionAgent"),
+                new System.Collections.Generic.Dictionary<string, string> { ["File"] = Upload("File", "conv.py", script)["Value"].ToString() }));
+            var rows = ((XMIoT.Framework.Settings.Grid)filled.Find("InputsGrid")).Rows.ToList();
+            Assert.Equal(new[] { "speed", "label" }, rows.Select(r => r["Name"].ToString()));
+
+            var run = Run(Job("RalvaVik.Python.ActionAgent, RalvaVikPython", new JArray(
+                    Setting("CheckBox", "UseEnvironmentVariables", true), Upload("File", "conv.py", script),
+                    Setting("Grid", "InputsGrid", new JArray(rows.Select(r => new JObject { ["Name"] = r["Name"].ToString(), ["Mapping"] = r["Name"].ToString() })).ToString()),
+                    Setting("Grid", "OutputsGrid", "[{'Name': 'doubled', 'Type': 'Double'}]")),
+                "speed:Double,label:String", new[] { new[] { new { speed = 60.0, label = "a" } } }));
+
+            Assert.Empty(run.Errors);
+            Assert.Equal(120.0, (double)run.Output().Single()["doubled"]);
+        }
+
+        [Fact]
         public void Listener_runs_the_script_on_each_poll_and_keeps_its_globals()
         {
             File.Delete("data_8.json");
