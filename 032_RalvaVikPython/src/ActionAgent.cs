@@ -457,9 +457,9 @@ namespace RalvaVik.Python
                     script = "import sys\n" + script;
                 }
 
-                // The cache file is named after the uploaded file. Two agents that upload files
-                // with the same name share one path.
-                filePath = this.cachePath + "\\" + (string)JObject.Parse(zipFile)["Name"];
+                // The cache file is named after the uploaded file, behind a prefix of this agent's
+                // own, so agents that upload files with the same name keep their own scripts.
+                filePath = this.cachePath + "\\" + Guid.NewGuid().ToString("N") + "_" + (string)JObject.Parse(zipFile)["Name"];
 
                 try
                 {
@@ -521,6 +521,7 @@ namespace RalvaVik.Python
                                 _PythonHome = config[ATTR_PYTHON_HOME];
                             }
                         }
+                        else _PythonHome = Environment.GetEnvironmentVariable("PYTHONHOME");
 
                         List<string> arguments = new List<string>();
                         // Arguments are taken in the mapping dictionary's order. They must line up
@@ -532,7 +533,7 @@ namespace RalvaVik.Python
                         }
 
                         // The interpreter is python.exe under PythonHome. With environment
-                        // variables, PythonHome stays empty and the path becomes "\python.exe".
+                        // variables, PythonHome is the process's PYTHONHOME variable.
                         var pythonFile = String.Format(@"{0}\python.exe", _PythonHome);
                         var cmd = new Process
                         {
