@@ -91,8 +91,9 @@ namespace EvveTia.Classes.Geral
             // LOGCAIXA rows. A PrecoTotal equal to quantity times 0.01 is replaced by quantity
             // times unit price; for example 3 units recorded as 0.03 become 3 x unit price.
             // ValorTicketMedio divides by sum(Atendido), which the final HAVING keeps nonzero for
-            // the returned row. Because #VendasEntrega and #TempEstoque are inner-joined, a store
-            // with no deliveries or no stock rows in the period returns no totals row.
+            // the returned row. #VendasEntrega is left-joined, so a store with no deliveries in the
+            // period shows 0 deliveries; #TempEstoque is inner-joined, so a store with no stock rows
+            // returns no totals row.
             var query = $@" 
 declare @CodEmpresa int = {codEmpresa}
 declare @DataInicial date = '{dataInicial.ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)}'
@@ -328,7 +329,7 @@ SELECT Res.CodEmpresa,
 							   ) as Res
 
 
-inner join #VendasEntrega ve on ve.CodEmpresa = Res.CodEmpresa
+left join #VendasEntrega ve on ve.CodEmpresa = Res.CodEmpresa
 inner join #TempEstoque te on te.CodEmpresa = Res.CodEmpresa
 							   
 
@@ -352,8 +353,8 @@ having SUM(res.TotalVenda) <> 0 and sum(Atendido) <> 0 and sum(QuantidadeProduto
 
             // Must run in the same batch as the main query so #TempLinha still exists. Column
             // names are built from whatever lines have sales, so a line with no sales in the
-            // period is not a column. If #TempLinha is empty, @columns is empty and LEN minus one
-            // gives LEFT a negative length, which raises an error.
+            // period is not a column. If #TempLinha is empty, the pivot gets the one column
+            // OUTROS PRODUTOS, which then holds no value.
             var queryLinha = $@" DECLARE 
     @columns NVARCHAR(MAX) = '', 
     @sql     NVARCHAR(MAX) = '';
@@ -368,7 +369,7 @@ ORDER BY
     Linha;
 
 
-SET @columns = LEFT(@columns, LEN(@columns) - 1);
+IF @columns = '' SET @columns = QUOTENAME('OUTROS PRODUTOS') ELSE SET @columns = LEFT(@columns, LEN(@columns) - 1);
 
 
 set @sql = ' select * from ( select Linha, TotalLinha from #TempLinha ) as r pivot(sum(TotalLinha) for Linha in ('+ @columns +')) as pivo; select * from ( select Linha, SkuLinha from #TempLinha ) as r pivot(sum(SkuLinha) for Linha in ('+ @columns +')) as pivo ';
@@ -528,40 +529,39 @@ EXECUTE sp_executesql @sql;
                     Valor2 = 16
                 });
 
-                // Indexing a pivot column that was not generated throws ArgumentException, so a
-                // line with no sales in the period breaks this block.
+                // A line with no sales in the period has no pivot column and reads as 0.
                 list.Add(new String2D()
                 {
                     Chave = "FATURAMENTO EM R$ - MEDICAMENTOS PROPAGADOS: ",
-                    Valor1 = row["MEDICAMENTOS PROPAGADOS"].ToDouble().ToString("C2"),
+                    Valor1 = (colunasTipoVenda.Columns.Contains("MEDICAMENTOS PROPAGADOS") ? row["MEDICAMENTOS PROPAGADOS"].ToDouble() : 0).ToString("C2"),
                     Valor2 = 17
                 });
 
                 list.Add(new String2D()
                 {
                     Chave = "FATURAMENTO EM R$ - MEDICAMENTOS GENERICO: ",
-                    Valor1 = row["MEDICAMENTOS GENERICO"].ToDouble().ToString("C2"),
+                    Valor1 = (colunasTipoVenda.Columns.Contains("MEDICAMENTOS GENERICO") ? row["MEDICAMENTOS GENERICO"].ToDouble() : 0).ToString("C2"),
                     Valor2 = 18
                 });
 
                 list.Add(new String2D()
                 {
                     Chave = "FATURAMENTO EM R$ - MEDICAMENTOS SIMILARES: ",
-                    Valor1 = row["MEDICAMENTOS SIMILARES"].ToDouble().ToString("C2"),
+                    Valor1 = (colunasTipoVenda.Columns.Contains("MEDICAMENTOS SIMILARES") ? row["MEDICAMENTOS SIMILARES"].ToDouble() : 0).ToString("C2"),
                     Valor2 = 19
                 });
 
                 list.Add(new String2D()
                 {
                     Chave = "FATURAMENTO EM R$ - PERFUMARIA: ",
-                    Valor1 = row["PERFUMARIA"].ToDouble().ToString("C2"),
+                    Valor1 = (colunasTipoVenda.Columns.Contains("PERFUMARIA") ? row["PERFUMARIA"].ToDouble() : 0).ToString("C2"),
                     Valor2 = 20
                 });
 
                 list.Add(new String2D()
                 {
                     Chave = "FATURAMENTO EM R$ - OUTROS PRODUTOS: ",
-                    Valor1 = row["OUTROS PRODUTOS"].ToDouble().ToString("C2"),
+                    Valor1 = (colunasTipoVenda.Columns.Contains("OUTROS PRODUTOS") ? row["OUTROS PRODUTOS"].ToDouble() : 0).ToString("C2"),
                     Valor2 = 21
                 });
 
@@ -577,7 +577,7 @@ EXECUTE sp_executesql @sql;
                         list.Add(new String2D()
                         {
                             Chave = "Quantidade de SKU Propagados: ",
-                            Valor1 = row["MEDICAMENTOS PROPAGADOS"].ToInt64().ToString("N0"),
+                            Valor1 = (colunaSkusPorTipo.Columns.Contains("MEDICAMENTOS PROPAGADOS") ? row["MEDICAMENTOS PROPAGADOS"].ToInt64() : 0).ToString("N0"),
                             Valor2 = 22
                         });
 
@@ -586,7 +586,7 @@ EXECUTE sp_executesql @sql;
                         list.Add(new String2D()
                         {
                             Chave = "Quantidade de SKU Similares: ",
-                            Valor1 = row["MEDICAMENTOS SIMILARES"].ToInt64().ToString("N0"),
+                            Valor1 = (colunaSkusPorTipo.Columns.Contains("MEDICAMENTOS SIMILARES") ? row["MEDICAMENTOS SIMILARES"].ToInt64() : 0).ToString("N0"),
                             Valor2 = 23
                         });
 
@@ -595,7 +595,7 @@ EXECUTE sp_executesql @sql;
                         list.Add(new String2D()
                         {
                             Chave = "Quantidade de SKU Perfumaria: ",
-                            Valor1 = row["PERFUMARIA"].ToInt64().ToString("N0"),
+                            Valor1 = (colunaSkusPorTipo.Columns.Contains("PERFUMARIA") ? row["PERFUMARIA"].ToInt64() : 0).ToString("N0"),
                             Valor2 = 24
                         });
 
@@ -604,7 +604,7 @@ EXECUTE sp_executesql @sql;
                         list.Add(new String2D()
                         {
                             Chave = "Quantidade de SKU Outros produtos: ",
-                            Valor1 = row["OUTROS PRODUTOS"].ToInt64().ToString("N0"),
+                            Valor1 = (colunaSkusPorTipo.Columns.Contains("OUTROS PRODUTOS") ? row["OUTROS PRODUTOS"].ToInt64() : 0).ToString("N0"),
                             Valor2 = 25
                         });
 

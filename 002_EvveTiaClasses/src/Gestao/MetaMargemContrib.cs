@@ -907,8 +907,9 @@ end
                 // Rows are in descending VdaInividual order, so this matches the first bracket
                 // where row i is at or above the sale and row i+1 at or below it. For 75000 the
                 // bracket is 80000/70000. A sale exactly on a tier, such as 100000, matches the
-                // higher bracket first (110000/100000).
-                if (valorVenda <= retorno[i].VdaInividual && valorVenda >= retorno[i + 1].VdaInividual)
+                // higher bracket first (110000/100000). The top bracket has no upper bound, so a
+                // sale above 110000 also matches 110000/100000.
+                if ((i == 0 || valorVenda <= retorno[i].VdaInividual) && valorVenda >= retorno[i + 1].VdaInividual)
                 {
                     double SuperiorVenda = retorno[i + 1].VdaInividual;
                     // The percentage is always read from the lower row of the bracket (i+1). A
@@ -948,8 +949,8 @@ end
             }
 
 
-            // Reached when the sale is above the top tier (over 110000) or the margin is outside
-            // 20..34. Callers then get an empty retornPerc with Resultado 0 and NomeColuna null.
+            // Reached when the margin is outside 20..34. Callers then get an empty retornPerc
+            // with Resultado 0 and NomeColuna null.
             return new retornPerc();
         }
 

@@ -364,8 +364,8 @@ order by nomevendedor
             // cost) divided by sales, times 100, rounded to two decimals. For example, sales of
             // 1000 and cost of 700 give 30.00. Cost is precocusto from prodpreco times the
             // quantity sold. A product with no prodpreco or prodloja row for the store drops out
-            // through the INNER JOINs. Pre-sales with status D keep a positive quantity, so they
-            // still add to cost while their total subtracts from sales.
+            // through the INNER JOINs. Pre-sales with status D come in with quantity and total
+            // negated, so they subtract from both cost and sales.
             return DAL.GetDataReader(CommandSql.Select($@" declare 
 @Mes int= {Mes},
 @ano int= {Ano},
@@ -378,7 +378,7 @@ insert into #TMPcupomfiscal( CodEmpresa_cf,Cliente_cf,NroVendedor_Cf,CodProduto_
     select codempresa_cf,Cliente_cf ,nrovendedor_cf,codproduto_cf,Quantidade_Cf,PrecoUnitario_Cf,(CASE WHEN PrecoTotal_cf = (Quantidade_cf *0.01) THEN  (Quantidade_Cf * PrecoUnitario_Cf) ELSE PrecoTotal_cf END) as PrecoTotal_cf ,DataHora_Cf,Status_Cf,PrecoCad_cf,COALESCE(Prevenda_cf,0) as Prevenda_cf from caixa..cupomfiscal 
     where Status_cf IN('F','N') and MONTH(DataHora_Cf) = @Mes  and year(datahora_cf) = @ano  and CodEmpresa_cf = @Empresa
     UNION ALL 
-    select prevenda.codempresa,CodPessoa,prevenda.NumVendedor,CodProduto,QuantSol,Preco*-1,(QuantSol *Pliquido)*-1,Data,'F',PrecoCad,PRevenda.NumPrevenda  from DETNEW..PreVenda 
+    select prevenda.codempresa,CodPessoa,prevenda.NumVendedor,CodProduto,QuantSol*-1,Preco*-1,(QuantSol *Pliquido)*-1,Data,'F',PrecoCad,PRevenda.NumPrevenda  from DETNEW..PreVenda 
     inner join DETNEW..PreVendaProd on PreVendaProd.NumPrevenda = PreVenda.NumPrevenda and PrevendaProd.CodEmpresa = Prevenda.CodEmpresa 
     where Status ='D'  and MONTH(Data) = @Mes  and year(Data) = @ano  AND Prevenda.CodEmpresa = @Empresa 
     union all
