@@ -460,7 +460,7 @@ namespace EvveTia.Classes.Notas
                 {
 
                     var lstLotItem = new List<NfSaidaProdLotes>();
-                    lstLotes.Where(i => i.CodProduto == item.CodProduto).ToList().ForEach(b =>
+                    lstLotes.Where(i => i.CodProduto == item.CodProduto && i.SeqItem == item.SeqItem).ToList().ForEach(b =>
                     {
                         // Key fields come from the item and batch fields come from the stored lot,
                         // so the new lots follow the item's invoice.

@@ -29,7 +29,7 @@ namespace EvveTia.Classes.Produtos
         public static List<ProdMoleculas> Buscar()
         {
             System.Text.StringBuilder SQL = new System.Text.StringBuilder();
-            SQL.Append("select CodMolecula,Descricao from ProdMolecula");
+            SQL.Append("select CodMolecula,Descricao from ProdMoleculas");
             return AcessoDados.Gerenciador.ListT<ProdMoleculas>(SQL);
         }
         public static List<ProdMoleculas> Buscar(string Where)

@@ -329,15 +329,14 @@ namespace EvveTia.Classes.Produtos
                                 UsrMov = login,
                             };
 
-                            // With lot control the old quantity is read for the lot. Without it,
-                            // the read is for the whole product in the store. NovoValor below is
-                            // always read without a lot.
+                            // With lot control the old and new quantities are read for the lot.
+                            // Without it, the reads are for the whole product in the store.
                             nMov.ValorAntigo = Geral.Geral.ContEstoqLote ? Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true, estoque.Lote).Quantidade) : Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true).Quantidade);
                             nMov.Obs = "";
                             // SUBSTITUICAO replaces the stored quantity with estoque.Quantidade
                             // instead of adding to it.
                             ProdEstoque.AlterarEstoque(estoque.CodEmpresa, produto.CodProduto, estoque.Quantidade, eTipoAlteracaoEstoque.SUBSTITUICAO, estoque.Lote);
-                            nMov.NovoValor = Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true).Quantidade);
+                            nMov.NovoValor = Geral.Geral.ContEstoqLote ? Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true, estoque.Lote).Quantidade) : Convert.ToInt32(ProdEstoque.Buscar(nMov.CodProduto, estoque.CodEmpresa, true).Quantidade);
                             HistoricoProduto.MovimentacoesProd.Gravar(nMov);
                         }
                     }
@@ -861,9 +860,8 @@ namespace EvveTia.Classes.Produtos
             for (int i = 0; i < dtRetorno.Rows.Count; i++)
             {
                 DataRow dr = dtRetorno.Rows[i];
-                // Any exception, such as a division by zero or a PrecoReferencia that names no
-                // column, ends the work on this row. The row keeps whatever was filled before the
-                // error.
+                // Any exception, such as a PrecoReferencia that names no column, ends the work
+                // on this row. The row keeps whatever was filled before the error.
                 try
                 {
                     // Empty secondary prices become 0 so the subtractions below do not hit DBNull.
@@ -884,8 +882,8 @@ namespace EvveTia.Classes.Produtos
                     dr["MargemVenda4Valor"] = (Convert.ToDecimal(dr["PrecoVenda4"]) - Convert.ToDecimal(dr[dr["PrecoReferencia"].ToString()])).RoundDecimal(2);
                     dr["MargemMaximoValor"] = (Convert.ToDecimal(dr["PrecoMaximo"]) - Convert.ToDecimal(dr[dr["RefCalcPmaximo"].ToString()])).RoundDecimal(2);
                     // Discount of the sale price below the maximum price. Example: maximum 20.00
-                    // and sale 18.00 give 10.00. A maximum of 0 throws and ends this row.
-                    dr["DescVenda"] = ((Convert.ToDecimal(dr["PrecoMaximo"]) - Convert.ToDecimal(dr["PrecoVenda"])) / Convert.ToDecimal(dr["PrecoMaximo"]) * 100).RoundDecimal(2);
+                    // and sale 18.00 give 10.00. A maximum of 0 gives 0.
+                    dr["DescVenda"] = Convert.ToDecimal(dr["PrecoMaximo"]) == 0 ? 0 : ((Convert.ToDecimal(dr["PrecoMaximo"]) - Convert.ToDecimal(dr["PrecoVenda"])) / Convert.ToDecimal(dr["PrecoMaximo"]) * 100).RoundDecimal(2);
 
                     decimal PrecoVenda1 = Convert.ToDecimal(dr["PrecoVenda"]);
                     decimal PrecoPromocao = Convert.ToDecimal(dr["PrecoPromocao"]);
@@ -906,7 +904,7 @@ namespace EvveTia.Classes.Produtos
                             dr["MargemVenda2Perc"] = (Convert.ToDecimal(dr["MargemVenda2Valor"]) / MrgRef * 100 * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1)).RoundDecimal(2);
                             dr["MargemVenda3Perc"] = (Convert.ToDecimal(dr["MargemVenda3Valor"]) / MrgRef * 100 * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1)).RoundDecimal(2);
                             dr["MargemVenda4Perc"] = (Convert.ToDecimal(dr["MargemVenda4Valor"]) / MrgRef * 100 * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1)).RoundDecimal(2);
-                            dr["MargemMaximoPerc"] = (Convert.ToDecimal(dr["MargemMaximoValor"]) / MrgRefMC * 100).RoundDecimal(2);
+                            dr["MargemMaximoPerc"] = MrgRefMC == 0 ? 0 : (Convert.ToDecimal(dr["MargemMaximoValor"]) / MrgRefMC * 100).RoundDecimal(2);
                         }
                         else
                         {
@@ -1202,8 +1200,8 @@ namespace EvveTia.Classes.Produtos
                                 // Type "V" keeps the current gap between the maximum price and its
                                 // reference and applies it to the invoice value in PMCNF. Example:
                                 // maximum 13.50 over factory 10.00 is 35 %, so FabricaNF 12.00
-                                // gives 16.20.
-                                if ((dr["TipoMargem"].ToString() == "V"))
+                                // gives 16.20. A zero reference leaves PMCNF as it is.
+                                if ((dr["TipoMargem"].ToString() == "V") && Extension.ToDecimal(dr[dr["RefCalcPmaximo"].ToString()]) != 0)
                                 {
                                     decimal Mrg = (Convert.ToDecimal(Convert.ToDouble(dr["PrecoMaximo"]) - Convert.ToDouble(dr[dr["RefCalcPmaximo"].ToString()])) / Extension.ToDecimal(dr[dr["RefCalcPmaximo"].ToString()]) * 100).RoundDecimal(2);
                                     dr["PMCNF"] = Convert.ToDecimal(Extension.ToDecimal(dr[PrecoMaximoColName]) * (decimal.One + (Mrg / new decimal(100)))).RoundDecimal(2);
@@ -1265,7 +1263,7 @@ namespace EvveTia.Classes.Produtos
                             dr["MargemVenda2Perc"] = (Convert.ToDecimal(dr["MargemVenda2Valor"]) / MrgRef * 100 * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1)).RoundDecimal(2);
                             dr["MargemVenda3Perc"] = (Convert.ToDecimal(dr["MargemVenda3Valor"]) / MrgRef * 100 * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1)).RoundDecimal(2);
                             dr["MargemVenda4Perc"] = (Convert.ToDecimal(dr["MargemVenda4Valor"]) / MrgRef * 100 * (Convert.ToString(dr["PrecoReferencia"]) == "PrecoMaximo" ? -1 : 1)).RoundDecimal(2);
-                            dr["MargemMaximoPerc"] = (Convert.ToDecimal(dr["MargemMaximoValor"]) / MrgRefMC * 100).RoundDecimal(2);
+                            dr["MargemMaximoPerc"] = MrgRefMC == 0 ? 0 : (Convert.ToDecimal(dr["MargemMaximoValor"]) / MrgRefMC * 100).RoundDecimal(2);
                         }
                         else
                         {
