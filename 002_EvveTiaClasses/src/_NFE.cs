@@ -197,6 +197,7 @@ using EvveTia.Classes.Geral;
                     blnRestaurarProv = true;
                 }
 
+                Texto = STr.ReadLine();
                 STw.WriteLine("USER " + Usr);
                 STw.Flush();
                 Texto = STr.ReadLine();
@@ -209,8 +210,6 @@ using EvveTia.Classes.Geral;
                 STw.WriteLine("PASS " + Pw);
                 STw.Flush();
                 Texto = STr.ReadLine();
-                if (blnSSL)
-                    Texto = STr.ReadLine();
 
                 if (Texto.Contains("-ERR "))
                 {
@@ -222,7 +221,7 @@ using EvveTia.Classes.Geral;
 
                 Temp = (STr.ReadLine()).Split(' ');
 
-                Cont = Convert.ToInt32(blnSSL ? Temp[1] : Temp[3]);
+                Cont = Convert.ToInt32(Temp[1]);
 
                 if (Cont - ContIni > 0)
                 {
@@ -404,6 +403,7 @@ using EvveTia.Classes.Geral;
                 ok = true;
             }
 
+            Texto = STr.ReadLine();
             STw.WriteLine("USER " + Usr);
             STw.Flush();
 
@@ -417,8 +417,6 @@ using EvveTia.Classes.Geral;
             STw.WriteLine("PASS " + Pw);
             STw.Flush();
             Texto = STr.ReadLine();
-            if (blnSSL)
-                Texto = STr.ReadLine();
 
             if (Texto!= null && Texto.Contains("-ERR "))
             {
@@ -429,7 +427,7 @@ using EvveTia.Classes.Geral;
             STw.Flush();
             String[] Temp;
             Temp = STr.ReadLine()?.Split(Convert.ToChar(" "));
-            if (Temp != null) Cont = Convert.ToInt32(blnSSL ? Temp[1] : Temp[3]);
+            if (Temp != null) Cont = Convert.ToInt32(Temp[1]);
             tc.Close();
             if (ok)
                 blnSSL = !blnSSL;

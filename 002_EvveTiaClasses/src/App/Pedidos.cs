@@ -193,7 +193,7 @@ namespace EvveTia.Classes.App
                                                             .AsEnumerable()
                                                             .Select(x => x.Field<int>("CEP")).FirstOrDefault();
 
-                    locEnterega = ConverterLocalizacao(cepConverter.ToString()); //Convertendo CEP atraves do google api.
+                    locEnterega = ConverterLocalizacao(cepConverter.ToString("00000000")); //Convertendo CEP atraves do google api.
                     // listEmp keeps its value across iterations. It is only read for rows whose
                     // store column is zero, which are exactly the rows that reassign it just
                     // above.
@@ -216,7 +216,7 @@ namespace EvveTia.Classes.App
                     Contato = Convert.ToString(leitura.GetValue(9)),
                     FormaPag = Convert.ToString(leitura.GetValue(10)),
                     Loja = Convert.ToInt32(leitura.GetValue(11))==0? listEmp.CodEmpresa : Convert.ToInt32(leitura.GetValue(11)),
-                    CEP = Convert.ToString(leitura.GetValue(12)),
+                    CEP = string.Format("{0:00000000}", leitura.GetValue(12)),
                     Endereco = Convert.ToString(leitura.GetValue(13)),
                     Bairro = Convert.ToString(leitura.GetValue(14)),
                     Cidade= Convert.ToString(leitura.GetValue(15)),

@@ -138,8 +138,8 @@ namespace EvveTia.Classes.Caixa {
                                                                    ) as res 
                                                                    where qt > 1 ", Loja, dataInicial, dataFinal).Replace("@senhaSoldaren", Geral.Geral.GetSenha(cChaveSenha)), 120, CommandType.Text), false);
 
-            // Any exception in the rebuild steps ends the cleanup silently. Callers such as
-            // FechamentoOperador carry on with whatever state the tables are in.
+            // Any exception in the rebuild steps ends the cleanup and reaches the caller, so
+            // FechamentoOperador does not total a closing on a partial rebuild.
             try {
                 // Copies the distinct rows of the period into table variables, deletes the period
                 // and reinserts the copies, for both payments and items. The table variables must
@@ -253,8 +253,7 @@ namespace EvveTia.Classes.Caixa {
 
 
             } catch {
-
-
+                throw;
             } finally {
                 readerFechaCaixa.Dispose();
                 readerFechaCaixaSoldaren.Dispose();

@@ -589,7 +589,7 @@ namespace EvveTia
                 DAL.ExecuteNonQuery(cmd);
             }
             catch
-            { }
+            { throw; }
         }
 
         public static void GravarConfigGeralALL(string Chave, string Valor)
