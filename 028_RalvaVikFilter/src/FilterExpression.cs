@@ -94,17 +94,19 @@ namespace RalvaVik.Filter
 
         public override String ConvertToSQL()
         {
-            if (this.Children.Length == 0)
+            // A child that renders empty (an empty branch, which matches everything in Evaluate) is
+            // left out of an AND; under OR it makes the whole branch match everything, so the branch
+            // renders empty as an empty branch does.
+            String[] children = this.Children.Select(c => c.ConvertToSQL()).Where(c => c.Length > 0).ToArray();
+            if (children.Length == 0 || (!this.AndStatement && children.Length < this.Children.Length))
             {
-                // An empty branch renders as an empty string even though it matches everything in
-                // Evaluate; a parent joining children would insert a blank operand.
                 return String.Empty;
             }
 
             // A single child needs no parentheses and no AND/OR; negation alone adds "NOT (...)".
-            if (this.Children.Length == 1)
+            if (children.Length == 1)
             {
-                String child = this.Children[0].ConvertToSQL();
+                String child = children[0];
                 if (this.Negate)
                 {
                     return "NOT (" + child + ")";
@@ -124,9 +126,9 @@ namespace RalvaVik.Filter
                 }
 
                 builder.Append("(");
-                for (int i = 0; i < this.Children.Length; i++)
+                for (int i = 0; i < children.Length; i++)
                 {
-                    FilterExpressionBase child = this.Children[i];
+                    String child = children[i];
 
                     if (i > 0)
                     {
@@ -135,7 +137,7 @@ namespace RalvaVik.Filter
                         builder.Append(!this.AndStatement ? " OR " : " AND ");
                     }
 
-                    builder.Append(child.ConvertToSQL());
+                    builder.Append(child);
                 }
                 builder.Append(")");
 
@@ -148,14 +150,15 @@ namespace RalvaVik.Filter
         /// </summary>
         public override String ConvertToKQL()
         {
-            if (this.Children.Length == 0)
+            String[] children = this.Children.Select(c => c.ConvertToKQL()).Where(c => c.Length > 0).ToArray();
+            if (children.Length == 0 || (!this.AndStatement && children.Length < this.Children.Length))
             {
                 return String.Empty;
             }
 
-            if (this.Children.Length == 1)
+            if (children.Length == 1)
             {
-                String child = this.Children[0].ConvertToKQL();
+                String child = children[0];
                 if (this.Negate)
                 {
                     return "not (" + child + ")";
@@ -175,16 +178,16 @@ namespace RalvaVik.Filter
                 }
 
                 builder.Append("(");
-                for (int i = 0; i < this.Children.Length; i++)
+                for (int i = 0; i < children.Length; i++)
                 {
-                    FilterExpressionBase child = this.Children[i];
+                    String child = children[i];
 
                     if (i > 0)
                     {
                         builder.Append(!this.AndStatement ? " or " : " and ");
                     }
 
-                    builder.Append(child.ConvertToKQL());
+                    builder.Append(child);
                 }
                 builder.Append(")");
 
@@ -226,6 +229,14 @@ namespace RalvaVik.Filter
                 for (int i = 0; i < this.Children.Length; i++)
                 {
                     String child = this.Children[i].ConvertToQueryDSL();
+
+                    // An empty child matches everything, as in the SQL and KQL forms: an AND leaves
+                    // it out, and an OR holding it matches everything.
+                    if (child.Length == 0)
+                    {
+                        if (this.AndStatement) continue;
+                        return String.Empty;
+                    }
 
                     if (!this.Negate)
                     {

@@ -1,6 +1,7 @@
 using System;
 using System.Linq;
 using Newtonsoft.Json.Linq;
+using RalvaVik.Filter;
 using RalvaVik.Filter.Parser;
 using Xunit;
 using static RalvaVik.Tests.Jobs;
@@ -35,6 +36,14 @@ namespace RalvaVik.Tests
             Assert.Equal("(Path startswith \"C:\\\\temp\")", ExpressionReader.Evaluate("[\"Path\", \"startswith\", \"C:\\\\temp\"]").ConvertToKQL());
             Assert.Equal("(Size =~ \"5\\\" disk\")", ExpressionReader.Evaluate("[\"Size\", \"=\", \"5\\\" disk\"]").ConvertToKQL());
             Assert.Equal("{ \"bool\": { \"must_not\": {\"term\": {\"Speed\": 5 }}}}", ExpressionReader.Evaluate("[\"Speed\", \"<>\", 5]").ConvertToQueryDSL());
+
+            // An empty branch matches everything: an AND leaves it out, an OR holding it matches everything.
+            var empty = new FilterExpressionBranch(false, true, new FilterExpressionBase[0]);
+            var both = new FilterExpressionBranch(false, true, new[] { ExpressionReader.Evaluate("[\"Speed\", \">\", 50]"), empty, ExpressionReader.Evaluate("[\"Name\", \"=\", \"a\"]") });
+            Assert.Equal("((Speed > 50) AND (Name = 'a'))", both.ConvertToSQL());
+            Assert.Equal("((Speed > 50) and (Name =~ \"a\"))", both.ConvertToKQL());
+            Assert.Equal(2, JObject.Parse(both.ConvertToQueryDSL())["bool"]["must"].Count());
+            Assert.Equal("", new FilterExpressionBranch(false, false, new[] { filter, empty }).ConvertToSQL());
         }
 
         [Fact]
